@@ -1,0 +1,88 @@
+Imports System.Text
+
+Public Class DataLayer
+    Public Shared Connection As IDbConnection
+    Public Shared ConnectionString As String
+    Public Shared DataBaseType As String = "Btrieve"
+    Public Shared Sub Insert(ByVal o As dbEntidade, Optional ByVal Tabela As String = "")
+        Dim NomeCampos As New StringBuilder
+        Dim ValoresCampos As New StringBuilder
+        o.Modo = dbEntidade.Modos.Interno
+        Dim Props() As Reflection.PropertyInfo = o.GetType.GetProperties
+        With NomeCampos
+            For I As Integer = 0 To Props.Length - 1
+                .Append(Props(I).Name)
+                ValoresCampos.Append(ValorSQL(Props(I), o))
+                If I < Props.Length - 1 Then
+                    .Append(",")
+                    ValoresCampos.Append(",")
+                End If
+            Next
+        End With
+        Dim cm As IDbCommand = GenericDataAccess.GetCommand("INSERT INTO " & Tabela & "(" + NomeCampos.ToString + ") VALUES (" & ValoresCampos.ToString & ")", Connection)
+        cm.ExecuteNonQuery()
+        o.Modo = dbEntidade.Modos.Apresentação
+    End Sub
+    Public Shared Sub Update(ByVal o As dbEntidade, Optional ByVal Tabela As String = "")
+        Dim Atr As New StringBuilder
+        Dim sKey As String = ""
+        Dim vKey As String = ""
+        o.Modo = dbEntidade.Modos.Interno
+        Dim Props() As Reflection.PropertyInfo = o.GetType.GetProperties
+        For I As Integer = 0 To Props.Length - 1
+            Dim ats() As Object = Props(I).GetCustomAttributes(False)
+            For Each att As Object In ats
+                If TypeOf att Is dbAttribute AndAlso CType(att, dbAttribute).Key Then
+                    sKey = Props(I).Name
+                    vKey = ValorSQL(Props(I), o)
+                End If
+            Next
+            Try
+                Atr.Append(Props(I).Name & "=" & ValorSQL(Props(I), o))
+                If I < Props.Length - 1 Then
+                    Atr.Append(",")
+                End If
+            Catch
+            End Try
+        Next
+        Dim cm As IDbCommand = GenericDataAccess.GetCommand("UPDATE " & Tabela & " SET " & Atr.ToString & " WHERE " & sKey & "=" & vKey, Connection)
+        cm.ExecuteNonQuery()
+        o.Modo = dbEntidade.Modos.Apresentação
+    End Sub
+    Private Shared Function ValorSQL(ByVal Prop As Reflection.PropertyInfo, ByVal o As Object) As String
+        Dim Valor As String = Prop.GetValue(o, Nothing).ToString
+        If Prop.PropertyType Is Type.GetType("System.String") Then
+            Return "'" & Valor.Replace("'", "''") & "'"
+        End If
+        Return Valor
+    End Function
+    Public Shared Function ExecuteQuery(ByVal Filtro As String, ByVal Tabela As String, ByVal Tipo As Type) As dbCollection
+        Dim obj As Object, I As Integer
+        If Connection.State = ConnectionState.Closed Then Connection.Open()
+        Dim cm As IDbCommand
+        If Filtro <> "" Then
+            cm = GenericDataAccess.GetCommand("SELECT * FROM " & Tabela & " WHERE " & Filtro, Connection)
+        Else
+            cm = GenericDataAccess.GetCommand("SELECT * FROM " & Tabela, Connection)
+        End If
+
+        Dim dr As IDataReader = cm.ExecuteReader(CommandBehavior.SingleResult Or CommandBehavior.CloseConnection)
+        Dim Props() As Reflection.PropertyInfo
+        Dim Colecao As New dbCollection(Tipo)
+        While dr.Read
+            obj = Activator.CreateInstance(Tipo)
+            obj.Modo = dbEntidade.Modos.Interno
+            Props = obj.GetType.GetProperties
+            Try
+                For I = 0 To Props.Length - 1
+                    Props(I).SetValue(obj, dr(Props(I).Name), Nothing)
+                Next
+            Catch
+
+            End Try
+            obj.Modo = dbEntidade.Modos.Apresentação
+            Colecao.Add(obj)
+        End While
+        Return Colecao
+    End Function
+End Class

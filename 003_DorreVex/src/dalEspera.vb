@@ -1,0 +1,4 @@
+Imports DorreVex.CALROLIA.Model
+
+Public Class dalEspera
+End Class
