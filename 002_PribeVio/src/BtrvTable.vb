@@ -637,7 +637,7 @@ Public Class BtrvTable
     End Set
   End Property
 
-  Public ReadOnly Property FieldName(ByVal Index As Integer) As String
+  Public ReadOnly Property FieldName(ByVal Index As Integer) As String Implements IBtrvTable.Item
     Get
       Return TableDef.Fields(Index).Name
     End Get

@@ -122,7 +122,7 @@ Public Class CALROLIAMemoryTable
             Return Columns.IndexOf(Name)
         End Get
     End Property
-    Public ReadOnly Property FieldName(ByVal Index As Integer) As String
+    Public ReadOnly Property FieldName(ByVal Index As Integer) As String Implements IBtrvTable.Item
         Get
             Return Columns(Index).ColumnName
         End Get

@@ -6,6 +6,7 @@ Public Interface IBtrvTable
     ReadOnly Property IsIndexed() As Boolean
     Property [FileName]() As String
     ReadOnly Property [FieldCount]() As Integer
+    Default ReadOnly Property Item(ByVal Index As Integer) As String
 
     Function Open(Optional ByVal pFileName As String = "", Optional ByVal pOpenMode As BtrvTable.eOpenMode = BtrvTable.eOpenMode.Normal) As Integer
     Property [IsOpen]() As Boolean

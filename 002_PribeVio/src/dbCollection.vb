@@ -4,6 +4,8 @@ Partial Public Class dbCollection
     Inherits System.Collections.CollectionBase
     Implements IBindingList, IComponent
 
+    Private m_Tipo As System.Type
+
     Public Event ListChanged As ListChangedEventHandler Implements IBindingList.ListChanged
     Public Event Disposed As EventHandler Implements IComponent.Disposed
 
