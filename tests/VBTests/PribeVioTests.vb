@@ -1,0 +1,107 @@
+Imports Xunit
+Imports PribeVio
+
+Public Class PribeVioTests
+  Implements IDisposable
+
+  Private ReadOnly Pasta As String = IO.Path.Combine(IO.Path.GetTempPath(), "pribevio" & Guid.NewGuid().ToString("N"))
+
+  Public Sub New()
+    IO.Directory.CreateDirectory(Pasta)
+    ' The clinic's machines run in Brazilian Portuguese: dates are read and written as dd/mm/yyyy.
+    Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+  End Sub
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    If Environment.GetEnvironmentVariable("KEEP") = "" Then IO.Directory.Delete(Pasta, True)
+  End Sub
+
+  ' PACIENTE-like table: Codigo (key 0, unique), Nome (key 1), Nascimento (reverse date), Valor.
+  Private Shared Function DefPaciente() As BtrvTableDef
+    Dim Def As New BtrvTableDef
+    Def.AddField("Codigo", TBtrieveFieldType.TInt32, 0, 4)
+    Def.AddField("Nome", TBtrieveFieldType.TString, 4, 20)
+    Def.AddField("Nascimento", TBtrieveFieldType.TReverseDate, 24, 8)
+    Def.AddField("Valor", TBtrieveFieldType.TDouble, 32, 8)
+    Def.AddField("Medico", TBtrieveFieldType.TInt16, 40, 2)
+    Def.AddIndex("Codigo", 0, "Codigo")
+    Def.AddIndex("Nome", 1, "Nome")
+    Return Def
+  End Function
+
+  Private Function NovaTabela(ByVal Nome As String) As String
+    Dim Arquivo As String = IO.Path.Combine(Pasta, Nome)
+    Assert.Equal(0, BtrvTableFile.BtrvFiles.CreateTable(Arquivo, DefPaciente(), 0))
+    Dim T As New BtrvTable(Arquivo, DefPaciente())
+    Assert.Equal(0, T.Open())
+    For Each P In {New Object() {3, "CARLOS", "10/05/1980", 30.5, 1}, New Object() {1, "ANA", "01/02/1990", 10.0, 2},
+                   New Object() {2, "BRUNO", "20/11/1975", 20.25, 1}, New Object() {4, "DANIELA", "15/07/2000", 40.0, 2}}
+      T.AddNew()
+      For i As Integer = 0 To 4
+        T.FieldValue(i) = P(i)
+      Next
+      Assert.Equal(0, T.Insert())
+    Next
+    T.Close()
+    Return Arquivo
+  End Function
+
+  <Fact>
+  Public Sub RegistrosPelaBtrvTable()
+    ' The path goes Windows-style, upper case, as the programs build it.
+    Dim Arquivo As String = NovaTabela("paciente.dat")
+    Dim T As New BtrvTable(Arquivo.Replace("/", "\").Replace("paciente.dat", "PACIENTE.DAT"), DefPaciente())
+    Assert.Equal(0, T.Open())
+    Assert.Equal(4, T.NumberOfRecords)
+    Dim Lidos As New List(Of Integer)
+    T.MoveFirst()
+    Do
+      Lidos.Add(T.FieldValue("Codigo"))
+    Loop While T.MoveNext() = 0
+    Assert.Equal({1, 2, 3, 4}, Lidos.ToArray())
+    Assert.Equal(0, T.MoveLast())
+    Assert.Equal(4, T.FieldValue("Codigo"))
+    Assert.Equal(0, T.MovePrevious())
+    Assert.Equal(3, T.FieldValue("Codigo"))
+    T.IndexNumber = 1
+    Assert.Equal(0, T.MoveFirst())
+    Assert.Equal("ANA", T.FieldValue("Nome"))
+    T.IndexNumber = 0
+    Assert.Equal(0, T.Seek("=", 2))
+    Assert.Equal("BRUNO", T.FieldValue("Nome"))
+    Assert.Equal(New Date(1975, 11, 20), T.FieldValue("Nascimento"))
+    Assert.Equal(20.25, T.FieldValue("Valor"))
+    Dim Pos As Integer = T.Position
+    Assert.Equal(0, T.Seek(">", 2))
+    Assert.Equal(3, T.FieldValue("Codigo"))
+    Assert.Equal(0, T.Seek("<", 2))
+    Assert.Equal(1, T.FieldValue("Codigo"))
+    Assert.Equal(0, T.Seek(">=", 4))
+    Assert.Equal(4, T.FieldValue("Codigo"))
+    Assert.Equal(0, T.Seek("<=", 9))
+    Assert.Equal(4, T.FieldValue("Codigo"))
+    Assert.Equal(BtrvTable.cBtrieveErroFimArquivo, T.Seek("=", 9))
+    T.Position = Pos
+    Assert.Equal("BRUNO", T.FieldValue("Nome"))
+    ' Update, duplicate refused, delete.
+    T.FieldValue("Nome") = "BRUNO ALVES"
+    Assert.Equal(0, T.Update())
+    T.AddNew()
+    T.FieldValue("Codigo") = 2
+    T.FieldValue("Nome") = "OUTRO"
+    Assert.Equal(5, T.Insert())
+    Assert.Equal(0, T.Seek("=", 2))
+    Assert.Equal("BRUNO ALVES", T.FieldValue("Nome"))
+    Assert.Equal(0, T.Delete())
+    Assert.Equal(BtrvTable.cBtrieveErroFimArquivo, T.Seek("=", 2))
+    ' Range on the key (names as the definition stores them, upper case): 2..4 leaves 3 and 4.
+    T.SetRange("CODIGO", 2, 4)
+    Lidos.Clear()
+    Assert.Equal(0, T.MoveFirst())
+    Do
+      Lidos.Add(T.FieldValue("Codigo"))
+    Loop While T.MoveNext() = 0
+    Assert.Equal({3, 4}, Lidos.ToArray())
+    T.Close()
+  End Sub
+End Class
