@@ -2189,8 +2189,8 @@ Loop1:
     Private Function ExecutaSelectFuncaoAgregada(ByVal Row() As Object) As Boolean
         ' Static Resp makes this a two-call cycle per instance. The first call scans every
         ' matching main-table record and returns one row; the next call returns False and resets
-        ' the flag, so the following statement scans again. Criteria are checked with table index
-        ' 0.
+        ' the flag, so the following statement scans again. Criteria are checked with the main
+        ' table's index.
         Static Resp As Boolean = False
         Dim I As Integer, IndexParen As Integer, NomeCampo As String, BtrvTmp As IBtrvTable
         '   Verifica se já encontrou todos os dados na primeira iteração
@@ -2208,7 +2208,7 @@ Loop1:
             Next
             vCOUNT = 0
             '   Vai para todas as linhas que atendam os requisitos da query e calcula MAX/MIN/COUNT/AVG
-            While NextRow(BtrvTmp, 0)
+            While NextRow(BtrvTmp, MainTableIndex)
                 vCOUNT += 1
                 mvarRowsAffected += 1
                 '   Trata instruçoes SELECT COUNT / MIN / MAX
@@ -2262,7 +2262,7 @@ Loop1:
     '   Executa DELETE FROM TABLE1 [WHERE <expressão_lógica>]
     Private Function ExecutaDelete(ByVal Row() As Object) As Boolean
         Dim Btrv As IBtrvTable = Tables(ListTables(0))
-        If NextRow(Btrv, 0) Then
+        If NextRow(Btrv, MainTableIndex) Then
             ' As with UPDATE, only a zero status counts, and the scan continues either way.
             If Btrv.Delete = 0 Then
                 mvarRowsAffected += 1
@@ -2279,7 +2279,7 @@ Loop1:
     ''' </summary>
     Private Function ExecutaUpdate(ByVal Row() As Object) As Boolean
         Dim Btrv As IBtrvTable = Tables(ListTables(0))
-        If NextRow(Btrv, 0) Then
+        If NextRow(Btrv, MainTableIndex) Then
             '   Atualiza todos os registros encontrados com as expressões da SQL
             For I As Integer = 0 To NItensUpdate - 1
                 If VetUpdate(I).ExpressaoConstante Then

@@ -104,4 +104,80 @@ Public Class PribeVioTests
     Assert.Equal({3, 4}, Lidos.ToArray())
     T.Close()
   End Sub
+
+  Private Function Conexao() As BtrvConnection
+    Dim Medicos As String = IO.Path.Combine(Pasta, "MEDICO.DAT")
+    Dim DefMedico As New BtrvTableDef
+    DefMedico.AddField("CodMedico", TBtrieveFieldType.TInt16, 0, 2)
+    DefMedico.AddField("NomeMedico", TBtrieveFieldType.TString, 2, 10)
+    DefMedico.AddIndex("CodMedico", 0, "CodMedico")
+    Assert.Equal(0, BtrvTableFile.BtrvFiles.CreateTable(Medicos, DefMedico, 0))
+    Dim Cn As New BtrvConnection()
+    Cn.AddTable("PACIENTE", NovaTabela("PACIENTE.DAT"), DefPaciente())
+    Cn.AddTable("MEDICO", Medicos, DefMedico)
+    Cn.Open()
+    Dim Cmd As New BtrvCommand("INSERT INTO MEDICO (CODMEDICO, NOMEMEDICO) VALUES (1, 'DR UM')", Cn)
+    Assert.Equal(1, Cmd.ExecuteNonQuery())
+    Cmd.CommandText = "INSERT INTO MEDICO (CODMEDICO, NOMEMEDICO) VALUES (2, 'DR DOIS')"
+    Assert.Equal(1, Cmd.ExecuteNonQuery())
+    Return Cn
+  End Function
+
+  ' Rows filled by BtrvDataAdapter, as "v1,v2;v1,v2".
+  Private Shared Function Sel(ByVal Cn As BtrvConnection, ByVal SQL As String) As String
+    Dim Dt As New DataTable
+    Try
+      Call New BtrvDataAdapter(SQL, Cn).Fill(Dt)
+    Catch ex As Exception
+      Throw New Exception(SQL & ": " & ex.Message)
+    End Try
+    Return String.Join(";", Dt.Rows.Cast(Of DataRow).Select(Function(R) String.Join(",", R.ItemArray.Select(Function(V) Convert.ToString(V, Globalization.CultureInfo.InvariantCulture)))))
+  End Function
+
+  <Fact>
+  Public Sub SelectPeloAdapterEReader()
+    Using Cn As BtrvConnection = Conexao()
+      Assert.Equal(4, Sel(Cn, "SELECT * FROM PACIENTE").Split(";"c).Length)
+      Assert.Equal("BRUNO,20.25", Sel(Cn, "SELECT NOME, VALOR FROM PACIENTE WHERE CODIGO = 2"))
+      Assert.Equal("3;4", Sel(Cn, "SELECT CODIGO FROM PACIENTE WHERE CODIGO > 2"))
+      Assert.Equal("1", Sel(Cn, "SELECT CODIGO FROM PACIENTE WHERE CODIGO < 2"))
+      Assert.Equal("1;2", Sel(Cn, "SELECT CODIGO FROM PACIENTE WHERE CODIGO <= 2"))
+      Assert.Equal("2;3;4", Sel(Cn, "SELECT CODIGO FROM PACIENTE WHERE CODIGO >= 2"))
+      Assert.Equal("1;3;4", Sel(Cn, "SELECT CODIGO FROM PACIENTE WHERE CODIGO <> 2"))
+      Assert.Equal("DANIELA", Sel(Cn, "SELECT NOME FROM PACIENTE WHERE NOME LIKE 'DAN%'"))
+      Assert.Equal("1;4", Sel(Cn, "SELECT CODIGO FROM PACIENTE WHERE NOME IN ('ANA','DANIELA')"))
+      Assert.Equal("2;3", Sel(Cn, "SELECT CODIGO FROM PACIENTE WHERE CODIGO BETWEEN 2 AND 3"))
+      Assert.Equal("3", Sel(Cn, "SELECT CODIGO FROM PACIENTE WHERE MEDICO = 1 AND VALOR > 25"))
+      Assert.Equal("1;4", Sel(Cn, "SELECT CODIGO FROM PACIENTE WHERE CODIGO = 1 OR NOME = 'DANIELA'"))
+      Assert.Equal("1;2", Sel(Cn, "SELECT TOP 2 CODIGO FROM PACIENTE"))
+      Assert.Equal("4,40,10,25.1875,100.75", Sel(Cn, "SELECT COUNT(CODIGO), MAX(VALOR), MIN(VALOR), AVG(VALOR), SUM(VALOR) FROM PACIENTE"))
+      ' Criteria on a main table that is not the connection's first table (MEDICO came first).
+      Assert.Equal("2,50.75", Sel(Cn, "SELECT COUNT(CODIGO), SUM(VALOR) FROM PACIENTE WHERE MEDICO = 1"))
+      Assert.Equal("DANIELA;CARLOS;BRUNO;ANA", Sel(Cn, "SELECT NOME FROM PACIENTE ORDER BY NOME DESC"))
+      Assert.Equal("ANA,DR DOIS;BRUNO,DR UM", Sel(Cn, "SELECT PACIENTE.NOME, MEDICO.NOMEMEDICO FROM PACIENTE JOIN MEDICO ON PACIENTE.MEDICO = MEDICO.CODMEDICO WHERE PACIENTE.CODIGO <= 2"))
+      Dim Nomes As New List(Of String)
+      Using Leitor As IDataReader = New BtrvCommand("SELECT NOME FROM PACIENTE WHERE VALOR >= 20", Cn).ExecuteReader()
+        While Leitor.Read()
+          Nomes.Add(Leitor.GetString(0))
+        End While
+      End Using
+      Assert.Equal({"BRUNO", "CARLOS", "DANIELA"}, Nomes.ToArray())
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub InsertUpdateDeletePeloCommand()
+    Using Cn As BtrvConnection = Conexao()
+      Dim Cmd As New BtrvCommand("INSERT INTO PACIENTE (CODIGO, NOME, VALOR) VALUES (5, 'EDUARDO', 50)", Cn)
+      Assert.Equal(1, Cmd.ExecuteNonQuery())
+      Cmd.CommandText = "INSERT INTO PACIENTE (CODIGO, NOME) VALUES (5, 'REPETIDO')"
+      Assert.ThrowsAny(Of Exception)(Sub() Cmd.ExecuteNonQuery())
+      ' MEDICO is no key, so every record is read and the WHERE picks them.
+      Cmd.CommandText = "UPDATE PACIENTE SET VALOR = 99, NOME = 'EDU' WHERE MEDICO = 0"
+      Assert.Equal(1, Cmd.ExecuteNonQuery())
+      Cmd.CommandText = "DELETE FROM PACIENTE WHERE MEDICO = 1"
+      Assert.Equal(2, Cmd.ExecuteNonQuery())
+      Assert.Equal("1,ANA,10;4,DANIELA,40;5,EDU,99", Sel(Cn, "SELECT CODIGO, NOME, VALOR FROM PACIENTE"))
+    End Using
+  End Sub
 End Class
