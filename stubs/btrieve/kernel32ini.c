@@ -3,8 +3,7 @@
  * reads and writes INI files for real, sections and keys case-insensitive, the Windows path resolved
  * on this file system as the Btrieve stand-in does. Files are read as UTF-8 (bytes that are not UTF-8
  * as Latin-1) and written as UTF-8 with CRLF lines. A file name without a folder, and win.ini of the
- * profile functions, live in the folder named by the environment variable WINDIR (else $HOME).
- * Mono passes W strings as UTF-16 and A strings as UTF-8. */
+ * profile functions, live in the folder named by the environment variable WINDIR (else $HOME). */
 #include <stdint.h>
 #include <stdio.h>
 #include <stdlib.h>
@@ -116,31 +115,34 @@ static int iniwrite(const char *file, const char *app, const char *key, const ch
   return fclose(fp) == 0;
 }
 
-/* Copies the answer into the caller's buffer of size units the way Windows does. */
-static int answer(Buf b, int list, void *dst, int wide, int size) {
-  uint16_t *u = malloc((b.n + 1) * 2); int n = 0, i, m, r;
-  for (i = 0; i < b.n; ) { /* UTF-8 -> UTF-16, Latin-1 for bytes that are not UTF-8 */
-    unsigned char c = b.s[i]; uint32_t cp = c; int len = 1, j;
-    if (wide && c >= 0xC0) {
-      len = c >= 0xF0 ? 4 : c >= 0xE0 ? 3 : 2; cp = c & (0x3F >> (len - 1));
-      for (j = 1; j < len && i + j < b.n && ((unsigned char)b.s[i + j] & 0xC0) == 0x80; j++) cp = cp << 6 | (b.s[i + j] & 0x3F);
-      if (j < len) { len = 1; cp = c; }
-    }
-    if (cp >= 0x10000) { cp -= 0x10000; u[n++] = 0xD800 + (cp >> 10); cp = 0xDC00 + (cp & 0x3FF); }
-    u[n++] = wide ? cp : c; i += len;
-  }
-  if (size <= 0) { free(u); free(b.s); return 0; }
-  if (list) { m = n + 1 <= size ? n : (size >= 2 ? size - 2 : 0); r = m; }
-  else { m = n < size - 1 ? n : size - 1; r = m; }
-  for (i = 0; i <= m + (list && m + 1 < size); i++) {
-    uint16_t c = i < m ? u[i] : 0;
-    if (wide) ((uint16_t *)dst)[i] = c; else ((char *)dst)[i] = (char)c;
-  }
-  free(u); free(b.s);
+static int utf8len(const unsigned char *p, int n) { /* length of a valid UTF-8 sequence, 0 if none */
+  int len = p[0] < 0x80 ? 1 : p[0] >= 0xC2 && p[0] <= 0xDF ? 2 : p[0] >= 0xE0 && p[0] <= 0xEF ? 3 : p[0] >= 0xF0 && p[0] <= 0xF4 ? 4 : 0;
+  if (len > n) return 0;
+  for (int j = 1; j < len; j++) if ((p[j] & 0xC0) != 0x80) return 0;
+  return len;
+}
+
+/* Copies the answer into the caller's buffer of size bytes the way Windows does (a list ends with
+ * two nulls), whole characters only, and returns the number of characters copied. */
+static int answer(Buf b, int list, char *dst, int size) {
+  Buf u = { NULL, 0, 0 }; int i, len, lim, r = 0;
+  put(&u, "", 0);
+  for (i = 0; i < b.n; i += len) /* text that is not UTF-8 is taken as Latin-1 */
+    if ((len = utf8len((unsigned char *)b.s + i, b.n - i))) put(&u, b.s + i, len);
+    else { unsigned char c = b.s[i]; char o[2] = { (char)(0xC0 | c >> 6), (char)(0x80 | (c & 0x3F)) }; put(&u, o, 2); len = 1; }
+  free(b.s);
+  if (size <= 0 || !dst) { free(u.s); return 0; }
+  lim = list ? (u.n + 1 <= size ? u.n : size - 2) : (u.n < size - 1 ? u.n : size - 1);
+  if (lim < 0) lim = 0;
+  while (lim > 0 && lim < u.n && ((unsigned char)u.s[lim] & 0xC0) == 0x80) lim--;
+  memcpy(dst, u.s, lim); dst[lim] = 0;
+  if (list && lim + 1 < size) dst[lim + 1] = 0;
+  for (i = 0; i < lim; i++) { unsigned char c = u.s[i]; r += (c & 0xC0) != 0x80; r += c >= 0xF0; }
+  free(u.s);
   return r;
 }
 
-static char *utf8(const uint16_t *w) {
+static char *utf8(const uint16_t *w) { /* UTF-16 (W functions' inputs) -> UTF-8 */
   Buf b = { NULL, 0, 0 }; char o[4];
   if (!w) return NULL;
   put(&b, "", 0);
@@ -156,27 +158,30 @@ static char *utf8(const uint16_t *w) {
   return b.s;
 }
 
+/* The A function's strings come as UTF-8 (Mono's ANSI). The W functions' inputs come as UTF-16
+ * (UIni marshals them LPWStr), but their returned-string buffer, a VB Declare's String (VBByRefStr),
+ * Mono hands over and reads back as UTF-8 whatever the charset: it is filled as UTF-8 and the count
+ * returned is in characters, as the caller cuts the string by it. */
 int GetPrivateProfileStringA(const char *app, const char *key, const char *def, char *ret, int size, const char *file) {
   int list; Buf b = iniget(file ? file : "win.ini", app, key, def, &list);
-  return answer(b, list, ret, 0, size);
+  return answer(b, list, ret, size);
 }
 
-int GetPrivateProfileStringW(const uint16_t *app, const uint16_t *key, const uint16_t *def, uint16_t *ret, int size, const uint16_t *file) {
-  char *a = utf8(app), *k = utf8(key), *d = utf8(def), *f = utf8(file); int list, r;
-  Buf b = iniget(f ? f : "win.ini", a, k, d, &list);
-  r = answer(b, list, ret, 1, size);
+int GetPrivateProfileStringW(const uint16_t *app, const uint16_t *key, const uint16_t *def, char *ret, int size, const uint16_t *file) {
+  char *a = utf8(app), *k = utf8(key), *d = utf8(def), *f = utf8(file);
+  int r = GetPrivateProfileStringA(a, k, d, ret, size, f);
   free(a); free(k); free(d); free(f);
   return r;
 }
 
 int WritePrivateProfileStringW(const uint16_t *app, const uint16_t *key, const uint16_t *val, const uint16_t *file) {
-  char *a = utf8(app), *k = utf8(key), *v = utf8(val), *f = utf8(file); int r;
-  r = iniwrite(f ? f : "win.ini", a, k, v);
+  char *a = utf8(app), *k = utf8(key), *v = utf8(val), *f = utf8(file);
+  int r = iniwrite(f ? f : "win.ini", a, k, v);
   free(a); free(k); free(v); free(f);
   return r;
 }
 
-int GetProfileStringW(const uint16_t *app, const uint16_t *key, const uint16_t *def, uint16_t *ret, int size) {
+int GetProfileStringW(const uint16_t *app, const uint16_t *key, const uint16_t *def, char *ret, int size) {
   return GetPrivateProfileStringW(app, key, def, ret, size, NULL);
 }
 

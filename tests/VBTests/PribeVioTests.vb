@@ -180,4 +180,46 @@ Public Class PribeVioTests
       Assert.Equal("1,ANA,10;4,DANIELA,40;5,EDU,99", Sel(Cn, "SELECT CODIGO, NOME, VALOR FROM PACIENTE"))
     End Using
   End Sub
+
+  <Fact>
+  Public Sub TabelaEmMemoriaDeTextoDelimitado()
+    Dim Arquivo As String = IO.Path.Combine(Pasta, "CIDADES.TXT")
+    IO.File.WriteAllLines(Arquivo, {"3;UBERLANDIA;MG", "1;CAMPINAS;SP", "", "2;SALVADOR;BA"})
+    Dim Cidades As New CALROLIAMemoryTable
+    ' Loaded on demand, at the first Open, as the program's lists are.
+    Cidades.ReadTextFile(Arquivo, "CODIGO,NOME,UF", ";", True, False)
+    Cidades.AddIndex("Codigo", 0, "CODIGO")
+    Using Cn As New BtrvConnection()
+      Cn.AddMemoryTable("CIDADE", Cidades)
+      Cn.Open()
+      Assert.Equal("3,UBERLANDIA;2,SALVADOR", Sel(Cn, "SELECT CODIGO, NOME FROM CIDADE WHERE CODIGO >= '2'"))
+      Assert.Equal("SP", Sel(Cn, "SELECT UF FROM CIDADE WHERE NOME = 'CAMPINAS'"))
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub UIniLeEGravaIni()
+    ' Written Windows-style: backslashes, another letter case than on disk.
+    IO.File.WriteAllText(IO.Path.Combine(Pasta, "doctors.ini"), "[Medicos]" & vbCrLf & "Ana = Ana Souza,12,F" & vbCrLf & "[Sistema]" & vbCrLf & "Pasta=C:\DOCTORS" & vbCrLf)
+    Dim Ini As String = Pasta.Replace("/", "\") & "\DOCTORS.INI"
+    Assert.Equal("Ana Souza,12,F", ZenleTro.UIni.INIRead(Ini, "MEDICOS", "ana"))
+    Assert.Equal("nada", ZenleTro.UIni.INIRead(Ini, "Medicos", "Bruno", "nada"))
+    ZenleTro.UIni.INIWrite(Ini, "Medicos", "Bruno", "Bruno Lima,13,M")
+    ZenleTro.UIni.INIWrite(Ini, "Sistema", "PASTA", "D:\CLINICA")
+    ZenleTro.UIni.INIWrite(Ini, "Nova", "Chave", "José")
+    Assert.Equal("Ana" & vbNullChar & "Bruno" & vbNullChar, ZenleTro.UIni.INIRead(Ini, "Medicos"))
+    Assert.Equal("D:\CLINICA", ZenleTro.UIni.INIRead(Ini, "Sistema", "Pasta"))
+    Assert.Equal("José", ZenleTro.UIni.INIRead(Ini, "NOVA", "CHAVE"))
+    ZenleTro.UIni.INIDelete(Ini, "Medicos", "Ana")
+    Assert.Equal("", ZenleTro.UIni.INIRead(Ini, "Medicos", "Ana"))
+    ' win.ini lives in the folder WINDIR names.
+    IO.File.WriteAllText(IO.Path.Combine(Pasta, "win.ini"), "[Windows]" & vbCrLf & "Device=PDF,winspool,Ne00:" & vbCrLf)
+    Dim WinDir As String = Environment.GetEnvironmentVariable("WINDIR")
+    Environment.SetEnvironmentVariable("WINDIR", Pasta)
+    Try
+      Assert.Equal("PDF,winspool,Ne00:", ZenleTro.UIni.WinINIRead("windows", "device", ""))
+    Finally
+      Environment.SetEnvironmentVariable("WINDIR", WinDir)
+    End Try
+  End Sub
 End Class
