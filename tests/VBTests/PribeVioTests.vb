@@ -13,7 +13,7 @@ Public Class PribeVioTests
   End Sub
 
   Public Sub Dispose() Implements IDisposable.Dispose
-    If Environment.GetEnvironmentVariable("KEEP") = "" Then IO.Directory.Delete(Pasta, True)
+    IO.Directory.Delete(Pasta, True)
   End Sub
 
   ' PACIENTE-like table: Codigo (key 0, unique), Nome (key 1), Nascimento (reverse date), Valor.
@@ -48,9 +48,9 @@ Public Class PribeVioTests
 
   <Fact>
   Public Sub RegistrosPelaBtrvTable()
-    ' The path goes Windows-style, upper case, as the programs build it.
+    ' The path goes Windows-style (drive, backslashes, upper case), as the programs build it.
     Dim Arquivo As String = NovaTabela("paciente.dat")
-    Dim T As New BtrvTable(Arquivo.Replace("/", "\").Replace("paciente.dat", "PACIENTE.DAT"), DefPaciente())
+    Dim T As New BtrvTable("C:" & Arquivo.Replace("/", "\").Replace("paciente.dat", "PACIENTE.DAT"), DefPaciente())
     Assert.Equal(0, T.Open())
     Assert.Equal(4, T.NumberOfRecords)
     Dim Lidos As New List(Of Integer)
