@@ -125,6 +125,19 @@ static int save(BFile *f) {
   return ST_OK;
 }
 
+/* An insert only appends its record and rewrites the two counters of the header. */
+static int append(BFile *f, Rec *r) {
+  FILE *fp = fopen(f->path, "r+b"); unsigned char h[8]; struct stat st;
+  if (!fp) return ST_IO;
+  wr(h, f->nextid, 4); wr(h + 4, f->nrec, 4);
+  fseek(fp, 12, SEEK_SET); fwrite(h, 1, 8, fp);
+  wr(h, r->id, 4); wr(h + 4, r->len, 2);
+  fseek(fp, 0, SEEK_END); fwrite(h, 1, 6, fp); fwrite(r->d, 1, r->len, fp);
+  if (fclose(fp)) return ST_IO;
+  if (stat(f->path, &st) == 0) { f->mtime = st.st_mtim; f->size = st.st_size; }
+  return ST_OK;
+}
+
 static void freerecs(BFile *f) { for (uint32_t i = 0; i < f->nrec; i++) free(f->rec[i].d); free(f->rec); f->rec = NULL; f->nrec = f->cap = 0; }
 
 static int load(BFile *f) {
@@ -279,7 +292,7 @@ int16_t BTRCALL(uint16_t op, unsigned char *pb, unsigned char *data, uint16_t *d
     } else { r.id = h->id; free(f->rec[idx].d); f->rec[idx] = r; }
     setcur(h, -1, &f->rec[idx]);
     if (kb && keynum >= 0 && (s0 = keyfirst(f, keynum)) >= 0) copykey(f, s0, r.d, kb, kl);
-    return save(f); }
+    return op == 2 ? append(f, &f->rec[idx]) : save(f); }
   case 4: /* Delete: the record stays the logical position for Get Next/Previous */
     if (h->mode == -2) return ST_RO;
     if (!h->cur || (i = findid(f, h->id)) < 0) return ST_NOPOS;
