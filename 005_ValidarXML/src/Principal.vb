@@ -169,8 +169,6 @@ Module Principal
         m_success = True
         reader = New XmlTextReader(filename)
         vreader = New XmlValidatingReader(reader)
-        ' External references are not fetched, so only the schemas in the collection are used.
-        vreader.XmlResolver = Nothing
         vreader.Schemas.Add(xsc)
         ' With a handler attached, validation errors are collected here instead of thrown, so
         ' reading goes on past them and every problem in the document is reported.

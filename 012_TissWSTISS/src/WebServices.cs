@@ -28,6 +28,8 @@ namespace TissWS.TISS
         const string cCNPJDaldarenUberlandia = "00000000000100";
         const string cCNPJDaldarenFisioterapia = "00000000000200";
         const string cMatriculaInvalida = "00000000000000000";
+        // The eligibility address can be pointed elsewhere (e.g. this machine) by the TISSWS_URL_ELEGIBILIDADE setting.
+        static string URL_WS_VerificaElegibilidade => Environment.GetEnvironmentVariable("TISSWS_URL_ELEGIBILIDADE") ?? cURL_WS_VerificaElegibilidade;
         #endregion
         public WebServices()
         {
@@ -48,7 +50,7 @@ namespace TissWS.TISS
                 string xml_Elegibilidade = "";
                 xml_Elegibilidade = montaXMLVerificarElegibilidade("1", Matricula, NomePaciente, "NomeContratado", cCNPJDaldarenFisioterapia, cRegistroANS, cCNPJDaldarenUberlandia);
 
-                RetornoWS = WebServiceTISS(cURL_WS_VerificaElegibilidade, xml_Elegibilidade);
+                RetornoWS = WebServiceTISS(URL_WS_VerificaElegibilidade, xml_Elegibilidade);
                 if (RetornoWS.Length > 0)
                 {
 

@@ -96,7 +96,7 @@ private bool VerificaAssinatura(string Texto, string Hash)
         {
             byte[] arquivo = UnicodeEncoding.Unicode.GetBytes(Texto);
             byte[] key = Convert.FromBase64String(Hash);
-            RSACng rsa = new RSACng();
+            RSA rsa = RSA.Create();
             RSAParameters param = new RSAParameters();
             param.Exponent = exponent;
             param.Modulus = modules;
