@@ -381,4 +381,170 @@ namespace Tx4oleLib
 	    txZOrderBottom = 5,
 	    txZOrderDown = 6
 	}
+
+	/// <summary>
+	/// The control's dispatch interface, with the members that AxTXTextControl forwards and that
+	/// the converter form uses. Parameterized properties are get_/set_ method pairs.
+	/// The GUIDs in this file are made here: the control's registered ones are not in this
+	/// repository.
+	/// </summary>
+	[System.Runtime.InteropServices.ComImport]
+	[System.Runtime.InteropServices.Guid("5688A9A9-2499-4945-8706-F3CA1DB8E234")]
+	[System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIDispatch)]
+	public interface _DTX4OLE
+	{
+		[System.Runtime.InteropServices.DispId(240)] int ObjectPosY { get; set; }
+		[System.Runtime.InteropServices.DispId(241)] bool AllowDrag { get; set; }
+		[System.Runtime.InteropServices.DispId(242)] bool AllowDrop { get; set; }
+		[System.Runtime.InteropServices.DispId(247)] bool EnableSpellChecking { get; set; }
+		[System.Runtime.InteropServices.DispId(248)] int MisspelledWords { get; set; }
+		[System.Runtime.InteropServices.DispId(252)] int MisspelledWordAtInputPos { get; set; }
+		[System.Runtime.InteropServices.DispId(256)] bool TableCanMergeCells { get; set; }
+		[System.Runtime.InteropServices.DispId(257)] bool TableCanSplitCells { get; set; }
+		[System.Runtime.InteropServices.DispId(259)] short SelectionViewMode { get; set; }
+		[System.Runtime.InteropServices.DispId(262)] short ObjectTransparency { get; set; }
+		[System.Runtime.InteropServices.DispId(265)] short SectionRestartPageNumbering { get; set; }
+		[System.Runtime.InteropServices.DispId(266)] ControlCharConstants PermanentControlChars { get; set; }
+		[System.Runtime.InteropServices.DispId(271)] bool RightToLeft { get; set; }
+		[System.Runtime.InteropServices.DispId(273)] TextDirectionConstants TextDirection { get; set; }
+		[System.Runtime.InteropServices.DispId(274)] int Locale { get; set; }
+		[System.Runtime.InteropServices.DispId(276)] JustificationConstants Justification { get; set; }
+		[System.Runtime.InteropServices.DispId(284)] object ClipboardFormats { get; set; }
+		[System.Runtime.InteropServices.DispId(288)] short PageCount { get; set; }
+		[System.Runtime.InteropServices.DispId(289)] short ParagraphCount { get; set; }
+		[System.Runtime.InteropServices.DispId(290)] string SupportedFonts { get; set; }
+		string RTFSelText { get; set; }
+		int ImageSaveMode { get; set; }
+		object get_LoadSaveAttribute(LoadSaveAttributeConstants attribute);
+		void set_LoadSaveAttribute(LoadSaveAttributeConstants attribute, object param0);
+		void Save(string fileName, [System.Runtime.InteropServices.Optional] object offset, [System.Runtime.InteropServices.Optional] object format, [System.Runtime.InteropServices.Optional] object option);
+		object SaveToMemory(object format, object option);
+		bool SectionSelect(int number);
+		bool Paste(short format);
+		int Append(string fileName, [System.Runtime.InteropServices.Optional] object offset, [System.Runtime.InteropServices.Optional] object format, [System.Runtime.InteropServices.Optional] object appendSettings);
+		bool AppendFromMemory(object dataBuffer, [System.Runtime.InteropServices.Optional] object format, [System.Runtime.InteropServices.Optional] object appendSettings);
+		object GetCharRect(int @char);
+		object GetCaretRect();
+		bool ParagraphSelect(int number);
+		void InsertSymbolDialog();
+		void AboutBox();
+		short ObjectGetFromUserId(int objectUserId);
+		uint get_DisplayColor(TextControlColor index);
+		void set_DisplayColor(TextControlColor index, uint param0);
+		bool GrowFont();
+		bool ShrinkFont();
+		bool IncreaseIndent();
+		bool DecreaseIndent();
+		int get_MisspelledWordStart(int number);
+		int get_MisspelledWordLength(int number);
+		bool MisspelledWordDelete(int number, string correctedText);
+		object get_PageImage(int number, PictureContentConstants content);
+		bool TableMergeCells();
+		bool TableSplitCells();
+		string get_TableCellData(short tableId, short row, short column);
+		void set_TableCellData(short tableId, short row, short column, string param0);
+		object get_PageBorderAttribute(PageBorderAttributeConstants attribute);
+		void set_PageBorderAttribute(PageBorderAttributeConstants attribute, object param0);
+		bool ObjectChangeZOrder(ZOrderConstants zOrder);
+		short TableInsertDialog([System.Runtime.InteropServices.Optional] object tableId);
+		bool PageNumberDialog(short fieldId);
+		void PrintDialog(string docName);
+		bool TableCellSelect(short tableId, int row, int column);
+		short TableFromSelection(ref int row, ref int column);
+		bool TableDelete(short tableId);
+		bool LocaleDialog();
+		bool ChangeTextDirection(TextDirectionConstants textDirection);
+		bool TableSelectCells(short tableId, int startRow, int startColumn, int endRow, int endColumn);
+		int get_PageStart(int number);
+		int get_PageLength(int number);
+		bool PageSelect(int number);
+		int get_SectionStart(int number);
+		int get_SectionLength(int number);
+		object GetLineRect(int line);
+		object GetTextExtent();
+		short get_CaretWidth(short caret);
+		void set_CaretWidth(short caret, short param0);
+	}
+
+	/// <summary>
+	/// The control's event (source) interface, one method per event of AxTXTextControl. The
+	/// events' parameters are not known here and no caller reads them, so the methods take none.
+	/// </summary>
+	[System.Runtime.InteropServices.ComImport]
+	[System.Runtime.InteropServices.Guid("3FDE1023-28FE-4DA7-AFAD-64DD5C750DBA")]
+	[System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIDispatch)]
+	public interface _DTX4OLEEvents
+	{
+		void XMLInvalid();
+		void Change();
+		void DblClick();
+		void HScroll();
+		void VScroll();
+		void PosChange();
+		void Move();
+		void Size();
+		void KeyDown();
+		void KeyPress();
+		void KeyUp();
+		void MouseDown();
+		void MouseMove();
+		void MouseUp();
+		void FieldChanged();
+		void FieldClicked();
+		void FieldCreated();
+		void FieldDblClicked();
+		void FieldDeleted();
+		void FieldSetCursor();
+		void ObjectClicked();
+		void ObjectMoved();
+		void ObjectSized();
+		void Click();
+		void ObjectDblClicked();
+		void Error();
+		void ObjectDeleted();
+		void ObjectCreated();
+		void ConnectTools();
+		void ObjectSetZoom();
+		void ObjectGetZoom();
+		void ObjectPrint();
+		void ObjectGetData();
+		void ObjectRightClicked();
+		void TextFrameActivated();
+		void TextFrameDeactivated();
+		void PageChanged();
+		void SectionChanged();
+		void SpellCheckText();
+		void ContextMenuOpening();
+		void ObjectSetData();
+		void ObjectGethWnd();
+		void ObjectScrollOut();
+		void AutoLink();
+		void FieldEntered();
+		void FieldLeft();
+		void HExpand();
+		void VExpand();
+		void Zoomed();
+		void CharFormatChange();
+		void PageFormatChange();
+		void ParagraphChange();
+		void ParagraphFormatChange();
+		void CaretOut();
+		void CaretOutLeft();
+		void CaretOutTop();
+		void CaretOutRight();
+		void CaretOutBottom();
+		void AutoScroll();
+		void KeyStateChange();
+		void ViewClicked();
+		void ViewWordDblClicked();
+		void TableCreated();
+		void TableDeleted();
+		void HeaderFooterActivated();
+		void HeaderFooterDeactivated();
+		void FieldLinkClicked();
+		void StyleListChanged();
+		void StyleChanged();
+		void TableFormatChanged();
+		void XMLNotWellFormed();
+	}
 }
