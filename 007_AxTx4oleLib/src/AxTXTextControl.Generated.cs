@@ -93,13 +93,14 @@ namespace AxTx4oleLib {
         
         /// <summary>
         /// The class id is made here: the control's registered one is not in this repository.
-        /// On Mono (no ActiveX off Windows, see AttachInterfaces) the control is made at once.
+        /// Where there is no ActiveX (see NoActiveX) the control is made at once, and its events are
+        /// not connected: Mono's ConnectionPointCookie throws from its constructor and again from its
+        /// finalizer, which ends the process.
         /// </summary>
         public AxTXTextControl() : 
                 base("a20f2c61-1a3b-4275-88ba-270ca4ba3593") {
             if (NoActiveX) {
                 this.AttachInterfaces();
-                this.CreateSink();
             }
         }
         
