@@ -668,6 +668,7 @@ namespace AxTx4oleLib {
         
     }
     
+    // The events' parameters are not known here and no caller reads them: the event classes carry none.
     public delegate void _DTX4OLEEvents_XMLInvalidEventHandler(object sender, _DTX4OLEEvents_XMLInvalidEvent e);
     
     public class _DTX4OLEEvents_XMLInvalidEvent {
