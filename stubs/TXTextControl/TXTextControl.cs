@@ -26,18 +26,13 @@ namespace TXTextControlStandIn
 		private readonly RichTextBox box = new RichTextBox();
 		private readonly Dictionary<LoadSaveAttributeConstants, object> attributes = new Dictionary<LoadSaveAttributeConstants, object>();
 
-		public TXTextControl()
-		{
-			// Mono's RichTextBox places no text from RTF before it has its window.
-			IntPtr handle = box.Handle;
-		}
-
 		public string RTFSelText
 		{
 			get { return box.SelectedRtf; }
 			set
 			{
-				// Mono's RichTextBox reads only RTF into SelectedRtf; other text goes in as it is.
+				// Mono's RichTextBox takes only RTF in SelectedRtf (empty or plain text throws there);
+				// other text goes in as it is.
 				if (value.StartsWith(@"{\rtf"))
 					box.SelectedRtf = value;
 				else
