@@ -293,7 +293,7 @@ namespace DoctorsUtil_46
                     // the same numeric values. Keep the two definitions in step.
                     dict = GetMetaDados(Reg_Profissional_Med, UF_Reg_Prof, Especialidade, (AssinarPDFANS_46.TipoImpresso)TipoImpresso);
 
-                    stamper.MoreInfo = dict;
+                    stamper.MoreInfo = new System.util.NullValueDictionary<string, string>(dict);
                     stamper.XmpMetadata = getStreamedMetaDados(dict);
 
                     PdfSignatureAppearance appearance = stamper.SignatureAppearance;
@@ -309,7 +309,7 @@ namespace DoctorsUtil_46
                     {
                         // The signature is a detached CMS signature with no CRL, OCSP or
                         // timestamp. An estimated size of 0 lets iText reserve its default space.
-                        MakeSignature.SignDetached(appearance, signature, chain, null, null, null, 0, CryptoStandard.CMS);
+                        MakeSignature.SignDetached(appearance, signature, chain, null, null, null, 0, CryptoStandard.Cms);
                         ret = true;
                     }
                     catch (Exception ex)
@@ -412,7 +412,7 @@ namespace DoctorsUtil_46
             // The same dictionary is also serialized as XMP, so the values appear both in the Info
             // dictionary and in the XMP packet.
             MemoryStream baos = new MemoryStream();
-            XmpWriter xmp = new XmpWriter(baos, info);
+            XmpWriter xmp = new XmpWriter(baos, new System.util.NullValueDictionary<string, string>(info));
             // Close flushes the XMP packet into baos. ToArray before this would return incomplete
             // data.
             xmp.Close();

@@ -269,7 +269,7 @@ namespace DoctorsUtil
                     Dictionary<string, string> info = new Dictionary<string, string>();
                     // Casts between the interface enum and the class enum by numeric value.
                     info = GetMetaDados( Reg_Profissional_Med,  UF_Reg_Prof,  Especialidade,  (TipoImpresso)TipoImpresso);
-                    stamper.MoreInfo = info;
+                    stamper.MoreInfo = new System.util.NullValueDictionary<string, string>(info);
                     stamper.XmpMetadata = getStreamedMetaDados(info);
                     PdfSignatureAppearance appearance = stamper.SignatureAppearance;
                     appearance.Reason = SigReason;
@@ -285,7 +285,7 @@ namespace DoctorsUtil
                     {
                         // No CRL, OCSP or timestamp is used, and 0 lets iTextSharp estimate the
                         // signature size.
-                        MakeSignature.SignDetached(appearance, signature, chain, null, null, null, 0, CryptoStandard.CMS);
+                        MakeSignature.SignDetached(appearance, signature, chain, null, null, null, 0, CryptoStandard.Cms);
                         execultada = true;
                     }
                     catch (Exception e)
@@ -367,7 +367,7 @@ namespace DoctorsUtil
         public byte[] getStreamedMetaDados(Dictionary<string, string> info)
         {
             MemoryStream baos = new MemoryStream();
-            XmpWriter writer = new XmpWriter(baos, info);
+            XmpWriter writer = new XmpWriter(baos, new System.util.NullValueDictionary<string, string>(info));
             writer.Close();
             return baos.ToArray();
         }
