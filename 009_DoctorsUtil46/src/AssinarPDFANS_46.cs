@@ -310,6 +310,7 @@ namespace DoctorsUtil_46
                         // The signature is a detached CMS signature with no CRL, OCSP or
                         // timestamp. An estimated size of 0 lets iText reserve its default space.
                         MakeSignature.SignDetached(appearance, signature, chain, null, null, null, 0, CryptoStandard.Cms);
+                        signedPdf.Close();
                         ret = true;
                     }
                     catch (Exception ex)

@@ -286,6 +286,7 @@ namespace DoctorsUtil
                         // No CRL, OCSP or timestamp is used, and 0 lets iTextSharp estimate the
                         // signature size.
                         MakeSignature.SignDetached(appearance, signature, chain, null, null, null, 0, CryptoStandard.Cms);
+                        fs.Close();
                         execultada = true;
                     }
                     catch (Exception e)
