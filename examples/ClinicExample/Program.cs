@@ -12,6 +12,7 @@ static class Program
             Console.WriteLine("     ClinicExample.exe elegibilidade <matricula>");
             Console.WriteLine("     ClinicExample.exe assinar <\"CN=nome\"> <texto>");
             Console.WriteLine("     ClinicExample.exe verificar <texto> <assinatura>");
+            Console.WriteLine("     ClinicExample.exe pdf <entrada.pdf> <saida.pdf> <\"CN=nome\"> <motivo[|senha]> <CRM> <UF> [especialidade] [tipo 1-9]");
             return 1;
         }
         switch (args[0])
@@ -29,6 +30,16 @@ static class Program
                 break;
             case "verificar":
                 Console.WriteLine(new AssinarHistoricoDoctors.Assinar().VerificarAssinaturaPosterior(args[1], args[2]) ? "valida" : "invalida");
+                break;
+            case "pdf":
+                DoctorsUtil_46.IAssinarPDFANS_46 pdf = new DoctorsUtil_46.AssinarPDFANS_46();
+                pdf.inputPDF = args[1];
+                pdf.outputPDF = args[2];
+                pdf.ReloadCerts(args[3]);
+                bool assinado = pdf.Assinar(args[4], "", "", true, args[5], args[6], args.Length > 7 ? args[7] : "",
+                                            (DoctorsUtil_46.IAssinarPDFANS_46.TipoImpresso)(args.Length > 8 ? int.Parse(args[8]) : 1));
+                Console.WriteLine(assinado ? "assinado " + args[2] : "nao assinado");
+                if (!assinado) return 1;
                 break;
             default:
                 Console.WriteLine("comando desconhecido: " + args[0]);
