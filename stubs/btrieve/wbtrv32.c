@@ -11,6 +11,7 @@
 #include <ctype.h>
 #include <dirent.h>
 #include <sys/stat.h>
+#include <pthread.h>
 
 enum { ST_OK = 0, ST_BADOP = 1, ST_IO = 2, ST_NOTOPEN = 3, ST_NOTFOUND = 4, ST_DUP = 5, ST_BADKEY = 6,
        ST_NOPOS = 8, ST_EOF = 9, ST_NOFILE = 12, ST_SHORT = 22, ST_SPEC = 24, ST_RO = 46, ST_EXISTS = 59 };
@@ -28,6 +29,7 @@ typedef struct BFile {
 } BFile;
 typedef struct { uint32_t magic; BFile *f; int key, cur, mode; uint32_t id; unsigned char *img; } Handle;
 static BFile *files;
+static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER; /* one call at a time, as threads share the files */
 
 static uint32_t rd(const unsigned char *p, int n) { uint32_t v = 0; while (n--) v = v << 8 | p[n]; return v; }
 static void wr(unsigned char *p, uint32_t v, int n) { while (n--) { *p++ = v & 0xff; v >>= 8; } }
@@ -236,7 +238,7 @@ static int create(unsigned char *spec, int len, const char *path, int keynum) {
   return save(&f);
 }
 
-int16_t BTRCALL(uint16_t op, unsigned char *pb, unsigned char *data, uint16_t *dl, unsigned char *kb, int16_t kl, int16_t keynum) {
+static int16_t call(uint16_t op, unsigned char *pb, unsigned char *data, uint16_t *dl, unsigned char *kb, int16_t kl, int16_t keynum) {
   Handle *h = NULL; BFile *f; char path[4096]; int i, s0; uint16_t zero = 0;
   if (!dl) dl = &zero;
   op %= 100; /* lock biases */
@@ -247,6 +249,7 @@ int16_t BTRCALL(uint16_t op, unsigned char *pb, unsigned char *data, uint16_t *d
     for (i = strlen(name); i > 0 && name[i - 1] == ' '; ) name[--i] = 0;
     btrv_resolve_path(name, path, sizeof path);
     if (op == 14) return create(data, *dl, path, keynum);
+    if (!pb) return ST_BADOP;
     for (f = files; f && strcmp(f->path, path); f = f->next);
     if (!f) {
       f = calloc(1, sizeof *f); snprintf(f->path, sizeof f->path, "%s", path);
@@ -319,12 +322,20 @@ int16_t BTRCALL(uint16_t op, unsigned char *pb, unsigned char *data, uint16_t *d
     for (uint32_t j = 0; j < f->nrec; j++) if (i < 0 || cmprec(f, s0, &f->rec[j], &f->rec[i]) * (op == 12 ? 1 : -1) < 0) i = j;
     return i < 0 ? ST_EOF : give(h, i, keynum, data, dl, kb, kl);
   default: { /* 5 Equal, 8 Greater, 9 GE, 10 Less, 11 LE: key value in the key buffer */
-    unsigned char key[256]; int n = keylen(f, s0);
-    memset(key, 0, sizeof key); memcpy(key, kb, n < 256 ? n : 256);
+    static unsigned char key[65536]; int n = keylen(f, s0), m = kl > 0 && kl < n ? kl : n;
+    if (!kb) return ST_BADKEY;
+    memset(key, 0, n); memcpy(key, kb, m);
     i = -1;
     if (op == 5 || op == 9 || op == 11) { i = seek(f, s0, key, 1, 0, 0, 1, 1); if (i >= 0 && cmpkey(f, s0, key, 1, f->rec[i].d)) i = op == 9 ? i : -1; }
     if (i < 0 && op == 8) i = seek(f, s0, key, 1, 0, 0, 1, 0);
     if (i < 0 && (op == 10 || op == 11)) i = seek(f, s0, key, 1, 0, 0, -1, 0);
     return i < 0 ? (op == 5 ? ST_NOTFOUND : ST_EOF) : give(h, i, keynum, data, dl, kb, kl); }
   }
+}
+
+int16_t BTRCALL(uint16_t op, unsigned char *pb, unsigned char *data, uint16_t *dl, unsigned char *kb, int16_t kl, int16_t keynum) {
+  pthread_mutex_lock(&lock);
+  int16_t st = call(op, pb, data, dl, kb, kl, keynum);
+  pthread_mutex_unlock(&lock);
+  return st;
 }
