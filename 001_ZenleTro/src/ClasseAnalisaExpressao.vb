@@ -24,6 +24,11 @@ Public Class ClasseAnalisaExpressao
         eTipoTokenExpressao
         eTipoTokenNaoIndentificado
         eTipoTokenErro
+        ' Shorter names 006's ClasseDataAccess uses
+        eStringTok = eTipoTokenConstanteString
+        eNumericoTok = eTipoTokenConstanteNumerica
+        eOperadorTok = eTipoTokenOperadorAritmetico
+        eErroTok = eTipoTokenErro
     End Enum
 
     ''' <summary>

@@ -14,6 +14,70 @@ Public Enum TBtrieveFieldType
     TBtrieveTime
     TNote
     TDoubleDate
+    ' Text of the field's size (006's TabelasDoctors names)
+    btStrNullPad = TString
+    Caracteres = TString
+    tBtrString = TString
+    FT_STRING = TString
+    btrfString = TString
+    [String] = TString
+    BString = TString
+    Str = TString
+    LStr = TString
+    beTString = TString
+    tbBinary = TString
+    ' 2-byte integers
+    btInteger = TInt16
+    [Integer] = TInt16
+    IntegerCurto = TInt16
+    FT_INTEGER = TInt16
+    [Short] = TInt16
+    tBtrInteger = TInt16
+    btrfShort = TInt16
+    BInteger16 = TInt16
+    Uword = TInt16
+    ' 4-byte integers
+    BInteger = TInt32
+    Int = TInt32
+    IntegerPuro = TInt32
+    [Long] = TInt32
+    FT_LONG = TInt32
+    btInteger4bytes = TInt32
+    tBtrLongInteger = TInt32
+    btrfInteger = TInt32
+    Word = TInt32
+    ' 4-byte floats, money included
+    Real = TSingle
+    Flo = TSingle
+    FT_SINGLE = TSingle
+    Singles = TSingle
+    btSingle = TSingle
+    tBtrCurrency = TSingle
+    TradeMoney = TSingle
+    btrfMoney = TSingle
+    ' 8-byte floats
+    Doubles = TDouble
+    ' 1 byte
+    btByte = TByte
+    ' 8-character dates stored yyyymmdd
+    [Date] = TReverseDate
+    Data = TReverseDate
+    btDate6Bytes = TReverseDate
+    btDate8Bytes = TReverseDate
+    tBtrDate = TReverseDate
+    btrfDate = TReverseDate
+    tbDate = TReverseDate
+    ' 4-byte Btrieve date and time
+    tBtrBtrieveDate = TBtrieveDate
+    tBtrTime = TBtrieveTime
+    ' Long text at the end of the record
+    Note = TNote
+    Memo = TNote
+    FT_MEMO = TNote
+    Text = TNote
+    btBlob = TNote
+    BBlob = TNote
+    btrfMemo = TNote
 End Enum
 #End Region
 
@@ -24,6 +88,24 @@ Public Enum enumFlagsCampoTableDef
     eTipoCampoAutoIncremento = 2
     eTipoCampoChaveUnica = 4
     eTipoCampoIncrementoManual = 8
+    ' Key field (006's TabelasDoctors names)
+    IsForeignKey = eTipoCampoChave
+    chaveDuplicada = eTipoCampoChave
+    tBtrRepeatingDups = eTipoCampoChave
+    HasChangeRange = eTipoCampoChave
+    CaseInsensitive = eTipoCampoChave
+    flagRequired = eTipoCampoChave
+    _UNSIGNED_BINARY = eTipoCampoChave
+    ' Auto-increment field
+    IsAutoIncrement = eTipoCampoAutoIncremento
+    AutoInc = eTipoCampoAutoIncremento
+    flagAutoIncrement = eTipoCampoAutoIncremento
+    DefAutoInc = eTipoCampoAutoIncremento
+    _AUTO_INCREMENT = eTipoCampoAutoIncremento
+    btfCampoAutoincremento = eTipoCampoAutoIncremento
+    ' Unique field, found again by its key (Chave)
+    IsUsed = eTipoCampoChaveUnica
+    chavePrincipal = eTipoCampoChaveUnica
 End Enum
 #End Region
 

@@ -1633,6 +1633,7 @@ Public Class BtrvTable
   ''' </summary>
   Public Enum eOpenMode
     Normal = 0
+    eNormal = Normal
     Accelerated = -1
     [ReadOnly] = -2
   End Enum

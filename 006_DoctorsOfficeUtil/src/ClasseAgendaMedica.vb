@@ -464,7 +464,7 @@ Public Class ClasseAgendaMedica
 
     'Retorna a coleção de horários livres da agenda a partir da data solicitada
     Public Function ObterHorariosLivres(Optional ByVal OpcaoData As enumPreferenciaData = enumPreferenciaData.eDataHoje, Optional ByVal DataDesejada As String = "", Optional ByVal OpcaoHorarios As enumPreferenciaHorario = enumPreferenciaHorario.eHorarioQualquerHorario, Optional ByVal HorarioDesejado As String = "",
-                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 50, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia = 0, Optional AnalisaFeriados As Boolean = True, Optional ColecaoResultadoAnterior As Collection = Nothing) As Collection
+                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 50, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia As Object = 0, Optional AnalisaFeriados As Boolean = True, Optional ColecaoResultadoAnterior As Collection = Nothing) As Collection
 
         Dim i As Integer
         Dim Data As String
@@ -643,7 +643,7 @@ ProximoDia:
     End Function
 
     Public Function ObterHorariosLivresAgendaOnLine(Optional ByVal OpcaoData As enumPreferenciaData = enumPreferenciaData.eDataHoje, Optional ByVal DataDesejada As String = "", Optional ByVal OpcaoHorarios As enumPreferenciaHorario = enumPreferenciaHorario.eHorarioQualquerHorario, Optional ByVal HorarioDesejado As String = "",
-                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 0, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia = 0) As Collection
+                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 0, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia As Object = 0) As Collection
 
         ' 0 means use AgendaOnLineMaximoHorarios from the INI, default 20.
         If QtdHorariosQueDevoRetornar = 0 Then QtdHorariosQueDevoRetornar = ObtemValorNumericoINI(NomeArquivoINIAgenda, SecaoINIAgenda, "AgendaOnLineMaximoHorarios", 20)
@@ -2384,7 +2384,7 @@ Proximo:
 
     '- obtem a coleção de horários livres entre as datas recebidas como parâmetro
     Private Function ObterHorariosDeterminadosLivresAgendaOnLine(Optional ByVal OpcaoData As enumPreferenciaData = enumPreferenciaData.eDataHoje, Optional ByVal DataDesejada As String = "", Optional ByVal OpcaoHorarios As enumPreferenciaHorario = enumPreferenciaHorario.eHorarioQualquerHorario, Optional ByVal HorarioDesejado As String = "",
-                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 50, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia = 0) As Collection
+                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 50, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia As Object = 0) As Collection
 
         Dim QtDiasProcurados As Integer
         Dim Data As String

@@ -1,7 +1,7 @@
 Imports ZenleTro
 
 Public Class ClasseORMAgendaMedica
-    Inherits IClasseORM
+    Inherits ClasseORMBase
     Public DATA, HORA, NOMEPACIENTE, ATENDENTE, PACIENTECONFIRMADO, TEMOBS As String
     Public CONVENIO, TEMFICHA As Integer
     Public TIPO As String '(1 – garantido, 0 – livre)

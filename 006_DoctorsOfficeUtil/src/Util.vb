@@ -2,13 +2,23 @@ Imports ZenleTro.UIni
 Imports ZenleTro.UString
 
 #Region "Geral"
-Public Class IClasseORM
+Namespace Orms
+	Public Interface IClasseORM
+		Property RowState As ClasseDataAccess.DataRowState
+		Property LastError As Integer
+		Property Position As Long
+		Function ObtemMembros(Optional ByVal IdxMembro As Integer = -1) As String()
+	End Interface
+End Namespace
 
-	Public RowState As DataRowState = DataRowState.Added
-	Public LastError As Integer
-	Public Position As Long
+Public Class ClasseORMBase
+	Implements Orms.IClasseORM
 
-	Public Function ObtemMembros(Optional ByVal IdxMembro As Integer = -1) As String()
+	Public Property RowState As ClasseDataAccess.DataRowState = ClasseDataAccess.DataRowState.Added Implements Orms.IClasseORM.RowState
+	Public Property LastError As Integer Implements Orms.IClasseORM.LastError
+	Public Property Position As Long Implements Orms.IClasseORM.Position
+
+	Public Function ObtemMembros(Optional ByVal IdxMembro As Integer = -1) As String() Implements Orms.IClasseORM.ObtemMembros
 
 	End Function
 

@@ -1,5 +1,6 @@
 Namespace Orms
 Public Class ClasseORMAgendaMedica
+    Inherits ClasseORMBase
     Implements IClasseORM
     Public Overloads Function ObtemMembros(Optional ByVal IdxMembro As Integer = -1) As String() Implements IClasseORM.ObtemMembros
         ' Names are listed in property declaration order, so an index here matches the property's

@@ -1,5 +1,6 @@
 Namespace Orms
 Public Class ClasseORMAnexos
+    Inherits ClasseORMBase
     Implements IClasseORM
 
     Public Property IdSeq As Integer

@@ -4,6 +4,7 @@ Imports DoctorsOffice.Util.Orms
 
 Namespace Orms
 Public Class  ClasseORMAtributo
+Inherits ClasseORMBase
 Implements IClasseORM
 
 

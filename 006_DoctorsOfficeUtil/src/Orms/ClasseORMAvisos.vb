@@ -12,7 +12,7 @@ Namespace Orms
     ''' other field stays as the text the row renders.
     ''' </summary>
     Public Class ClasseORMAvisos
-        Inherits IClasseORM
+        Inherits ClasseORMBase
 
         ''' <summary>
         ''' With the default of -1 this returns all 25 field names in declaration order. Any other

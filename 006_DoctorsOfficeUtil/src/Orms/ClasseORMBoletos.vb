@@ -5,7 +5,8 @@ Namespace Orms
 ''' filling constructors, so a new field needs all four or it is silently left out.
 ''' </summary>
 Public Class ClasseORMBoletos
-    Implements ZenleTro.IClasseORM
+    Inherits ClasseORMBase
+    Implements IClasseORM
 #Region "Membros"
     Public Property CodigoBanco As String
     Public Property CodigoInterno As String
@@ -51,7 +52,7 @@ Public Class ClasseORMBoletos
     Public Property Licencas As Short
     Public Property Filler As String
 #End Region
-    Function ObtemMembros(Optional IdxMembro As Integer = -1) As String() Implements ZenleTro.IClasseORM.ObtemMembros
+    Function ObtemMembros(Optional IdxMembro As Integer = -1) As String() Implements IClasseORM.ObtemMembros
         ' These names are in declaration order, 43 in all, so valid indexes are 0 to 42. Callers
         ' that map fields by index depend on this order.
         Dim aMembros As String() = {"CodigoBanco","CodigoInterno","DtEmissao","DtVencimento","DtPagamento","Impresso","Valor","ValorPago","Tipo","Referencia","CodigoCliente","NomeCliente","Endereco","Cidade","Estado","CEP","CGC_CPF","Revenda","TipoEndereco","Banco","Comissao","BoletoCancelado","BoletoExportado","CodigoRevenda","CodCabDesp","CodNF","AvisaBaixa","DataAcessoWeb","DataEmailLembrete","IgnoraCobranca","TipoEnvio","Desconto","BoletoPai","NovoReajuste","StatusRemessaBanco","TipoBaixa","Processado","QtdeSMS","Tarifa","CodOcorrencia","TipoAssinatura","Licencas","Filler"}

@@ -12,7 +12,7 @@ Namespace Orms
     ''' and Status are numeric.
     ''' </summary>
     Public Class ClasseORMCabecalhoLaudo
-        Inherits IClasseORM
+        Inherits ClasseORMBase
 
         ''' <summary>
         ''' The default of -1 returns all 15 names in declaration order. An index from 0 to 14

@@ -4,6 +4,7 @@ Namespace Orms
 ''' lists those names in the same order.
 ''' </summary>
 Public Class ClasseORMChatConversa
+Inherits ClasseORMBase
 Implements IClasseORM
 Public Property IDChatConversa As Integer
 Public Property IDUltimaMensagem As Integer

@@ -4,6 +4,7 @@ Namespace Orms
 ''' are never parsed here.
 ''' </summary>
 Public Class ClasseORMChatInfoMensagemUsuario
+Inherits ClasseORMBase
 Implements IClasseORM
 Public Property IDChatInfoMensagemUsuario As Integer
 Public Property IDChatMensagem As Integer

@@ -3,6 +3,7 @@ Namespace Orms
 ''' Chat message row. Its IDs are Long, while the other chat classes hold the same IDs as Integer.
 ''' </summary>
 Public Class ClasseORMChatMensagem
+Inherits ClasseORMBase
 Implements IClasseORM
 Public Property IDChatMensagem As Long
 Public Property IDChatConversa As Long

@@ -8,7 +8,7 @@ Namespace Orms
 ' OBJETIVO..: Classe ORM da tabela Convenios
 '------------------------------------------------------------------------------
 Public Class ClasseORMConvenios
-    Inherits IClasseORM
+    Inherits ClasseORMBase
 
     ''' <summary>
     ''' One record of the Convenios table, with each property mapped to the column of the same name.

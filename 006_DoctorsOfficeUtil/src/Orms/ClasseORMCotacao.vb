@@ -6,7 +6,7 @@ Namespace Orms
 ''' Quotation header. Dates and times are kept as the text the row holds and are never parsed here.
 ''' </summary>
 Public Class ClasseORMCotacao
-    Inherits IClasseORM
+    Inherits ClasseORMBase
      Public Property IDSeq As Integer
      Public Property GUID As String
      Public Property DataAbriu As String

@@ -6,7 +6,7 @@ Namespace Orms
 ''' Quotation line, loaded and copied by the same rules as the header class.
 ''' </summary>
 Public Class ClasseORMCotacaoItens
-    Inherits IClasseORM
+    Inherits ClasseORMBase
      Public Property IDSeq As Integer
      Public Property GUID As String
      Public Property CodCotacao As Integer

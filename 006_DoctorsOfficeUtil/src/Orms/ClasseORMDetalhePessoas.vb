@@ -8,6 +8,7 @@ Namespace Orms
     ''' row constructor and a copy in the copy constructor.
     ''' </summary>
     Public Class ClasseORMDetalhePessoas
+        Inherits ClasseORMBase
         Implements IClasseORM
         Public Property CodDetalhePessoa As Integer
         Public Property Sexo As String

@@ -3,7 +3,7 @@ Namespace Orms
 ''' One waiting-room queue entry, with one property per column of the queue table.
 ''' </summary>
 Public Class ClasseORMEspera
-    Inherits IClasseORM
+    Inherits ClasseORMBase
 
     Public Property IDSeq As Integer
     Public Property CodEspera As Integer

@@ -6,7 +6,7 @@ Namespace Orms
 ''' constructor and the copy constructor must list the same fields.
 ''' </summary>
 Public Class ClasseORMEstoque
-    Inherits IClasseORM
+    Inherits ClasseORMBase
 
     Public Property CodMaterial() As Short
         Get

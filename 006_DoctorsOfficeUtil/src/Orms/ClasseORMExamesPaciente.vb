@@ -1,6 +1,6 @@
 Namespace Orms
 Public Class ClasseORMExamesPaciente
-    Inherits IClasseORM
+    Inherits ClasseORMBase
 
     Public Property CodExamePaciente As Integer
     Public Property CodCabLaudo As Integer

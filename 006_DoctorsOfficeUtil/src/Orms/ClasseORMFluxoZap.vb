@@ -7,6 +7,7 @@ Namespace Orms
     ''' properties and the column names must stay in step.
     ''' </summary>
     Public Class ClasseORMFluxoZap
+        Inherits ClasseORMBase
         Implements IClasseORM
 
         Public Property Fone As String

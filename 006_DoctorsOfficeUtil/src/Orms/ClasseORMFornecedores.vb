@@ -1,6 +1,6 @@
 Namespace Orms
 Public Class ClasseORMFornecedores
-    Inherits IClasseORM
+    Inherits ClasseORMBase
 
     Public Property CodFornecedor As Short
     Public Property NomeFornecedor As String

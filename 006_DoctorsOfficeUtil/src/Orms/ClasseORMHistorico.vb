@@ -1,6 +1,6 @@
 Namespace Orms
 Public Class ClasseORMHistorico
-    Inherits IClasseORM
+    Inherits ClasseORMBase
 
     Public Property CodPaciente As Integer
     Public Property DataConsulta As String

@@ -3,6 +3,7 @@ Imports PribeVio
 
 Namespace Orms
 Public Class ClasseORMImagens
+    Inherits ClasseORMBase
     Implements DoctorsOffice.Util.Orms.IClasseORM
     Public Property CodImagem As Integer
     Public Property GUID As String

@@ -3,6 +3,7 @@ Imports PribeVio
 
 Namespace Orms
 Public Class ClasseORMInfoMed
+    Inherits ClasseORMBase
     Implements DoctorsOffice.Util.Orms.IClasseORM
     Public Property CodMedicamento As Short
     Public Property Tipo As Short

@@ -6,6 +6,7 @@ Namespace Orms
 	''' constructor reads.
 	''' </summary>
 	Public Class ClasseORMInfoPaciente
+		Inherits ClasseORMBase
 		Implements IClasseORM
 
 		Public Property CodPaciente As Integer

@@ -3,7 +3,7 @@ Namespace Orms
 ''' Property order matches the names returned by ObtemMembros.
 ''' </summary>
 Public Class ClasseORMLaudos
-    Inherits IClasseORM
+    Inherits ClasseORMBase
     Public Property CodLaudo As Integer
     Public Property CodExamePaciente As Integer
     Public Property DataConsulta As String

@@ -3,7 +3,7 @@ Namespace Orms
 ''' Property order matches the names returned by ObtemMembros.
 ''' </summary>
 Public Class ClasseORMListaEnvioMensagens
-    Inherits IClasseORM
+    Inherits ClasseORMBase
     Public Property IDSeq As Integer
     Public Property Tipo As String
     Public Property Status As String

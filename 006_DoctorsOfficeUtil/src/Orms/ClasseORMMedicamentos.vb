@@ -6,6 +6,7 @@ Namespace Orms
 	''' DataRow constructor.
 	''' </summary>
 	Public Class ClasseORMMedicamentos
+		Inherits ClasseORMBase
 		Implements IClasseORM
 
 		Public Property CodMedicamento As Short

@@ -6,6 +6,7 @@ Namespace Orms
 ''' property also means renaming the column and its entry in ObtemMembros.
 ''' </summary>
 Public Class ClasseORMMensagens
+    Inherits ClasseORMBase
     Implements IClasseORM
 #Region "Varíaveis Públicas"                                    '*** 20150916111356 ***
 	Public Property IDSeq As Integer

@@ -4,6 +4,7 @@ Namespace Orms
 ''' Survey template record. Property names double as column names and as the ObtemMembros entries.
 ''' </summary>
 Public Class ClasseORMModeloPesquisa
+    Inherits ClasseORMBase
     Implements IClasseORM
 #Region "Varíaveis Públicas"                                    '*** 20160916091716 ***
 	Public Property CodModeloPesquisa As Integer

@@ -5,6 +5,7 @@ Namespace Orms
 ''' ClasseORMModeloPesquisa.
 ''' </summary>
 Public Class ClasseORMModeloPesquisaItem
+    Inherits ClasseORMBase
     Implements IClasseORM
 #Region "Varíaveis Públicas"                                    '*** 20160916091716 ***
 	Public Property CodItemPesquisa As Integer

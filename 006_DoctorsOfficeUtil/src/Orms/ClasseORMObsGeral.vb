@@ -1,6 +1,6 @@
 Namespace Orms
 Public Class ClasseORMObsGeral
-    Inherits IClasseORM
+    Inherits ClasseORMBase
     Public Property CodObs As Integer
     Public Property TipoObs As String
     Public Property UltimaAlteracao As String

@@ -6,6 +6,7 @@ Namespace Orms
 ''' ToString produces.
 ''' </summary>
 Public Class ClasseORMObsPaciente
+    Inherits ClasseORMBase
     Implements IClasseORM
 #Region "Varíaveis Públicas"                                    '*** 20150916111357 ***
 	Public Property CodPaciente As Integer

@@ -6,7 +6,7 @@ Namespace Orms
 ''' instance.
 ''' </summary>
 Public Class ClasseORMPacientes
-    Inherits IClasseORM
+    Inherits ClasseORMBase
     Public Property CodPaciente As Integer
     Public Property Nome As String
     Public Property DtEntrada As String

@@ -5,6 +5,7 @@ Namespace Orms
     ''' names returned by ObtemMembros and the property names.
     ''' </summary>
     Public Class ClasseORMPesquisa
+        Inherits ClasseORMBase
         Implements IClasseORM
         Public Property CodPesquisa As Integer
         Public Property CodPaciente As Integer

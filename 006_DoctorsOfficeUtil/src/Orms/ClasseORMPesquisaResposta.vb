@@ -5,6 +5,7 @@ Namespace Orms
     ''' same names.
     ''' </summary>
     Public Class ClasseORMPesquisaResposta
+        Inherits ClasseORMBase
         Implements IClasseORM
         Public Property CodPesquisaResposta As Integer
         Public Property CodPesquisa As Integer

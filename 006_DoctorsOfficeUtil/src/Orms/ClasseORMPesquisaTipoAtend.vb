@@ -5,6 +5,7 @@ Namespace Orms
     ''' match ObtemMembros and the property names.
     ''' </summary>
     Public Class ClasseORMPesquisaTipoAtend
+        Inherits ClasseORMBase
         Implements IClasseORM
         Public Property CodPesquisaTpAtend As Integer
         Public Property CodTipoAtendimento As Integer

@@ -4,6 +4,7 @@ Namespace Orms
 ''' </summary>
 ''' <remarks></remarks>
 Public Class ClasseORMPreConsulta
+    Inherits ClasseORMBase
     Implements IClasseORM
     ''' <summary>
     ''' CODIGO SERVICE PACIENTE.

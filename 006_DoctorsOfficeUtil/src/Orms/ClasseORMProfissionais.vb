@@ -4,6 +4,7 @@ Namespace Orms
 ''' </summary>
 ''' <remarks></remarks>
 Public Class ClasseORMProfissionais
+    Inherits ClasseORMBase
     Implements IClasseORM
     ''' <summary>
     ''' Codigo profissional

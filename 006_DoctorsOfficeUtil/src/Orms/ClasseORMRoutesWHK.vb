@@ -6,6 +6,7 @@ Namespace Orms
     ''' <remarks></remarks>
     Public Class ClasseORMRoutesWHK
 
+        Inherits ClasseORMBase
         Implements IClasseORM
 
         ''' <summary>

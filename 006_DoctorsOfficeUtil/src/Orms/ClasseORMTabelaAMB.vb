@@ -4,7 +4,7 @@ Namespace Orms
 ''' the column reads in the DataRow constructor.
 ''' </summary>
 Public Class ClasseORMTabelaAMB
-Inherits IClasseORM
+Inherits ClasseORMBase
 'CLASSE AUTO GERADA através de Enterprise Architech. 
 ''' <summary>
 ''' Métodos importados do XML com versao 28/08/2020. Esta regra não vale para implementações feitas após esta data.

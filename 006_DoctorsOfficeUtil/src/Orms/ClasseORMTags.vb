@@ -5,6 +5,7 @@ Namespace Orms
 ''' Record for one tag row. The property names double as the column names read in New(DataRow).
 ''' </summary>
 Public Class ClasseORMTags
+    Inherits ClasseORMBase
     Implements IClasseORM
 
     Public Property CodTag As Int32

@@ -2,6 +2,7 @@ Imports PEUtil
 
 Namespace Orms
 Public Class ClasseORMTextoAnexoHistorico
+    Inherits ClasseORMBase
     Implements IClasseORM
 
     Public Property CodPaciente As Int32

@@ -6,6 +6,7 @@ Namespace Orms
 ''' list.
 ''' </summary>
 Public Class ClasseORMUsuarioDoctors
+    Inherits ClasseORMBase
     Implements IClasseORM
 
     Public Property CodUsuario As Int32

@@ -6,6 +6,7 @@ Namespace Orms
 ''' and the names listed by ObtemMembros, so a rename must change all three.
 ''' </summary>
 Public Class ClasseORMValor
+    Inherits ClasseORMBase
     Implements IClasseORM
 
 #Region "Propriedades"

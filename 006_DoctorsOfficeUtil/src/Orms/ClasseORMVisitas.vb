@@ -3,6 +3,7 @@ Option Explicit On
 Namespace Orms
 
 Public Class ClasseORMVisitas
+    Inherits ClasseORMBase
     Implements IClasseORM
 
     ''' <summary>
@@ -26,8 +27,8 @@ Public Class ClasseORMVisitas
 
     End Function
 
-    Public Property CodPaciente As Integer Implements IClasseORM.CodPaciente
-    Public Property DataConsulta As String Implements IClasseORM.DataConsulta
+    Public Property CodPaciente As Integer
+    Public Property DataConsulta As String
     Public Property CodConvenio As Short
     Public Property CodConsulta As Short
     Public Property CodMedico As Short

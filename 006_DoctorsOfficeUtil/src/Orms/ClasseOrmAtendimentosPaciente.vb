@@ -1,6 +1,6 @@
 Namespace Orms
 Public Class ClasseORMAtendimentosPaciente
-    Inherits IClasseORM
+    Inherits ClasseORMBase
 
     Public Property CodAtendPaciente As Integer
     Public Property TipoVinculo As String

@@ -6,6 +6,7 @@ Namespace Orms
 ''' properties, since callers select names by index.
 ''' </summary>
 Public Class ClasseORMVirtualTable
+    Inherits ClasseORMBase
     Implements IClasseORM
 
 #Region "Propriedades"

@@ -6,6 +6,7 @@ Namespace Orms
 ''' ClasseORMVirtualTableRecord.
 ''' </summary>
 Public Class ClasseORMVirtualTableField
+    Inherits ClasseORMBase
     Implements IClasseORM
 
 #Region "Propriedades"

@@ -5,6 +5,7 @@ Namespace Orms
 ''' Maps one record of a virtual table. The dates, times and user columns are kept as raw text.
 ''' </summary>
 Public Class ClasseORMVirtualTableRecord
+    Inherits ClasseORMBase
     Implements IClasseORM
 
 #Region "Propriedades"

@@ -2,6 +2,7 @@ Imports System.Data
 
 Namespace Orms
     Public Class ClasseORMDadosPaciente
+        Inherits ClasseORMBase
         Implements IClasseORM
 
 #Region "Atributos públicos acessíveis via get/set"

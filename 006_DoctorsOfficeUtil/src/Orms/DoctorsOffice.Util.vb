@@ -11,7 +11,7 @@ Imports ZenleTro
 Namespace Orms
 
   Public Class ClasseORMTipoAtendimento
-    Inherits IClasseORM
+    Inherits ClasseORMBase
 
     Public Property CodTipoAtendimento As Integer
     Public Property TipoAtendimento As String

@@ -35,5 +35,30 @@ Public Class utilData
 
 #End Region
 
+#Region "Partes da data"
+
+   ''' <summary>
+   ''' Reads "dd/MM/yyyy HH:mm" or "dd/MM/yyyy HH:mm:ss"; other text gives Nothing (Date.MinValue).
+   ''' </summary>
+   Public Shared Function getDateTimeFromString(ByVal dataHora As String) As DateTime
+      Dim retorno As DateTime
+      DateTime.TryParseExact(dataHora, New String() {"dd/MM/yyyy HH:mm:ss", "dd/MM/yyyy HH:mm"}, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, retorno)
+      Return retorno
+   End Function
+
+   Public Shared Function getAnoFromData(ByVal data As String, ByVal padrao As eFormatoDataString) As Integer
+      Return CInt(Val(Left(getDataInvertidaFromString(data, padrao), 4)))
+   End Function
+
+   Public Shared Function getMesFromData(ByVal data As String, ByVal padrao As eFormatoDataString) As Integer
+      Return CInt(Val(Mid(getDataInvertidaFromString(data, padrao), 5, 2)))
+   End Function
+
+   Public Shared Function getDiaFromData(ByVal data As String, ByVal padrao As eFormatoDataString) As Integer
+      Return CInt(Val(Mid(getDataInvertidaFromString(data, padrao), 7, 2)))
+   End Function
+
+#End Region
+
 End Class
 End Namespace
