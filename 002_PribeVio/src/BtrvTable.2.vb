@@ -23,7 +23,6 @@ Public Enum TBtrieveFieldType
     [String] = TString
     BString = TString
     Str = TString
-    LStr = TString
     beTString = TString
     tbBinary = TString
     ' 2-byte integers
@@ -61,6 +60,7 @@ Public Enum TBtrieveFieldType
     btByte = TByte
     ' 8-character dates stored yyyymmdd
     [Date] = TReverseDate
+    LStr = TReverseDate
     Data = TReverseDate
     btDate6Bytes = TReverseDate
     btDate8Bytes = TReverseDate

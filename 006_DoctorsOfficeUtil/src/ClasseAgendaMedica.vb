@@ -2622,6 +2622,7 @@ Proximo:
     Public Enum enumAgendaTipoConvenios
         eAgendaTipoConveniosAtende = 0
         eAgendaTipoConvenioNaoAtende = 1
+        Todos = eAgendaTipoConveniosAtende
     End Enum
 
     <Flags>
@@ -2652,6 +2653,7 @@ Proximo:
         eDataEntreOsDias = 4
         eDataQualquerDia = 5
         eDataIniciandoNoDia = 6
+        ProximosDiasUteis = eDataIniciandoNoDia
     End Enum
 
     Public Enum enumPreferenciaHorario
@@ -2661,12 +2663,15 @@ Proximo:
         eHorarioNoHorario = 3
         eHorarioEntreOsHorarios = 4
         eHorarioQualquerHorario = 5
+        Todos = eHorarioQualquerHorario
     End Enum
 
     Public Enum enumTipoAcessoAgenda
         eAcessoAgendaDoctorsOffice = 0
         eAcessoAgendaDorviNex = 1
         eAcessoAgendaAgendamentoOnLine = 2
+        Paciente = eAcessoAgendaAgendamentoOnLine
+        SomenteLeitura = eAcessoAgendaDorviNex
     End Enum
 
     Public Enum enumTipoRetornoAtendimentosPacienteAgenda
@@ -2680,6 +2685,8 @@ Proximo:
         eTipoRetornoColecoesCodigo = 0
         eTipoRetornoColecoesNome = 1
         eTipoRetornoColecoesCodigoNome = 2
+        ' The online agenda's list of insurers: its callers read each entry as a code
+        Descricoes = eTipoRetornoColecoesCodigo
     End Enum
 
     Public Enum enumTipoRetornoHorariosAgenda

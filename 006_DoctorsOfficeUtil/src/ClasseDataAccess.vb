@@ -28,6 +28,20 @@ Public Class ClasseDataAccess
     Public Enum enumDataBaseType
         eDataBaseTypePublicFolder
         eDataBaseTypePrivateFolder
+        ' Names 003 passes: the private-folder ones go with DataBasePrivatePath, the rest with DataBasePath
+        DBMSQLServer = eDataBaseTypePrivateFolder
+        dbHistorico = eDataBaseTypePrivateFolder
+        Btrieve = eDataBaseTypePublicFolder
+        eBtrieve = eDataBaseTypePublicFolder
+        eDataBaseBtrieve = eDataBaseTypePublicFolder
+        BTRV = eDataBaseTypePublicFolder
+        RDB = eDataBaseTypePublicFolder
+        DBM4D = eDataBaseTypePublicFolder
+        MgoDB = eDataBaseTypePublicFolder
+        Doctors = eDataBaseTypePublicFolder
+        eValorDefault = eDataBaseTypePublicFolder
+        kDataBaseServidor = eDataBaseTypePublicFolder
+        eDBBtrieveDRPATH = eDataBaseTypePublicFolder
     End Enum
 
     ''' <summary>
@@ -61,8 +75,8 @@ Public Class ClasseDataAccess
 
     'Tabela atual a ser manipulada
     Public Table As PribeVio.BtrvTable
-    Public Property DataBasePath As String
-    Public Property DataBasePrivatePath As String
+    Public Shared Property DataBasePath As String
+    Public Shared Property DataBasePrivatePath As String
 
     Private Const Ok As Integer = 0
 

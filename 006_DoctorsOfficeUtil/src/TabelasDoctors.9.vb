@@ -101,6 +101,67 @@ Partial Public Class TabelasDoctors
 		eValor
 		eValorCampo
 		eVisitas
+		eInfoMedicamentos
+		eAnexos
+		eFluxoZap
+		eRoutesWHK
+		eVirtualTable
+		eVirtualTableField
+		eTRNTags
+		ePesquisa
+		ePesquisaResposta
+		eChatConversa
+		eChatMensagem
+		eChatUsuariosConversa
+		eChatInfoMensagemUsuario
+		' Names 003 and 004 use for these tables
+		Fila = eEspera
+		Espera = eEspera
+		CABLAUDO = eCabecalhoLaudo
+		EXAMESPACIENTE = eExamesPaciente
+		Laudos = eLaudos
+		H_COTACAO = eCotacao
+		H_COTITEM = eCotacaoItens
+		Historico = eHistorico
+		MENSAGENS = eMensagens
+		GUIA = eInfoPaciente
+		Paciente_Guia = eInfoPaciente
+		PROVINFO = eInfoPaciente
+		Paciente = ePacientes
+		Pacientes = ePacientes
+		FAFI = ePacientes
+		Convenios = eConvenios
+		Convenio = eConvenios
+		ObsPaciente = eObsPaciente
+		OBSGERAL = eObsGeral
+		tbObsGeral = eObsGeral
+		FORNECEDORES = eFornecedores
+		Clinica = eClinica
+		ListaEnvioMensagens = eListaEnvioMensagens
+		ListaEnvioMensagens_do = eListaEnvioMensagens
+		eDadosPacientes = eDadosPaciente
+		Usuarios = eUsuarioDoctors
+		TipoAtendimento = eTipoAtendimento
+		Procedimentos = eTabelaAMB
+		kAtendimentoPaciente = eAtendimentosPaciente
+		TabelaDoctorsImagens = eImagens
+		Atributo = eAtributo
+		Atributos = eAtributo
+		VALORES_LISTAS = eValor
+		enumHistoricoAnexoTxtPaciente = eTextoAnexoHistorico
+		PreConsulta = ePreConsulta
+		eINFOMEDCAMPOS = eInfoMedicamentos
+		ANEXOS = eAnexos
+		FluxoZap = eFluxoZap
+		tbFLUXOZap = eFluxoZap
+		etRoutesWhk = eRoutesWHK
+		ePesquisas = ePesquisa
+		PESQUISAGUIADA = ePesquisa
+		PESQUISAGUIADARESPOSTA = ePesquisaResposta
+		ChatConversa = eChatConversa
+		ChatMensagem = eChatMensagem
+		ChatUsuariosConversa = eChatUsuariosConversa
+		ChatInfoMensagemUsuario = eChatInfoMensagemUsuario
 	End Enum
 
 	Public Shared Function Estoque() As BtrvTableDef

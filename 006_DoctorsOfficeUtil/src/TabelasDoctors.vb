@@ -13,7 +13,7 @@ Partial Public Class TabelasDoctors
         'Parametros  : Nada
         'Retorno     : Retorna uma matriz dos Nomes do programas que compõe o Sistema
         '---------------------------------------------------------------------------------
-        Dim vTabelas(91) As String
+        Dim vTabelas(104) As String
         ' The array has 92 slots, 0 to 91. Adding a name means raising the bound in the Dim above.
         ' Inserting a name in the middle shifts every later number, so the enum must shift with
         ' it. The order is not strictly alphabetical, because CustosAdicionais comes before
@@ -32,7 +32,7 @@ Partial Public Class TabelasDoctors
         vTabelas(11) = "CabecalhoOrcamento"
         vTabelas(12) = "CentroCustoReceita"
         vTabelas(13) = "ChaveBiblioteca"
-        vTabelas(14) = "Clinica"
+        vTabelas(14) = "InformacoesClinicas"
         vTabelas(15) = "ConfiguraHorarioAg"
         vTabelas(16) = "Convenios"
         vTabelas(17) = "CustosAdicionais"
@@ -110,6 +110,19 @@ Partial Public Class TabelasDoctors
         vTabelas(89) = "Valor"
         vTabelas(90) = "ValorCampo"
         vTabelas(91) = "Visitas"
+        vTabelas(92) = "InfoMedicamentos"
+        vTabelas(93) = "Anexos"
+        vTabelas(94) = "FluxoZap"
+        vTabelas(95) = "RoutesWHK"
+        vTabelas(96) = "VirtualTable"
+        vTabelas(97) = "VirtualTableField"
+        vTabelas(98) = "Tags"
+        vTabelas(99) = "Pesquisa"
+        vTabelas(100) = "PesquisaResposta"
+        vTabelas(101) = "ChatConversa"
+        vTabelas(102) = "ChatMensagem"
+        vTabelas(103) = "ChatUsuariosConversa"
+        vTabelas(104) = "ChatInfoMensagemUsuario"
         Return vTabelas
     End Function
 

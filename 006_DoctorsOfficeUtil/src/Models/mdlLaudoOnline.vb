@@ -29,5 +29,7 @@ Public Class mdlLaudoOnline
     Public Property LaudoDtHoraAlteracao As String
     Public Property LaudoTexto As String
     Public Property ProcedimentoNome As String
+    Public Property CodAnexo As Integer
+    Public Property Anexo As Byte()
 End Class
 End Namespace

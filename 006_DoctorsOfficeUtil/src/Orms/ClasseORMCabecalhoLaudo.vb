@@ -116,6 +116,12 @@ Namespace Orms
         Public Property Filler As String
 
         Public Property Obs As String
+        Public Property UsrAlteracao As String
+        Public Property QuemPegouResultado As String
+        Public Property ParentescoPegou As String
+        Public Property DataHoraAlteracao As String
+        Public Property EtiquetaImpressa As String
+        Public Property EMailEnviado As String
 
         ''' <summary>
         ''' Rows keep their table order. Any failing row aborts the call with no partial result.

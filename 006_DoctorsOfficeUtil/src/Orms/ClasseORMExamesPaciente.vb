@@ -10,6 +10,7 @@ Public Class ClasseORMExamesPaciente
     Public Property Estado As Short
     Public Property Tipo As String
     Public Property DataHoraAlteracao As String
+    Public Property CodAnexo As Integer
     Public Property Filler As String
 
     ''' <summary>

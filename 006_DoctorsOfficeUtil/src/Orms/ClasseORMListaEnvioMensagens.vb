@@ -29,6 +29,15 @@ Public Class ClasseORMListaEnvioMensagens
     Public Property Filler2Int As Integer
     Public Property Filler As String
     Public Property Mensagem As String
+    Public Property CodPaciente As Integer
+    Public Property CONTAMETAUSADA As String
+    Public Property TEMPLATEMANUAL As String
+    Public Property IDMENSAGEM As String
+
+    ' MotivoMensagem values (2 is the online agenda's notice)
+    Public Enum enumMotivosMsgSMS
+        eAniversario = 1
+    End Enum
 
 
     ''' <summary>

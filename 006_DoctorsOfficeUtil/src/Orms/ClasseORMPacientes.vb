@@ -52,6 +52,25 @@ Public Class ClasseORMPacientes
     Public Property EspecialidadeFicha As Short
     Public Property EnviarMalaDireta As String
     Public Property FotoFicha As Short
+    Public Property AnoNascimento As String
+    Public Property MesDiaNascimento As String
+    ' The table's names for CodigoMedico and Doutor
+    Public Property CodMedico As Short
+        Get
+            Return CodigoMedico
+        End Get
+        Set(value As Short)
+            CodigoMedico = value
+        End Set
+    End Property
+    Public Property NomeUsrMedico As String
+        Get
+            Return Doutor
+        End Get
+        Set(value As String)
+            Doutor = value
+        End Set
+    End Property
 
     Public Function ObtemMembros(Optional ByVal IdxMembro As Integer = -1) As String()
         ' The 45 names follow the property declaration order, so an index into this array matches

@@ -36,6 +36,7 @@ Namespace Orms
     Public Property Tipo As Short
     Public Property Fillerint1 As Short
     Public Property Filler3 As Integer
+    Public Property FormatoPreConsulta As String
 
     Public Function ObtemMembros(Optional ByVal IdxMembro As Integer = -1) As String()
       ' The order here matches the property declarations. Callers indexing by position depend on

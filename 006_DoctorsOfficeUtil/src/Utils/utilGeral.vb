@@ -62,6 +62,15 @@ Public Class utilGeral
 
 #End Region
 
+#Region "getDataNormalParse"
+
+   ' Reads a date stored as yyyyMMdd (as UString.DataInvertida gives it) into Data.
+   Public Shared Function getDataNormalParse(ByVal dataNormal As String, ByRef Data As Date) As Boolean
+      Return Date.TryParseExact(dataNormal, "yyyyMMdd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Data)
+   End Function
+
+#End Region
+
 #Region "Formatação - Numero de Série da Nota Fiscal"
 
    Public Shared Function FormataNumeroDeSerie(ByVal ns As String) As String
