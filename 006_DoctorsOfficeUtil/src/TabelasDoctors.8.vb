@@ -115,7 +115,7 @@ Partial Public Class TabelasDoctors
 
       .AddIndex("CodProfissional", 0, "CodProfissional")
       .AddIndex("Abreviatura", 1, "Abreviatura")
-      .AddIndex("Profissional", 2, "Profissional")
+      .AddIndex("Profissional", 2, "NomeProfissional")
       .AddIndex("Usuario", 3, "Usuario")
       ' TipoPessoa leads this key, so reading along it lists names alphabetically within each
       ' person type, not across all professionals.
