@@ -1,0 +1,151 @@
+' Stand-in tool for the clinic's own installation (the DOCSERV system folder is not here): makes a
+' sample system folder from the project's own structures - DOCTORS.INI, USUARIOS.INF (encoded with
+' the file's own XOR through UString.Crypt), the doctor's agenda INI, DADOS\AGENDAS.INI and every
+' table file of TabelasDoctors.DataBaseDoctorsOffice (plus the ones ClasseAgendaMedica opens), each
+' made empty from its TableDef by BtrvTableFile and given a few rows through PribeVio's BtrvTable.
+' It makes no licence key: SERVIDOR.INF and DOCTORS.CFG are not written.
+Imports System.IO
+Imports PribeVio
+Imports DoctorsOffice.Util
+
+Public Module ClinicaExemplo
+
+    Public Const AgendaMedico As String = "DRSILVA"
+    Public Const CodMedico As Short = 1
+
+    ''' <summary>Usage: SampleClinic.exe folder [yyyy-MM-dd] - the date the sample agenda starts from (today).</summary>
+    Public Function Main(ByVal Args() As String) As Integer
+        If Args.Length = 0 Then
+            Console.WriteLine("SampleClinic <pasta do sistema> [data base yyyy-MM-dd]")
+            Return 1
+        End If
+        Dim DataBase As Date = If(Args.Length > 1, Date.ParseExact(Args(1), "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture), Today)
+        Cria(Args(0), DataBase)
+        Console.WriteLine("Sistema de exemplo criado em " & Args(0))
+        Return 0
+    End Function
+
+    ''' <summary>The first Monday-to-Friday day after Data.</summary>
+    Public Function ProximoDiaUtil(ByVal Data As Date) As Date
+        Data = Data.AddDays(1)
+        While Data.DayOfWeek = DayOfWeek.Saturday OrElse Data.DayOfWeek = DayOfWeek.Sunday
+            Data = Data.AddDays(1)
+        End While
+        Return Data
+    End Function
+
+    ''' <summary>
+    ''' Makes PastaSistema with the sample files. The agenda DRSILVA has bookings at 08:30 and 09:00 on
+    ''' the first working day after DataBase, and the next working day after it is a holiday.
+    ''' </summary>
+    Public Sub Cria(ByVal PastaSistema As String, ByVal DataBase As Date)
+        Dim Dados As String = Path.Combine(PastaSistema, "DADOS")
+        Directory.CreateDirectory(Dados)
+        Dim DiaConsulta As Date = ProximoDiaUtil(DataBase)
+        Dim DiaFeriado As Date = ProximoDiaUtil(DiaConsulta)
+
+        ' DOCTORS.INI [Medicos]: user = full name, doctor code, info, sex, specialty, CBO (as Geral.ObtemUsuario reads it)
+        File.WriteAllLines(Path.Combine(PastaSistema, "DOCTORS.INI"), {
+            "[Medicos]",
+            AgendaMedico & "=Joao da Silva," & CodMedico & ",CRM 12345-SP,M,Cardiologista,225120",
+            "DRASOUZA=Maria Souza,2,CRM 54321-SP,F,Pediatra,225124"})
+        ' USUARIOS.INF: one line per user, name,password,doctor,super user, each encoded with the key PASSWORD
+        Dim Usuarios() As String = {"[USUARIOS]", AgendaMedico & ",1234,1,0", "DRASOUZA,1234,1,0", "RECEPCAO,1234,0,1"}
+        File.WriteAllLines(Path.Combine(PastaSistema, "USUARIOS.INF"), Usuarios.Select(Function(l) ZenleTro.UString.Crypt(l, "PASSWORD")), Text.Encoding.GetEncoding(28591))
+        ' The doctor's agenda: working hours, online booking of free slots, holidays honoured
+        File.WriteAllLines(Path.Combine(PastaSistema, AgendaMedico & ".ini"), {
+            "[Agenda]", "InicioManha=08:00", "FimManha=12:00", "Intervalo=30",
+            "InicioTarde=14:00", "FimTarde=18:00", "IntervaloTarde=30",
+            "DiasDeTrabalho=Seg,Ter,Qua,Qui,Sex", "AnalisarFeriados=1", "PermiteAgendamentoOnLine=1",
+            "AgendaOnLineMaximoHorarios=20", "NDiasObterHorariosLivresAgendaOnline=5",
+            "[Medicos]", "AreaAtuacao=Cardiologia", "NomeEspecialidade=Cardiologista", "Especialidade=225120"})
+        File.WriteAllLines(Path.Combine(Dados, "AGENDAS.INI"), {
+            "[" & AgendaMedico & "]", "DonoAgenda=" & AgendaMedico, "InfoAgenda=Dr. Joao da Silva - Cardiologia"})
+
+        ' The agenda file goes first, so the catalogue lists it as AGENDA_DRSILVA
+        Dim ArquivoAgenda As String = Path.Combine(Dados, AgendaMedico & ".MED")
+        CriaTabela(ArquivoAgenda, TabelasDoctors.AgendaMedica)
+        Dim Catalogo As ListaBtrieveTableInfo = TabelasDoctors.DataBaseDoctorsOffice(PastaSistema)
+        Dim Feitos As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        Feitos.Add(ArquivoAgenda.Replace("/", "\"))
+        ' A file described twice (ESPERA and ESPERAOLD, ...) is made from the current layout, not the OLD one
+        For Each Nome As String In Catalogo.Keys.Cast(Of String)().OrderBy(Function(n) If(n.EndsWith("OLD"), 1, 0)).ThenBy(Function(n) n)
+            Dim Info As BtrieveTableInfo = CType(Catalogo(Nome), BtrieveTableInfo)
+            If Feitos.Add(Info.Path.Replace("/", "\")) Then CriaTabela(Info.Path, Info.TableDef)
+        Next
+        ' Files ClasseAgendaMedica opens that the catalogue does not list
+        CriaTabela(Path.Combine(Dados, "FERIADO.DAT"), TabelasDoctors.Feriados)
+        CriaTabela(Path.Combine(Dados, "PROFCONV.DAT"), TabelasDoctors.ProfissionalConvenio)
+
+        Dim Hoje As String = DataBase.ToString("dd/MM/yyyy")
+        Insere(Path.Combine(Dados, "CONVENIO.DAT"), TabelasDoctors.Convenios,
+            {"CodConvenio", 1, "NomeConvenio", "PARTICULAR", "StatusConvenio", "A", "MostrarAgendamentoONLine", "S"},
+            {"CodConvenio", 2, "NomeConvenio", "UNIMED", "StatusConvenio", "A", "MostrarAgendamentoONLine", "S"})
+        Insere(Path.Combine(Dados, "PACIENTE.DAT"), TabelasDoctors.Pacientes,
+            {"CodPaciente", 1, "Nome", "ANA PEREIRA", "DtEntrada", Hoje, "DtNascimento", "15/03/1980", "AnoNascimento", "1980", "MesDiaNascimento", "0315",
+             "CodMedico", CodMedico, "Sexo", "F", "Fone", "11999990001", "Cidade", "SAO PAULO", "Estado", "SP", "CodConvenio", 2, "NomeUsrMedico", AgendaMedico},
+            {"CodPaciente", 2, "Nome", "BRUNO COSTA", "DtEntrada", Hoje, "DtNascimento", "02/11/1975", "AnoNascimento", "1975", "MesDiaNascimento", "1102",
+             "CodMedico", CodMedico, "Sexo", "M", "Fone", "11999990002", "Cidade", "SAO PAULO", "Estado", "SP", "CodConvenio", 1, "NomeUsrMedico", AgendaMedico},
+            {"CodPaciente", 3, "Nome", "CARLA DIAS", "DtEntrada", Hoje, "DtNascimento", "20/07/2015", "AnoNascimento", "2015", "MesDiaNascimento", "0720",
+             "CodMedico", 2, "Sexo", "F", "Fone", "11999990003", "Cidade", "CAMPINAS", "Estado", "SP", "CodConvenio", 1, "NomeUsrMedico", "DRASOUZA"})
+        ' Guides (GUIA.DAT): insurance card and CPF of each patient
+        Insere(Path.Combine(Dados, "GUIA.DAT"), TabelasDoctors.InfoPaciente,
+            {"CodPaciente", 1, "DtConsulta", Hoje, "NomeSegurado", "ANA PEREIRA", "Matricula", "0001234500", "Validade", "12/2030", "CPF", "12345678909", "EMail", "ana@exemplo.com", "Plano", "ENFERMARIA"},
+            {"CodPaciente", 2, "DtConsulta", Hoje, "NomeSegurado", "BRUNO COSTA", "CPF", "98765432100", "EMail", "bruno@exemplo.com"},
+            {"CodPaciente", 3, "DtConsulta", Hoje, "NomeSegurado", "CARLA DIAS", "CPF", "11144477735"})
+        Insere(Path.Combine(Dados, "PROFISS.DAT"), TabelasDoctors.Profissionais,
+            {"CodProfissional", 1, "Abreviatura", AgendaMedico, "NomeProfissional", "JOAO DA SILVA", "CRM", "12345", "UFCRM", "SP", "SiglaConselho", "CRM",
+             "FuncaoPrincipal", "MEDICO", "TipoPessoa", "M", "Usuario", AgendaMedico, "Ativo", "S", "CBOS", 225120, "CodMedico", CodMedico},
+            {"CodProfissional", 2, "Abreviatura", "DRASOUZA", "NomeProfissional", "MARIA SOUZA", "CRM", "54321", "UFCRM", "SP", "SiglaConselho", "CRM",
+             "FuncaoPrincipal", "MEDICO", "TipoPessoa", "M", "Usuario", "DRASOUZA", "Ativo", "S", "CBOS", 225124, "CodMedico", 2})
+        Insere(Path.Combine(Dados, "PROFCONV.DAT"), TabelasDoctors.ProfissionalConvenio,
+            {"CodigoUnico", 1, "CodConvenio", 1, "CodProfissional", 1, "AbreviaturaProf", AgendaMedico, "Atende", "S"},
+            {"CodigoUnico", 2, "CodConvenio", 2, "CodProfissional", 1, "AbreviaturaProf", AgendaMedico, "Atende", "S"})
+        Insere(Path.Combine(Dados, "TIPOATEN.DAT"), TabelasDoctors.TipoAtendimento,
+            {"CodTipoAtendimento", 1, "TipoAtendimento", "CONSULTA", "Descricao", "Consulta"},
+            {"CodTipoAtendimento", 2, "TipoAtendimento", "RETORNO", "Descricao", "Retorno"})
+        Dim DataConsulta As String = DiaConsulta.ToString("dd/MM/yyyy")
+        Insere(ArquivoAgenda, TabelasDoctors.AgendaMedica,
+            {"Data", DataConsulta, "Hora", "08:30", "NomePaciente", "ANA PEREIRA", "CodPaciente", 1, "Convenio", 2, "Tipo", "CONSULTA",
+             "Telefone", "11999990001", "UsrMarcacao", "RECEPCAO", "DtMarcacao", Hoje, "HoraMarcacao", "10:00", "CodAgendamento", 1, "NomeAgenda", AgendaMedico},
+            {"Data", DataConsulta, "Hora", "09:00", "NomePaciente", "BRUNO COSTA", "CodPaciente", 2, "Convenio", 1, "Tipo", "RETORNO",
+             "Telefone", "11999990002", "UsrMarcacao", "RECEPCAO", "DtMarcacao", Hoje, "HoraMarcacao", "10:05", "CodAgendamento", 2, "NomeAgenda", AgendaMedico})
+        Insere(Path.Combine(Dados, "FERIADO.DAT"), TabelasDoctors.Feriados,
+            {"CodFeriado", 1, "Descricao", "FERIADO MUNICIPAL", "DataFeriado", DiaFeriado.ToString("yyyyMMdd"), "Nacional", "N", "RepetirProximosAnos", "N"})
+        ' The waiting list of today and the panel's messages
+        Insere(Path.Combine(Dados, "ESPERA.DAT"), TabelasDoctors.Espera,
+            {"IDSeq", 1, "CodEspera", 1, "Data", DataBase.ToString("yyyyMMdd"), "Hora", "08:10", "TipoPessoa", "P", "Status", "E", "Ordem", 1, "Medico", AgendaMedico,
+             "NomePaciente", "ANA PEREIRA", "CodPaciente", 1, "CodConvenio", 2, "TipoAtendimento", "CONSULTA", "Urgente", "N", "HoraMarcada", "08:30"},
+            {"IDSeq", 2, "CodEspera", 2, "Data", DataBase.ToString("yyyyMMdd"), "Hora", "08:20", "TipoPessoa", "P", "Status", "E", "Ordem", 2, "Medico", AgendaMedico,
+             "NomePaciente", "BRUNO COSTA", "CodPaciente", 2, "CodConvenio", 1, "TipoAtendimento", "RETORNO", "Urgente", "N", "HoraMarcada", "09:00"})
+        Insere(Path.Combine(Dados, "MENSAGEM.DAT"), TabelasDoctors.Mensagens,
+            {"IDSeq", 1, "Destino", AgendaMedico, "TipoDestino", "U", "Origem", "RECEPCAO", "HoraEnvio", "08:15", "DataEnvio", DataBase.ToString("yyyyMMdd"),
+             "Urgente", "N", "DataMensagem", DataBase.ToString("yyyyMMdd"), "HoraMensagem", "08:15", "TipoMensagem", "M", "Lida", "N", "CodPaciente", 1,
+             "Mensagem", "Paciente Ana Pereira aguardando na recepcao"})
+    End Sub
+
+    ''' <summary>Makes Arquivo an empty table of TableDef's layout (the engine stand-in resolves Windows-style paths).</summary>
+    Private Sub CriaTabela(ByVal Arquivo As String, ByVal TableDef As BtrvTableDef)
+        Dim Status As Integer = BtrvTableFile.BtrvFiles.CreateTable(Arquivo, TableDef)
+        If Status <> 0 Then Throw New IOException("Btrieve status " & Status & " creating " & Arquivo)
+    End Sub
+
+    ''' <summary>Each row is field name, value, field name, value...</summary>
+    Private Sub Insere(ByVal Arquivo As String, ByVal TableDef As BtrvTableDef, ByVal ParamArray Linhas()() As Object)
+        Dim Tabela As New BtrvTable(Arquivo, TableDef)
+        If Tabela.OpenTable() <> 0 Then Throw New IOException("Btrieve status " & Tabela.LastError & " opening " & Arquivo)
+        Try
+            For Each Linha As Object() In Linhas
+                Tabela.Clear()
+                For i As Integer = 0 To Linha.Length - 1 Step 2
+                    If Tabela.FieldIndex(CStr(Linha(i))) = -1 Then Throw New ArgumentException(Arquivo & " has no field " & CStr(Linha(i)))
+                    Tabela.FieldValue(CStr(Linha(i))) = Linha(i + 1)
+                Next
+                If Tabela.Insert() <> 0 Then Throw New IOException("Btrieve status " & Tabela.LastError & " inserting into " & Arquivo)
+            Next
+        Finally
+            Tabela.CloseTable()
+        End Try
+    End Sub
+
+End Module
