@@ -89,7 +89,6 @@ Public Enum enumFlagsCampoTableDef
     eTipoCampoChaveUnica = 4
     eTipoCampoIncrementoManual = 8
     ' Key field (006's TabelasDoctors names)
-    IsForeignKey = eTipoCampoChave
     chaveDuplicada = eTipoCampoChave
     tBtrRepeatingDups = eTipoCampoChave
     HasChangeRange = eTipoCampoChave
@@ -104,8 +103,10 @@ Public Enum enumFlagsCampoTableDef
     _AUTO_INCREMENT = eTipoCampoAutoIncremento
     btfCampoAutoincremento = eTipoCampoAutoIncremento
     ' Unique field, found again by its key (Chave)
-    IsUsed = eTipoCampoChaveUnica
     chavePrincipal = eTipoCampoChaveUnica
+    IsForeignKey = eTipoCampoChaveUnica
+    ' Numbered by PribeVio from the last value of its key (Chave)
+    IsUsed = eTipoCampoIncrementoManual
 End Enum
 #End Region
 
