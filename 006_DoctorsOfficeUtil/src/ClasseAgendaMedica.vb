@@ -845,11 +845,11 @@ ProximoDia:
         Dim novoRegistroAgenda = New ClasseORMAgendaMedica
         ' Availability is checked again just before the insert, as a one-day, one-slot search
         ' on the given time.
-        Dim colecao = ObterHorariosLivres(enumPreferenciaData.eDataNoDia, Data, enumPreferenciaHorario.eHorarioEntreOsHorarios, Horario, 1, 1, 30, 0)
+        Dim colecao = ObterHorariosLivres(enumPreferenciaData.eDataNoDia, Data, enumPreferenciaHorario.eHorarioNoHorario, Horario, 1, 1, 30, 0)
 
         ' caso o horario esteja vago
         If colecao.Count > 0 Then
-            novoRegistroAgenda.DATA = Data
+            novoRegistroAgenda.DATA = AjustaData(Data)
             novoRegistroAgenda.HORA = Horario
             novoRegistroAgenda.USRMARCACAO = Usuario
             ' The patient name carries a reservation marker with the user name in quotes. No
@@ -878,11 +878,11 @@ ProximoDia:
     Public Function BloquearHorario(Data As String, Horario As String) As Boolean
 
         Dim novoRegistroAgenda = New ClasseORMAgendaMedica
-        Dim colecao = ObterHorariosLivres(enumPreferenciaData.eDataNoDia, Data, enumPreferenciaHorario.eHorarioEntreOsHorarios, Horario, 1, 1, 30, 0)
+        Dim colecao = ObterHorariosLivres(enumPreferenciaData.eDataNoDia, Data, enumPreferenciaHorario.eHorarioNoHorario, Horario, 1, 1, 30, 0)
 
         ' caso o horario esteja vago
         If colecao.Count > 0 Then
-            novoRegistroAgenda.DATA = Data
+            novoRegistroAgenda.DATA = AjustaData(Data)
             novoRegistroAgenda.HORA = Horario
             novoRegistroAgenda.USRMARCACAO = Usuario
             novoRegistroAgenda.NOMEPACIENTE = cAgendaHorarioBloqueado
