@@ -84,6 +84,7 @@ Public Module Geral
 			m_Usuarios.Clear()
 		End If
 		FileNumber = FreeFile()
+		Err.Clear()
 		FileOpen(FileNumber, DiretorioSistema & "\USUARIOS.INF", OpenMode.Input, OpenAccess.Read, OpenShare.Shared)
 		If Err.Number = 0 Then
 			Do Until EOF(FileNumber)
@@ -130,6 +131,7 @@ Public Module Geral
 
 		FileNumber = FreeFile()
 		Usuario = Usuario.ToUpper
+		Err.Clear()
 		FileOpen(FileNumber, DiretorioSistema & "\USUARIOS.INF", OpenMode.Input, OpenAccess.Read, OpenShare.Shared)
 		If Err.Number = 0 Then
 			Do Until EOF(FileNumber)
