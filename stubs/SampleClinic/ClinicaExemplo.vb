@@ -40,7 +40,7 @@ Public Module ClinicaExemplo
     ''' </summary>
     Public Sub Cria(ByVal PastaSistema As String, ByVal DataBase As Date)
         Dim Dados As String = Path.Combine(PastaSistema, "DADOS")
-        Directory.CreateDirectory(Dados)
+        Directory.CreateDirectory(Path.Combine(Dados, "TEMP"))
         Dim DiaConsulta As Date = ProximoDiaUtil(DataBase)
         Dim DiaFeriado As Date = ProximoDiaUtil(DiaConsulta)
 

@@ -1,0 +1,103 @@
+Imports Xunit
+Imports DoctorsOffice.Util
+Imports DoctorsOffice.Util.Orms
+
+' Jobs of 006 on a sample clinic made by stubs/SampleClinic in a temp folder.
+Public Class DoctorsOfficeUtilDataTests
+
+    ' The clinic's folder, with the agenda DRSILVA booked at 08:30 and 09:00 on DiaConsulta and the next working day a holiday
+    Private Shared Function NovaClinica(ByRef DiaConsulta As Date) As String
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim Pasta = IO.Path.Combine(IO.Path.GetTempPath(), "clinica_" & Guid.NewGuid.ToString("N"))
+        SampleClinic.ClinicaExemplo.Cria(Pasta, Today)
+        DiaConsulta = SampleClinic.ClinicaExemplo.ProximoDiaUtil(Today)
+        Return Pasta
+    End Function
+
+    <Fact>
+    Public Sub DataAccessNasMensagens()
+        Dim Dia As Date
+        Dim Pasta = NovaClinica(Dia)
+        ClasseDataAccess.DataBasePath = Pasta & "\DADOS"
+        Dim da As New ClasseDataAccess
+        AddHandler da.CreateNewObject, Sub(ByRef Obj As Object) Obj = New ClasseORMMensagens
+        Assert.True(da.Init(TabelasDoctors.enumTabelasDoctors.MENSAGENS), da.LastErrorDescription)
+
+        Dim Nova As New ClasseORMMensagens With {.IDSeq = 2, .Destino = "DRSILVA", .Origem = "RECEPCAO", .Lida = "N", .Mensagem = "Retorno de Bruno Costa"}
+        Assert.True(da.Insert(Nova))
+        Dim Lida As New ClasseORMMensagens
+        Assert.True(da.GetById(Lida, 2))
+        Assert.Equal("Retorno de Bruno Costa", Lida.Mensagem)
+
+        Dim NaoLidas As New Collection
+        Assert.True(da.GetByFilter(NaoLidas, True, 0, "*", "", "LIDA='N'"))
+        Assert.Equal(2, NaoLidas.Count)
+        Lida.Lida = "S"
+        Assert.True(da.Update(Lida))
+        NaoLidas = New Collection
+        Assert.True(da.GetByFilter(NaoLidas, True, 0, "*", "", "LIDA='N'"))
+        Assert.Equal(1, NaoLidas.Count)
+
+        Assert.True(da.GetById(Lida, 2))
+        Assert.True(da.Delete(Lida))
+        Dim Todas As New Collection
+        Assert.True(da.GetAll(Todas))
+        Assert.Equal({1}, Todas.Cast(Of ClasseORMMensagens).Select(Function(m) m.IDSeq))
+        da.CloseTable()
+    End Sub
+
+    Private Shared Function Horas(ByVal Colecao As Collection) As List(Of String)
+        Return Colecao.Cast(Of ClasseHorarioAgenda).Select(Function(h) h.Hora).ToList
+    End Function
+
+    <Fact>
+    Public Sub AgendaHorariosLivresReservaEBloqueio()
+        Dim Dia As Date
+        Dim Pasta = NovaClinica(Dia)
+        Dim Agenda As New ClasseAgendaMedica With {.DiretorioSistema = Pasta, .DiretorioDados = Pasta & "\DADOS"}
+        Agenda.Init(SampleClinic.ClinicaExemplo.AgendaMedico, "RECEPCAO")
+        Dim Data = Dia.ToString("dd/MM/yyyy")
+
+        Dim Livres = Horas(Agenda.ObterHorariosLivres(ClasseAgendaMedica.enumPreferenciaData.eDataNoDia, Data, ClasseAgendaMedica.enumPreferenciaHorario.eHorarioQualquerHorario, "", 1, 50, 30, 0))
+        Assert.Contains("08:00", Livres)
+        Assert.Contains("14:00", Livres)
+        Assert.DoesNotContain("08:30", Livres)
+        Assert.DoesNotContain("09:00", Livres)
+        Dim Feriado = SampleClinic.ClinicaExemplo.ProximoDiaUtil(Dia).ToString("dd/MM/yyyy")
+        Assert.Empty(Agenda.ObterHorariosLivres(ClasseAgendaMedica.enumPreferenciaData.eDataNoDia, Feriado, ClasseAgendaMedica.enumPreferenciaHorario.eHorarioQualquerHorario, "", 1, 50, 30, 0))
+
+        Assert.True(Agenda.ReservarHorario(Data, "10:00"))
+        Assert.False(Agenda.ReservarHorario(Data, "10:00"))
+        Assert.True(Agenda.BloquearHorario(Data, "10:30"))
+        Livres = Horas(Agenda.ObterHorariosLivres(ClasseAgendaMedica.enumPreferenciaData.eDataNoDia, Data, ClasseAgendaMedica.enumPreferenciaHorario.eHorarioQualquerHorario, "", 1, 50, 30, 0))
+        Assert.DoesNotContain("10:00", Livres)
+        Assert.DoesNotContain("10:30", Livres)
+        Assert.Contains("11:00", Livres)
+
+        ' Online: two morning and two afternoon slots a day (the INI's defaults), the holiday skipped
+        Dim Online = Agenda.ObterHorariosLivresAgendaOnLine(ClasseAgendaMedica.enumPreferenciaData.eDataIniciandoNoDia, Data, ClasseAgendaMedica.enumPreferenciaHorario.eHorarioQualquerHorario, "", 2, 100, 10).Cast(Of ClasseHorarioAgenda).ToList
+        Assert.Equal({"08:00", "09:30", "12:00", "14:00"}, Online.Where(Function(h) h.Data = Data).Select(Function(h) h.Hora))
+        Assert.DoesNotContain(Online, Function(h) h.Data = Feriado)
+        Assert.Equal(8, Online.Count)
+        Agenda.Finalizar()
+    End Sub
+
+    <Fact>
+    Public Sub UsuariosDoSistema()
+        Dim Dia As Date
+        Dim Pasta = NovaClinica(Dia)
+        Dim Base As New UsuariosBase(IO.Path.Combine(Pasta, "USUARIOS.INF"))
+        Base.CarregaUsuarios()
+        Assert.True(Base("drsilva").Medico)
+        Assert.True(Base("RECEPCAO").SuperUsuario)
+        Assert.False(Base("RECEPCAO").Medico)
+
+        Geral.InicializaSistema(Pasta)
+        Assert.Equal({"DRSILVA", "DRASOUZA", "RECEPCAO"}, Geral.Usuarios.Select(Function(u) u.NomeUsuario))
+        Dim Medico = Geral.ObtemUsuario("drsilva")
+        Assert.Equal("Joao da Silva", Medico.NomeCompleto)
+        Assert.Equal(1, Medico.CodMedico)
+        Assert.Equal("Cardiologista", Medico.NomeEspecialidade)
+        Geral.FinalizaSistema()
+    End Sub
+End Class
