@@ -22,9 +22,7 @@ Imports DoctorsOffice.Util
 Partial Public Class frmUsuarioRemoteServer
     Inherits System.Windows.Forms.Form
 
-    Private Const cSenhaAcessoManutencao As String = "<SENHA_MANUTENCAO>"
 
-    Private Const cSenhaDorreVex As String = "<SENHA_DORREVEX>"
 
 #Region "Variaveis"
 

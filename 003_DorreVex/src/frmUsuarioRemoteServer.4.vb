@@ -7,8 +7,6 @@ Partial Public Class frmUsuarioRemoteServer
 
 #Region " Constantes "
 
-    Private Const cIntervaloPingDoctorsINI As Int32 = 60
-    Private Const cSenhaAcessoManutencao = "SENHA_MANUTENCAO_AQUI"
 
 #End Region
 

@@ -15,8 +15,6 @@ Partial Public Class frmUsuarioRemoteServer
     Private Const cTempoIntervaloSMSAgendamentos As Integer = 45
     Private Const cTempoIntervaloWPPAgendamentos As Integer = 50
     Private Const cTempoIntervaloSMSAniversarios As Integer = 300
-    Private Const cIntervaloPingDoctorsINI As Integer = 60
-    Private Const cSenhaAcessoManutencao As String = "<SENHA_ACESSO_MANUTENCAO>"
 
 
     Private Function ObtemNomeTipoColuna(ByVal dr As BtrvDataReader, ByVal i As Integer) As String

@@ -14,7 +14,6 @@ Imports DorreVex.utilDiversos
 Partial Public Class frmUsuarioRemoteServer
     Inherits Form
 
-    Private Const cSenhaDorreVex As String = "<FTP_PASSWORD>"
 
 #Region "ATRIBUTOS"
 

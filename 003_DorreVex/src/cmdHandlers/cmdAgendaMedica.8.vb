@@ -162,18 +162,6 @@ Namespace cmdHandlers
 
         End Function
 
-        ''' <summary>
-        ''' Rejects Nothing, empty, and any character other than a letter, a digit or an underscore.
-        ''' Char.IsLetterOrDigit also accepts non-ASCII letters.
-        ''' </summary>
-        Private Shared Function NomeAgendaValido(nome As String) As Boolean
-            If String.IsNullOrEmpty(nome) Then Return False
-            For Each c As Char In nome
-                If Not (Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return False
-            Next
-            Return True
-        End Function
-
     End Class
 
 End Namespace

@@ -6,7 +6,7 @@ Namespace CALROLIA.Model
     ''' </summary>
     Public Class ormAgendaMedica
         Inherits ormBase
-        Implements IOrmDoctors(Of ormAgendaMedica)
+        Implements ImdlDoctors(Of ormAgendaMedica)
 
         Public Property Data As String
         Public Property Hora As String
@@ -169,7 +169,7 @@ Namespace CALROLIA.Model
         ''' Uses no state of this instance. It builds one object per row, in table order. An empty
         ''' table gives an empty list. Any row that fails conversion aborts the whole call.
         ''' </summary>
-        Public Function ConverteDataTableToList(ByVal dt As DataTable) As List(Of ormAgendaMedica) Implements IOrmDoctors(Of ormAgendaMedica).ConverteDataTableToList
+        Public Function ConverteDataTableToList(ByVal dt As DataTable) As List(Of ormAgendaMedica) Implements ImdlDoctors(Of ormAgendaMedica).ConverteDataTableToList
             Dim List As List(Of ormAgendaMedica)
 
             List = New List(Of ormAgendaMedica)

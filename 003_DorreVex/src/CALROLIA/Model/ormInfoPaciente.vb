@@ -4,7 +4,7 @@ Namespace CALROLIA.Model
     ''' </summary>
     Public Class ormInfoPaciente
         Inherits ormBase
-        Implements IOrmDoctors(Of ormInfoPaciente)
+        Implements ImdlDoctors(Of ormInfoPaciente)
 
         Public Property CodPaciente As Integer
         Public Property DtConsulta As String
@@ -80,7 +80,7 @@ Namespace CALROLIA.Model
         ''' Ignores this instance's state and builds one object per row, in table order. An empty
         ''' table gives an empty list, and a failing row aborts the call.
         ''' </summary>
-        Public Function ConverteDataTableToList(ByVal dt As DataTable) As List(Of ormInfoPaciente) Implements IOrmDoctors(Of ormInfoPaciente).ConverteDataTableToList
+        Public Function ConverteDataTableToList(ByVal dt As DataTable) As List(Of ormInfoPaciente) Implements ImdlDoctors(Of ormInfoPaciente).ConverteDataTableToList
             Dim List As List(Of ormInfoPaciente)
 
             List = New List(Of ormInfoPaciente)

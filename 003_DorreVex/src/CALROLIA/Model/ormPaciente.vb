@@ -1,6 +1,6 @@
 Namespace CALROLIA.Model
     Public Class ormPaciente
-        Inherits DorreVex.CALROLIA.Model.mdlBase
+        Inherits mdlBase
         Implements DorreVex.ImdlDoctors(Of ormPaciente)
 
 
