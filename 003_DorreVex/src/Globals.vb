@@ -51,6 +51,18 @@ Public Class Globals
     Public Shared Property PesquisaDesativado As Boolean
 
     Public Shared Property SMSModoLog As Boolean
+    Public Shared Property WPPModoLog As Boolean
+    ''' <summary>
+    ''' Automatic WhatsApp messages sent in batches: while EnvioDeMsgsAutEmLotesPausados_WPP is set,
+    ''' TamanhoDoLote_WPP messages go IntervaloEntreMensagens_WPP seconds apart, then sending waits
+    ''' IntervaloEntreLotes_WPP minutes. The counter and the next time are kept here.
+    ''' </summary>
+    Public Shared Property EnvioDeMsgsAutEmLotesPausados_WPP As Boolean
+    Public Shared Property TamanhoDoLote_WPP As Integer
+    Public Shared Property IntervaloEntreMensagens_WPP As Integer
+    Public Shared Property IntervaloEntreLotes_WPP As Integer
+    Public Shared Property ContadorEnviosMsgAut_WPP As Integer
+    Public Shared Property TempoProximoEnvioMsgAut_WPP As DateTime
     Public Shared Property IsDocServerAtivo As Boolean
     Public Shared Property BrCultureInfo As CultureInfo
     Public Shared Property UltimoUpdateINI As DateTime

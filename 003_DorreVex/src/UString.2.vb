@@ -218,43 +218,6 @@ Public Module UString
 
   End Function
 
-  ''' <summary>
-  ''' In this overload only space and comma delimit; parentheses are ordinary characters.
-  ''' </summary>
-  Public Function GetNextToken(ByVal Frase As StringBuilder, ByVal IndexPos As Integer) As String
-      Dim Token As New StringBuilder
-      Dim I, TamFrase As Integer
-
-      TamFrase = Frase.Length - 1
-      For I = IndexPos To TamFrase
-          Select Case Frase(I)
-              Case " "
-                  Exit For
-              Case ","
-                  If Token.Length = 0 Then Token.Append(Frase(I))
-                  Exit For
-              Case Else
-                  If Frase(I) = "'" Then
-                      Dim Terminar As Boolean = False
-                      Token.Append(Frase(I))
-                      I += 1
-                      While I <= TamFrase AndAlso Not Terminar
-                          Token.Append(Frase(I))
-                          If Frase(I) = "'" Then Terminar = True
-                          I = I + 1
-                      End While
-                      Exit For
-                  End If
-                  If Token.Length = 0 Then
-                      Token.Append(Frase(I))
-                  Else
-                      Exit For
-                  End If
-          End Select
-      Next
-      Return Token.ToString.ToUpper
-  End Function
-
   Public Function Crypt(ByVal Valor As String, ByVal Chave As String) As String
 
     'Uma String (CHAVE) eh usada para descriptografar o campo...

@@ -189,7 +189,7 @@ Public Class utilChatMensagem
 
         conversaORM.CodUsrAdmConversa = UsuarioAtivoSistema
 
-        If ZenleTro.utilGenerics.isCollection(UsuariosConversa) Then
+        If utilGenerics.isCollection(UsuariosConversa) Then
             colUsuarios = UsuariosConversa
         Else
             colUsuarios = New Collection

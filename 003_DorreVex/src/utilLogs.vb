@@ -191,6 +191,27 @@ Public Class utilLogs
 
         End Try
     End Sub
+    Public Shared Sub EscreveLogErroEnvioWPP(ByVal NomeClasse As String, NomeMetodo As String, Etapa As String, Resumo As String, CodIdSeqWPP As Integer, MensagemCompleta As String, Optional ExtraInfos As String = "")
+        logLinhaEscrever = ""
+
+        Try
+            MensagemCompleta = "Cod IDSEQ objeto WPP: " + CodIdSeqWPP.ToString + "- Erro: " + MensagemCompleta
+            Dim logLine As String = Now.ToString("yyyyMMdd") + "|" + Now.ToString("HH:mm:ss") + "|" + NomeClasse + "|" + NomeMetodo + "|" + Etapa + "|" + Resumo + "|" + MensagemCompleta + "|" + ExtraInfos
+
+            logLinhaEscrever = logLine
+            EscreveLogEmArquivo(EnumFormatoLog.eFormatoErro)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Writes Linha to the daily error-format log in the folder NomePastaLog.
+    ''' </summary>
+    Public Shared Sub EscreveLogEmArquivo(ByVal NomePastaLog As String, ByVal Linha As String)
+        logNomePastaLog = NomePastaLog
+        logLinhaEscrever = Linha
+        EscreveLogEmArquivo(EnumFormatoLog.eFormatoErro)
+    End Sub
     ''' <summary>
     ''' The JSON text is written as is, one line per call, to the daily -LOGSMS file.
     ''' </summary>

@@ -25,6 +25,7 @@ Public Class utilMacros
     Private ormConvenio As ClasseORMConvenios
 
     Private colConvenios As Collection
+    Private tabelasAbertas As Boolean
 
 
     ''' <summary>
@@ -150,7 +151,7 @@ Public Class utilMacros
     ''' Pos is 1-based. Example: ("a, b ,c", 2, ",") gives "b". The last field is always trimmed,
     ''' even with TrimValor False. A Pos below 1 or past the last field gives "".
     ''' </summary>
-    Public Function ObtemCamposSeparador(ByVal VStr As String, ByVal Pos As Integer, ByVal Separador As String, Optional ByVal TrimValor As Boolean = True) As String
+    Public Shared Function ObtemCamposSeparador(ByVal VStr As String, ByVal Pos As Integer, ByVal Separador As String, Optional ByVal TrimValor As Boolean = True) As String
         Dim P As Integer
         Dim Ini, I As Integer
 
@@ -614,6 +615,40 @@ Public Class utilMacros
         End If
 
         Return m
+    End Function
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Loads another patient into an instance made with New(): the tables open on the first call
+    ''' and stay open until FinalizaTabelas.
+    ''' </summary>
+    Public Sub InicializarDados(ByVal user As String, ByVal CodPaciente As Integer)
+        usuario = user
+        codigoPaciente = CodPaciente
+        ormPaciente = Nothing
+        ormGuia = Nothing
+        If Not tabelasAbertas Then tabelasAbertas = AbreArquivos()
+        If tabelasAbertas Then
+            Call GetPaciente()
+            Call GetInfoPaciente()
+        End If
+    End Sub
+
+    Public Sub FinalizaTabelas()
+        For Each db As ClasseDataAccess In {dbPaciente, dbGuia, dbConvenio}
+            If db IsNot Nothing Then db.CloseTable()
+        Next
+        tabelasAbertas = False
+    End Sub
+
+    ''' <summary>
+    ''' The appointment macros of a message sent through Meta's official API resolve as in
+    ''' ResolverMacrosNovasAgendamento.
+    ''' </summary>
+    Public Function ResolverMacrosNovasAgendamento_META(ByVal Mensagem As String, ByVal NomeAgenda As String, Optional DadosAgendamentoMDL As mdlAgendaMedica = Nothing, Optional DadosAgedamentoDTR As DataRow = Nothing) As String
+        Return ResolverMacrosNovasAgendamento(Mensagem, NomeAgenda, DadosAgendamentoMDL, DadosAgedamentoDTR)
     End Function
 
 End Class

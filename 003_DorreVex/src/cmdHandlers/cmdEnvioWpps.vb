@@ -75,6 +75,16 @@ Public Class cmdEnvioWpps
         eFalharam = 3
     End Enum
 
+    ''' <summary>
+    ''' Button types of a WhatsApp menu parameter (id;label;type;value). 0, the type of a missing
+    ''' one, is none of them.
+    ''' </summary>
+    Public Enum TipoBtnWpps
+        eTelefone = 1
+        eUrl = 2
+        eReply = 3
+    End Enum
+
 #Region "METODO PÚBLICO CHAMADO PELO DORREVEX"
     ''' <summary>
     ''' Entry point for server tasks. Parametros is split on ";" and read by position. A missing
