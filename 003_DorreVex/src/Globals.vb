@@ -96,6 +96,15 @@ Public Class Globals
             Return "4.10"
         End Get
     End Property
+
+    ''' <summary>
+    ''' The version the main window shows in its status bar.
+    ''' </summary>
+    Public Shared ReadOnly Property gVersao As String
+        Get
+            Return VersaoDorreVex
+        End Get
+    End Property
     ''' <summary>
     ''' The output uses single quotes, which makes it JavaScript-style text rather than strict JSON.
     ''' Only the URL and directory double their backslashes, and the call throws if either is

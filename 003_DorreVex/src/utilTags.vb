@@ -368,7 +368,7 @@ Public Class utilTags
     Private Sub InicializaDataAccess()
         If daTags Is Nothing Then
             daTags = New DoctorsOffice.Util.ClasseDataAccess
-            DoctorsOffice.Util.ClasseDataAccess.DataBasePath = DiretorioSistema & "\Dados"
+            DoctorsOffice.Util.ClasseDataAccess.DataBasePath = Principal.DiretorioSistema & "\Dados"
             daTags.Init(DoctorsOffice.Util.TabelasDoctors.enumTabelasDoctors.eTRNTags, DoctorsOffice.Util.ClasseDataAccess.enumDataBaseType.eDBBtrieveDRPATH, Nothing)
         End If
     End Sub

@@ -242,4 +242,20 @@ Module utilWebService
         End Try
     End Function
 
+    ''' <summary>
+    ''' Sends an e-mail through the cloud service's debug operation, signed with the day's key of
+    ''' this serial number. Remetente and IsHtml are not part of that operation. True when the
+    ''' service answers with status 0; a failure of the call gives False.
+    ''' </summary>
+    Public Function EnviaEmailViaWebServiceCalrolia(ByVal Destino As String, ByVal Assunto As String, ByVal Corpo As String, ByVal Remetente As String, ByVal IsHtml As Boolean) As Boolean
+        Try
+            Dim ns As String = utilGenerics.getNumerosFromString(NumeroSerieSistema)
+            Dim chave As String = DoctorsOffice.Util.AgendamentoOnline.AgOnlineKeys.getAPIPESPrivateKeyV2(ns, Now.ToString("yyyyMMdd"), True)
+            Dim ws As New ServicosDoctors.Servicos
+            Return ws.CalroliaApiEnviarDadosDebug(chave, ns, Destino, Assunto, Corpo).Status = 0
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
 End Module

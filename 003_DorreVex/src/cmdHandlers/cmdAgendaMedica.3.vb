@@ -396,6 +396,72 @@ Partial Public Class cmdAgendaMedica
          Return "erro;" & ex.Message
       End Try
    End Function
+
+   ''' <summary>
+   ''' A patient's answer from another channel (e.g. Meta's buttons): the appointment gets
+   ''' NovoStatus in Efetivada, the note Observacao before its old text, and Origem as who
+   ''' answered, with the date and time; with InsereMensagem the desk gets a Confirmacao ("C") or
+   ''' Cancelamento message. Results are "sucesso;..." or "erro;...".
+   ''' </summary>
+   Public Shared Function SetAlteraStatusAgendamento_EX(nomeAgenda As String, codAgend As Integer, NovoStatus As String, Observacao As String, InsereMensagem As Boolean, Origem As String) As String
+      Try
+         Dim dal As New dalAgendaMedica(cmd)
+         Dim SQL As String = "select * from AGENDA_" & New String(nomeAgenda.ToUpper.Where(Function(c) Char.IsLetterOrDigit(c) OrElse c = "_"c).ToArray) & " where CodAgendamento=" + codAgend.ToString
+         Dim RegAgenda As mdlAgendaMedica = dal.dbSelectToModel(SQL)
+         If RegAgenda Is Nothing OrElse RegAgenda.CodAgendamento <> codAgend Then Return "erro;Não foi possível obter os dados do agendamento"
+
+         RegAgenda.NomeAgenda = nomeAgenda.Trim.ToUpper
+         RegAgenda.Efetivada = NovoStatus
+         RegAgenda.UsrConfirmacao = Origem
+         RegAgenda.DtConfirmacao = Now.ToString("dd/MM/yyyy")
+         RegAgenda.HoraConfirmacao = Now.ToString("HH:mm")
+         RegAgenda.DtUltimaAlteracao = RegAgenda.DtConfirmacao
+         RegAgenda.HoraUltimaAlteracao = RegAgenda.HoraConfirmacao
+         RegAgenda.Observacao = Observacao & RegAgenda.Observacao
+         If dal.dbUpdate(RegAgenda) <= 0 Then Return "erro;Não foi possível atualizar os dados do agendamento"
+
+         utilArquivos.dbRegistraAlteracaoAgenda(RegAgenda.NomeAgenda, RegAgenda.Data, RegAgenda.Hora)
+         If InsereMensagem Then
+            Dim Msg As New ClasseORMMensagens
+            With Msg
+               .DataEnvio = Now.ToString("yyyyMMdd")
+               .DataMensagem = Now.ToString("yyyyMMdd")
+               .Urgente = "N"
+               .ValidaSomenteHoje = "N"
+               .ReceberRecibo = "N"
+               .EstacaoOrigem = RegAgenda.NomeAgenda
+               .Destino = "#AGENDA"
+               .TipoDestino = "U"
+               .Origem = "DORREVEX"
+               .Lida = "N"
+               .HoraEnvio = Now.ToString("HH:mm")
+               .HoraMensagem = Now.ToString("HH:mm")
+               .Mensagem = "Tipo=" & IIf(NovoStatus = "C", "Confirmacao", "Cancelamento") & ";NomeAgenda=" & RegAgenda.NomeAgenda & ";Agendamento=" & RegAgenda.CodAgendamento.ToString
+            End With
+            cmdMensagens.InsertMensagem(Msg)
+         End If
+         Return "sucesso;Registro alterado com sucesso"
+      Catch ex As Exception
+         Return "erro;" & ex.Message
+      End Try
+   End Function
+
+   ''' <summary>
+   ''' The web visit-type code (TipoAtendimento.Tipo: 1 consulta, 3 retorno) of an appointment's
+   ''' Tipo, which holds its CodTipoAtendimento. A Tipo that is no number, like "R", or a code
+   ''' not in the table gives 0.
+   ''' </summary>
+   Public Shared Function GetCodigoTipoAtendimentosWeb(Tipo As String) As Integer
+      If Not IsNumeric(Tipo) Then Return 0
+      If listaTiposAtendimentos Is Nothing OrElse listaTiposAtendimentos.Count = 0 Then
+         Dim dt As DataTable = dalGenerics.getDataTableFromSQL("select * from TipoAtendimento")
+         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then listaTiposAtendimentos = New ClasseORMTipoAtendimento().ConverteDataTableToList(dt)
+      End If
+      For Each tp As ClasseORMTipoAtendimento In listaTiposAtendimentos
+         If tp.CodTipoAtendimento = CInt(Tipo) Then Return tp.Tipo
+      Next
+      Return 0
+   End Function
 #End Region
 
 #Region "Set Confirma Agendamento SMS"

@@ -288,7 +288,7 @@ Namespace cmdHandlers
         End Function
 
         Public Shared Function ConvertFormatoDeDataTableParaString(dt As DataTable, ByRef msgRetorno As String) As Boolean
-            Dim sbFinal As New Text.StringBuilder
+            Dim sbFinal As New System.Text.StringBuilder
             Dim w(dt.Columns.Count - 1) As Integer
             Dim ColNome = ""
             Dim ColConteudo = ""
@@ -1651,7 +1651,7 @@ Namespace cmdHandlers
                     If ds IsNot Nothing AndAlso ds.Tables.Count > 0 Then
                         Dim strPosDiaLinha As String
                         Dim strPosAtributoLinha As String
-                        Dim sBuilder As New Text.StringBuilder()
+                        Dim sBuilder As New System.Text.StringBuilder()
                         Dim objResultado As New ServicosDoctors.ClasseResultado
                         Dim strOBSNaoEhCHK As String = ""
                         Dim intMaiorPos As Integer

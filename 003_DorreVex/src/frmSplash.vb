@@ -1,0 +1,6 @@
+''' <summary>
+''' Shown by Principal.Main while the program starts; Main closes it.
+''' </summary>
+Public Class frmSplash
+
+End Class
