@@ -98,7 +98,7 @@ Public Class utilBots
                 ' round-trip comparison below is what rejects these.
                 data_completa = DateSerial(lAno, lMes, lDia)
                 ' validação da data (os tres valores foram preenchidos corretamente?)
-                If Err.Number Or Not Year(data_completa) = lAno Or Not Month(data_completa) = lMes Or Not Day(data_completa) = lDia Then
+                If Err.Number Or Not Year(data_completa) = lAno Or Not Month(data_completa) = lMes Or Not DateAndTime.Day(data_completa) = lDia Then
                     Return False
                 Else
                     On Error GoTo 0
@@ -175,10 +175,10 @@ Public Class utilBots
             End If
             If msg.Contains("@PACIENTECPF") Then
                 Dim cpf As String = If(String.IsNullOrEmpty(obUltimoAtendimento?.PacienteCPF), "", obUltimoAtendimento.PacienteCPF.Trim)
-                ' Only lengths 11 or 14 go through FormatarCPF; any other length is inserted as
+                ' Only lengths 11 or 14 go through FormataCPF; any other length is inserted as
                 ' stored.
                 If cpf.Length = 11 Or cpf.Length = 14 Then
-                    cpf = FormatarCPF(cpf)
+                    cpf = FormataCPF(cpf)
                 End If
                 newMsg = newMsg.Replace("@PACIENTECPF", cpf)
             End If
@@ -696,6 +696,27 @@ Public Class utilBots
         Next
         Return retorno
     End Function
+    ''' <summary>
+    ''' dados: agenda, first and last date (dd/MM/yyyy), CPF and phone. True when the agenda has an
+    ''' appointment in the period whose TELEFONE or TELEFONE2 is that phone, or whose patient has
+    ''' that CPF in the guide table.
+    ''' </summary>
+    Private Shared Function VerificaPacienteComAgendamentoPorPeriodo(ByVal dados() As String) As Boolean
+        Dim ds As DataSet = cmdAgendaMedica.ObtemAgendamentosParaSMS({dados(0)}, dados(1), dados(2), "*")
+        If ds.Tables.Count = 0 Then Return False
+        Dim fone As String = utilGenerics.AjustaTelefoneCelular(dados(4), "")
+        Dim cpf As String = utilGenerics.getNumerosFromString(dados(3))
+        For Each r As DataRow In ds.Tables(0).Rows
+            If fone <> "" AndAlso (utilGenerics.AjustaTelefoneCelular(r("TELEFONE").ToString, "") = fone OrElse utilGenerics.AjustaTelefoneCelular(r("TELEFONE2").ToString, "") = fone) Then Return True
+            If cpf <> "" AndAlso Val(r("CODPACIENTE").ToString) <> 0 Then
+                For Each g As DataRow In dalGenerics.getDataTableFromSQL("select CPF from guia where CODPACIENTE=" & CInt(Val(r("CODPACIENTE").ToString)).ToString).Rows
+                    If utilGenerics.getNumerosFromString(g("CPF").ToString) = cpf Then Return True
+                Next
+            End If
+        Next
+        Return False
+    End Function
+
     Public Shared Function GetHorariosByAgenda(NomeAgenda As String, PacienteCPF As String, PacienteFone As String, ByRef temAgendamento As Boolean) As List(Of String)
         Dim listaAgendas As List(Of AgOnlineResumido) = GetListaAgendasOnline()
         Dim oAgenda As AgOnlineResumido

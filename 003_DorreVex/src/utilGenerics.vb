@@ -90,6 +90,11 @@ Public Module utilGenerics
         Return sb.ToString
     End Function
 
+    ''' <summary>Texto without the Caracter it ends with, repeated: ("C:\A\\", "\") gives "C:\A".</summary>
+    Public Function RTrimChar(ByVal Texto As String, ByVal Caracter As Char) As String
+        Return Texto.TrimEnd(Caracter)
+    End Function
+
     ''' <summary>A new GUID as text with braces, 38 characters, as the GUID fields hold it.</summary>
     Public Function GetGUID() As String
         Return Guid.NewGuid.ToString("B").ToUpper

@@ -72,7 +72,7 @@ Namespace cmdHandlers
         ''' </summary>
         Public Shared Sub EnviarSMSRespostaDaResposta(reg As DorreVex.CALROLIA.Model.mdlAgendaMedica, ConfirmouCancelamento As Boolean)
             Dim codComando As String = "0200"
-            Dim sms As DorreVex.cmdHandlers.cmdEnvioSMS = New cmdEnvioSMS
+            Dim sms As DorreVex.cmdEnvioSMS = New cmdEnvioSMS
             Dim orm As ClasseORMListaEnvioMensagens
             Dim db As ClasseDataAccess
 

@@ -100,7 +100,7 @@ Public Class cmdReceita
             Rce1 = My.Computer.FileSystem.ReadAllText(DiretorioSistema & "\Dados\RCE1.RTF")
 
             If (Rce1 <> "") Then
-                Dim mTXMacro As New DoctorsOffice.Util.utilMacros(Usuario, Convert.ToInt32(CodigoPaciente))
+                Dim mTXMacro As New utilMacros(Usuario, Convert.ToInt32(CodigoPaciente))
 
                 Rce1 = mTXMacro.SubstituiMacrosComuns(Rce1, 0, 0, 0)
 
