@@ -28,6 +28,9 @@ Public Class mdlZapAtendimentoAnterior
     Public Property FluxoUltimoKeyWord As String
     Public Property FluxoUltimaMensagem As String
     Public Property FluxoUltimoAtributoEsperado As String
+    Public Property FluxoUltimaMensagemEnviada As String
+    Public Property FluxoUltimaListaEnviada As String
+    Public Property ListaProfissionaisConveniosCBOS As List(Of String)
     Public Property UltimaMensagemCodigo As String
     Public Property DataHoraUltimaChegadaWebHook As String
     Public Property DataHoraUltimaEntregaDorreVex As String
@@ -58,6 +61,8 @@ Public Class mdlZapAtendimentoAnterior
         FluxoUltimoKeyWord = ""
         FluxoUltimaMensagem = ""
         FluxoUltimoAtributoEsperado = ""
+        FluxoUltimaMensagemEnviada = ""
+        FluxoUltimaListaEnviada = ""
         UltimaMensagemCodigo = ""
         DataHoraUltimaChegadaWebHook = ""
         DataHoraUltimaEntregaDorreVex = ""
@@ -92,6 +97,8 @@ Public Class mdlZapAtendimentoAnterior
                 Case "FluxoUltimoKeyWord" : FluxoUltimoKeyWord = row("VALOR").ToString.Trim
                 Case "FluxoUltimaMensagem" : FluxoUltimaMensagem = row("VALOR").ToString.Trim
                 Case "FluxoUltimoAtributoEsperado" : FluxoUltimoAtributoEsperado = row("VALOR").ToString.Trim
+                Case "FluxoUltimaMensagemEnviada" : FluxoUltimaMensagemEnviada = row("VALOR").ToString.Trim
+                Case "FluxoUltimaListaEnviada" : FluxoUltimaListaEnviada = row("VALOR").ToString.Trim
                 Case "UltimaMensagemCodigo" : UltimaMensagemCodigo = row("VALOR").ToString.Trim
                 Case "DataHoraUltimaChegadaWebHook" : DataHoraUltimaChegadaWebHook = row("VALOR").ToString.Trim
                 Case "DataHoraUltimaEntregaDorreVex" : DataHoraUltimaEntregaDorreVex = row("VALOR").ToString.Trim
@@ -165,6 +172,30 @@ Public Class mdlZapAtendimentoAnterior
             Return ""
         End If
     End Function
+    ''' <summary>
+    ''' The value of the entry the patient chose by its number in the last list sent, whose
+    ''' entries are "number;text;value": with "1;Cardiologia;225120;2;Pediatria;225124", "2"
+    ''' gives "225124". A number not in the list gives "".
+    ''' </summary>
+    Public Function GetValueFromKeyValuePair(ByVal Numero As String) As String
+        Dim itens() As String = FluxoUltimaListaEnviada.Split(";")
+        For i As Integer = 0 To itens.Length - 3 Step 3
+            If itens(i).Trim = Numero.Trim Then Return itens(i + 2).Trim
+        Next
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Age in whole years from PacienteDtNascimento (dd/MM/yyyy); 0 when that is no date.
+    ''' </summary>
+    Public Function GetIdadePaciente() As Integer
+        Dim dtNasc As Date
+        If Not Date.TryParseExact(PacienteDtNascimento, "dd/MM/yyyy", Nothing, Globalization.DateTimeStyles.None, dtNasc) Then Return 0
+        Dim idade As Integer = Today.Year - dtNasc.Year
+        If dtNasc.AddYears(idade) > Today Then idade -= 1
+        Return idade
+    End Function
+
     Public Function getEspecialidadeCBOInteger() As Integer
         Dim strCBO As Integer = 0
         ' Same rule as the insurance code: anything that is not an integer gives 0.

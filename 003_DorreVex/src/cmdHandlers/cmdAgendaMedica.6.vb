@@ -345,7 +345,7 @@ Partial Public Class cmdAgendaMedica
 
     End Function
 
-    Private Shared Function getTodasAgendas(Optional TipoRetorno As Integer = 0,
+    Friend Shared Function getTodasAgendas(Optional TipoRetorno As Integer = 0,
                                             Optional campos As String = "*")
 
         Dim cmd As New BtrvCommand("", conexao)

@@ -161,7 +161,7 @@ Namespace cmdHandlers
             End If
         End Function
 
-        Private Shared Function carregaImagem(ByVal Codigo As String) As Byte()
+        Friend Shared Function carregaImagem(ByVal Codigo As String) As Byte()
             Dim dt As New DataTable
             Dim dtImg As New DataTable
             Dim Sql As String = ""

@@ -92,6 +92,13 @@ Public Class dalProfissional
     End Function
 
     ''' <summary>
+    ''' Every professional of the table, as dbSelectToList gives them.
+    ''' </summary>
+    Public Function dbGetAll() As System.Collections.Generic.List(Of Model.mdlProfissional)
+        Return dbSelectToList("select * from " & Me.NomeTabelaDoctors)
+    End Function
+
+    ''' <summary>
     ''' Only the first row becomes a model. Returns Nothing when there are no rows or no connection.
     ''' </summary>
     Public Function dbSelectToModel(ByVal strSQL As String) As Model.mdlProfissional Implements IdalDoctors(Of Model.mdlProfissional).dbSelectToModel

@@ -27,6 +27,8 @@ Namespace CALROLIA.Model
         Public Property Status As String
         Public Property CodGrupo As Short
         Public Property Filler As String
+        Public Property Especialidade As String
+        Public Property Foto As String
 
         Public Sub New()
 
@@ -96,6 +98,47 @@ Namespace CALROLIA.Model
             Me.CodGrupo = obj.CodGrupo
             Me.Filler = obj.Filler
         End Sub
+
+        ''' <summary>
+        ''' From the professional's table record; CBOS_NOVO is CBOSv2X here.
+        ''' </summary>
+        Public Sub New(obj As DoctorsOffice.Util.Orms.ClasseORMProfissionais)
+            MyBase.New()
+
+            Me.CodProfissional = obj.CodProfissional
+            Me.Abreviatura = obj.Abreviatura
+            Me.NomeProfissional = obj.NomeProfissional
+            Me.CRM = obj.CRM
+            Me.CPF = obj.CPF
+            Me.FuncaoPrincipal = obj.FuncaoPrincipal
+            Me.TipoPessoa = obj.TipoPessoa
+            Me.Usuario = obj.Usuario
+            Me.Ativo = obj.Ativo
+            Me.CBOS = obj.CBOS
+
+            Me.Endereco = obj.Endereco
+            Me.CBOSv2X = obj.CBOS_NOVO
+            Me.Municipio = obj.Municipio
+            Me.UF = obj.UF
+            Me.IBGE = obj.IBGE
+            Me.CEP = obj.CEP
+            Me.CNES = obj.CNES
+            Me.TipoLogradouro = obj.TipoLogradouro
+            Me.UFCRM = obj.UFCRM
+            Me.SiglaConselho = obj.SiglaConselho
+            Me.CodMedico = obj.CodMedico
+
+            Me.Status = obj.Status
+            Me.CodGrupo = obj.CodGrupo
+            Me.Filler = obj.Filler
+        End Sub
+
+        ''' <summary>
+        ''' The specialty named by a CBO code, from the CBO list.
+        ''' </summary>
+        Public Function obtemEspecialidade(ByVal CBOS As Integer) As String
+            Return DoctorsOffice.Util.utilCBO.getDescricaoCBOByCod(CBOS)
+        End Function
 
         Public Function ConverteDataTableToList(dt As DataTable) As List(Of mdlProfissional) Implements ImdlDoctors(Of mdlProfissional).ConverteDataTableToList
             Dim p As mdlProfissional
