@@ -1413,7 +1413,7 @@ Namespace cmdHandlers
             DoctorsOffice.Util.ClasseDataAccess.DataBasePath = DiretorioDadosPublico
             If Not dbTipoAtendimento.Init(DoctorsOffice.Util.TabelasDoctors.enumTabelasDoctors.TipoAtendimento, DoctorsOffice.Util.ClasseDataAccess.enumDataBaseType.DBM4D, Nothing) Then Return False
 
-            If (dbTipoAtendimento IsNot Nothing) AndAlso (Not dbTipoAtendimento.Table.IsOpen) Then dbTipoAtendimento.Table.Open("", Global.PribeVio.BtrvTable.eOpenMode.eoNormal)
+            If (dbTipoAtendimento IsNot Nothing) AndAlso (Not dbTipoAtendimento.Table.IsOpen) Then dbTipoAtendimento.Table.Open("", Global.PribeVio.BtrvTable.eOpenMode.Normal)
 
             Return True
         End Function
