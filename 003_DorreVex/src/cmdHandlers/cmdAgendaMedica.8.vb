@@ -72,7 +72,7 @@ Namespace cmdHandlers
         ''' </summary>
         Public Shared Sub EnviarSMSRespostaDaResposta(reg As DorreVex.CALROLIA.Model.mdlAgendaMedica, ConfirmouCancelamento As Boolean)
             Dim codComando As String = "0200"
-            Dim sms As DorreVex.cmdHandlers.cmdEnvioSMS = New cmdEnvioSMS
+            Dim sms As DorreVex.cmdEnvioSMS = New cmdEnvioSMS
             Dim orm As ClasseORMListaEnvioMensagens
             Dim db As ClasseDataAccess
 
@@ -160,18 +160,6 @@ Namespace cmdHandlers
             End Try
             Return res
 
-        End Function
-
-        ''' <summary>
-        ''' Rejects Nothing, empty, and any character other than a letter, a digit or an underscore.
-        ''' Char.IsLetterOrDigit also accepts non-ASCII letters.
-        ''' </summary>
-        Private Shared Function NomeAgendaValido(nome As String) As Boolean
-            If String.IsNullOrEmpty(nome) Then Return False
-            For Each c As Char In nome
-                If Not (Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return False
-            Next
-            Return True
         End Function
 
     End Class
