@@ -44,7 +44,7 @@ Public Class frmTxConverter
         ' The name has one-second resolution, so calls within the same second share a file.
         Dim Arquivo As String = DiretorioTemp & "laudo_" & Now.ToString("yyyyMMddHHmmss")
         TxConversor.ImageSaveMode = 1
-        TxConversor.LoadSaveAttribute(25) = 1
+        TxConversor.set_LoadSaveAttribute(25, 1)
         Try
             Select Case TipoTextoSaida
                 Case EnumTipoTexto.eAnsiText
