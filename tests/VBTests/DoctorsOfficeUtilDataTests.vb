@@ -44,6 +44,7 @@ Public Class DoctorsOfficeUtilDataTests
         Assert.True(da.GetAll(Todas))
         Assert.Equal({1}, Todas.Cast(Of ClasseORMMensagens).Select(Function(m) m.IDSeq))
         da.CloseTable()
+        IO.Directory.Delete(Pasta, True)
     End Sub
 
     Private Shared Function Horas(ByVal Colecao As Collection) As List(Of String)
@@ -80,6 +81,7 @@ Public Class DoctorsOfficeUtilDataTests
         Assert.DoesNotContain(Online, Function(h) h.Data = Feriado)
         Assert.Equal(8, Online.Count)
         Agenda.Finalizar()
+        IO.Directory.Delete(Pasta, True)
     End Sub
 
     <Fact>
@@ -99,5 +101,6 @@ Public Class DoctorsOfficeUtilDataTests
         Assert.Equal(1, Medico.CodMedico)
         Assert.Equal("Cardiologista", Medico.NomeEspecialidade)
         Geral.FinalizaSistema()
+        IO.Directory.Delete(Pasta, True)
     End Sub
 End Class
