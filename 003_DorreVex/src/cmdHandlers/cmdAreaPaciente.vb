@@ -26,7 +26,7 @@ Public Class cmdAreaPaciente
 #Region "IniciaDB"
 
     Private Shared Sub dbAgendaMedica_CreateNewObject(ByRef Obj As Object) Handles dbAgendaMedica.CreateNewObject
-        Obj = New ClasseORMAgendaMedica
+        Obj = New Orms.ClasseORMAgendaMedica
     End Sub
 
     Private Shared Sub dbPaciente_CreateNewObject(ByRef Obj As Object) Handles dbPaciente.CreateNewObject
@@ -335,7 +335,7 @@ Public Class cmdAreaPaciente
     Protected Shared Function possuiAgendamentoHoje(ByVal colAgendamentos As Collection) As Boolean
         Try
             If colAgendamentos IsNot Nothing Then
-                For Each agenda As ClasseORMAgendaMedica In colAgendamentos
+                For Each agenda As Orms.ClasseORMAgendaMedica In colAgendamentos
                     If agenda.Data = Now.ToString("dd/MM/yyyy") Then
                         Return True
                     End If
@@ -550,7 +550,7 @@ Public Class cmdAreaPaciente
                                             qtdPreConsultas += 1
                                         Else
 
-                                            For Each ag As ClasseORMAgendaMedica In colAgendamentosAtuais
+                                            For Each ag As Orms.ClasseORMAgendaMedica In colAgendamentosAtuais
                                                 If ag.Data = Now.ToString("dd/MM/yyyy") Then
                                                     Dim tipos As String() = ag.Tipo.Split("/")
                                                     If tipos.Length > 1 Then
@@ -769,7 +769,7 @@ Public Class cmdAreaPaciente
                                 Else
 
                                     Dim qtdPreConsulta As Integer = 0
-                                    For Each ag As ClasseORMAgendaMedica In colAgendamentos
+                                    For Each ag As Orms.ClasseORMAgendaMedica In colAgendamentos
                                         If ag.Data = Now.ToString("dd/MM/yyyy") Then
                                             Dim tipos As String() = ag.Tipo.Split("/")
                                             If tipos.Length > 1 Then
@@ -1001,7 +1001,7 @@ Public Class cmdAreaPaciente
                     Dim ormPaciente As New ClasseORMPacientes
                     Dim ormInfoPaciente As New ClasseORMInfoPaciente
 
-                    Dim ormAgMedica As New ClasseORMAgendaMedica
+                    Dim ormAgMedica As New Orms.ClasseORMAgendaMedica
 
                     msgetapa = "005"
                     If dbAgendaMedica.GetById(ormAgMedica, codigoAgendamento) Then
@@ -1011,7 +1011,7 @@ Public Class cmdAreaPaciente
                             dt = criaDtRetorno_PacienteCompleto()
 
                             ormAgMedica.NomeAgenda = nomeAgendaUsuario
-                            Dim lista As New List(Of ClasseORMAgendaMedica)
+                            Dim lista As New List(Of Orms.ClasseORMAgendaMedica)
                             lista.Add(ormAgMedica)
 
                             msgetapa = "007"
@@ -1499,9 +1499,9 @@ Public Class cmdAreaPaciente
 
     Private Shared Sub insereAgendamentosInfo_in_DataRow(ByVal colAgendamentos As Collection, ByRef dr As DataRow)
         If Not colAgendamentos Is Nothing AndAlso colAgendamentos.Count > 0 Then
-            Dim mdlAgendamentosInfo As New List(Of ClasseORMAgendaMedica)
+            Dim mdlAgendamentosInfo As New List(Of Orms.ClasseORMAgendaMedica)
             dr("NumAgendamentosProximos") = colAgendamentos.Count
-            For Each agendamento As ClasseORMAgendaMedica In colAgendamentos
+            For Each agendamento As Orms.ClasseORMAgendaMedica In colAgendamentos
                 If agendamento.Data = Now.ToString("dd/MM/yyyy") Then
                     dr("PossuiAgendamentoHoje") = True
                 End If
@@ -1517,14 +1517,14 @@ Public Class cmdAreaPaciente
     End Sub
     Private Shared Sub insereAgendamentosInfo_in_DataRow(ByVal dictAgendamentos As Dictionary(Of String, Collection), ByRef dr As DataRow, ByVal nomeAgenda As String)
         If Not dictAgendamentos Is Nothing AndAlso dictAgendamentos.Count > 0 Then
-            Dim mdlAgendamentosInfo As New List(Of ClasseORMAgendaMedica)
+            Dim mdlAgendamentosInfo As New List(Of Orms.ClasseORMAgendaMedica)
             Dim totalEventos As Integer = 0
             dr("PossuiAgendamentoHoje") = False
             For Each d As KeyValuePair(Of String, Collection) In dictAgendamentos
                 Dim col As New Collection
                 col = d.Value
                 totalEventos = totalEventos + col.Count
-                For Each agenda As ClasseORMAgendaMedica In col
+                For Each agenda As Orms.ClasseORMAgendaMedica In col
                     If agenda.Data = Now.ToString("dd/MM/yyyy") Then
                         dr("PossuiAgendamentoHoje") = True
                     End If

@@ -837,7 +837,7 @@ Public Class cmdEnvioPesquisa
         End If
 
         Try
-            If dbPesquisa.GetByFilter(colecao, True, 50, "*", filtro, "", By_.ASC) Then
+            If dbPesquisa.GetByFilter(colecao, True, 50, "*", filtro, "") Then
                 Return True
             Else
                 If dbPesquisa.LastError = 9 Then
