@@ -79,10 +79,14 @@ Public Class CALROLIAMemoryTable
         ListaIndices.Add(X)
     End Sub
     Public Sub AddRow(ByVal FieldName As String, ByVal FieldValue As Object)
-        Me.NewRow()(FieldName) = FieldValue
+        Dim lrow As DataRow = NewRow()
+        lrow.Item(FieldName) = FieldValue
+        Rows.Add(lrow)
     End Sub
     Public Sub AddRow(ByVal FieldIndex As Integer, ByVal FieldValue As Object)
-        Me.NewRow()(FieldIndex) = FieldValue
+        Dim lrow As DataRow = NewRow()
+        lrow.Item(FieldIndex) = FieldValue
+        Rows.Add(lrow)
     End Sub
 
     Public ReadOnly Property IsIndexed() As Boolean Implements IBtrvTable.IsIndexed
