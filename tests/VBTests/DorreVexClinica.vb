@@ -1,0 +1,65 @@
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' One sample clinic (stubs/SampleClinic) for the DorreVex tests, with the globals set and the main
+''' form made on it as Principal.Main does. The tests of the "DorreVex" collection share it and run one
+''' at a time, since the handlers work on shared state (Principal.Cn, Globals).
+''' </summary>
+Public Class DorreVexClinica
+    Implements IDisposable
+
+    Public Const NS As String = "DO000001-0001/1"
+    Public ReadOnly Pasta As String = IO.Path.Combine(IO.Path.GetTempPath(), "dorrevex" & Guid.NewGuid().ToString("N"))
+    Public ReadOnly Form As DorreVex.frmUsuarioRemoteServer
+
+    Public Sub New()
+        SampleClinic.ClinicaExemplo.Cria(Pasta, Today)
+        DorreVex.Globals.BrCultureInfo = New Globalization.CultureInfo("pt-BR")
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = DorreVex.Globals.BrCultureInfo
+        Globalization.CultureInfo.DefaultThreadCurrentUICulture = DorreVex.Globals.BrCultureInfo
+        Threading.Thread.CurrentThread.CurrentCulture = DorreVex.Globals.BrCultureInfo
+        Threading.Thread.CurrentThread.CurrentUICulture = DorreVex.Globals.BrCultureInfo
+        ' The form reads Windows' Run key of the machine: Mono keeps that registry in the folder named
+        ' by MONO_REGISTRY_PATH, here the test's own.
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", IO.Path.Combine(Pasta, "registry"))
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run").Close()
+        Dim Cfg As New DorreVex.ConfiguracaoDoctors
+        DorreVex.Principal.DiretorioSistema = Pasta
+        DorreVex.Principal.NS = NS
+        DorreVex.Globals.CFGDoctors = Cfg
+        DorreVex.Globals.NumeroSerieSistema = NS
+        DorreVex.Globals.DiretorioSistema = Pasta
+        DorreVex.Globals.UrlWSCalrolia = "http://localhost:23785/servicos.asmx"
+        DorreVex.Globals.SetaDatasDefault(1900, 1, 1)
+        Form = New DorreVex.frmUsuarioRemoteServer(NS, Pasta, Cfg, DorreVex.Globals.UrlWSCalrolia, False, False)
+    End Sub
+
+    ''' <summary>Runs a task through the form's own dispatch (ExecutarComandos).</summary>
+    Public Function Executar(ByVal TipoComando As String, ByVal Comando As String, Optional ByVal Parametros As String = "", Optional ByVal Usuario As String = "") As Byte()
+        Threading.Thread.CurrentThread.CurrentCulture = DorreVex.Globals.BrCultureInfo
+        Dim Tarefa As New DorreVex.ServicosDoctors.ClasseTarefa With {.TipoComando = TipoComando, .Comando = Comando, .Parametros = Parametros, .Usuario = Usuario}
+        Dim Args() As Object = {Tarefa, 0, 0}
+        Dim Metodo = GetType(DorreVex.frmUsuarioRemoteServer).GetMethod("ExecutarComandos", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Return CType(Metodo.Invoke(Form, Args), Byte())
+    End Function
+
+    Public Function ExecutarTexto(ByVal TipoComando As String, ByVal Comando As String, Optional ByVal Parametros As String = "", Optional ByVal Usuario As String = "") As String
+        Dim Bytes = Executar(TipoComando, Comando, Parametros, Usuario)
+        Return If(Bytes Is Nothing, Nothing, Text.Encoding.UTF8.GetString(Bytes))
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Form.Dispose()
+        DorreVex.Principal.Cn.Close()
+        Try
+            IO.Directory.Delete(Pasta, True)
+        Catch
+        End Try
+    End Sub
+End Class
+
+<CollectionDefinition("DorreVex")>
+Public Class DorreVexCollection
+    Implements ICollectionFixture(Of DorreVexClinica)
+End Class
