@@ -213,14 +213,14 @@ Partial Public Class frmUsuarioRemoteServer
                     Dim Medico As Boolean = CBool(Tabela.Tables(0).Rows(0).Item("Medico"))
                     Dim Administrador As Boolean = CBool(Tabela.Tables(0).Rows(0).Item("Administrador"))
                     If Medico And (Not Administrador) Then
-                        Where += " AND NomeUsrMedico='" + Replace(Usuario.ToUpper, "'", "''") + "'"
+                        Where += IIf(Where <> "", " AND ", "") + "NomeUsrMedico='" + Replace(Usuario.ToUpper, "'", "''") + "'"
                     End If
                 End If
             Catch ex As Exception
             End Try
         End If
 
-        Comando = "Select " + ListaCampos + " from PACIENTE " + Join + " Where " + Where + Ordem
+        Comando = "Select " + ListaCampos + " from PACIENTE " + Join + IIf(Where <> "", " Where " + Where, "") + Ordem
 
         Return ExecutaSQL(Comando, Linhas, Tamanho)
     End Function

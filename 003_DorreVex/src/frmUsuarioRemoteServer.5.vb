@@ -267,6 +267,7 @@ Partial Public Class frmUsuarioRemoteServer
 
     Public Function getObjetoWSCliente(ByRef objCliente As ServicosDoctors.ClasseCliente, Optional IncluirAgendas As Boolean = False, Optional IncluirMedicos As Boolean = False) As Boolean
         Dim lstAgendas As New List(Of AgOnlineResumido)
+        If objCliente Is Nothing Then objCliente = New ServicosDoctors.ClasseCliente
         Try
 
             'Parte comum a qualquer versao
@@ -409,12 +410,11 @@ Partial Public Class frmUsuarioRemoteServer
     End Function
 
     Private Function ObtemArquivoImagemDisco(ByVal Arquivo As String, ByVal LarguraImagem As Integer, ByVal AlturaImagem As Integer, ByRef Tamanho As Integer) As Byte()
-        Arquivo = Arquivo.ToUpper
-        Arquivo = Arquivo.Replace("@DIRETORIOSISTEMA", DiretorioSistema)
+        Arquivo = Replace(Arquivo, "@DIRETORIOSISTEMA", DiretorioSistema, Compare:=CompareMethod.Text)
         Try
             Dim conteudo() As Byte = Nothing
             If LarguraImagem <> 0 And AlturaImagem <> 0 Then
-                Using img As Image = Image.FromFile(Arquivo)
+                Using img As Image = Image.FromFile(Path.GetFullPath(Arquivo))
                     If Not img Is Nothing Then
                         Dim ms As New MemoryStream
                         Dim m As Image = img.GetThumbnailImage(LarguraImagem, AlturaImagem, Nothing, Nothing)
@@ -481,7 +481,7 @@ Partial Public Class frmUsuarioRemoteServer
             Dim c As Integer
             'Adiciona o tamanho da tag de separação de imagem
             imgBytes = System.Text.Encoding.UTF8.GetBytes("<IMG>")
-            Dim buffer(Tam + (imgBytes.Length * (qtdeImagens - 1))) As Byte
+            Dim buffer(Tam + (imgBytes.Length * (ArquivosInformados.Length - 1))) As Byte
             For i = 0 To ArquivosInformados.Length - 1
                 If BFImagens(i) IsNot Nothing Then
                     c = CType(BFImagens(i), Byte()).Length
@@ -501,7 +501,7 @@ Partial Public Class frmUsuarioRemoteServer
     Private Function CaminhoNaPastaImagens(ByVal Nome As String) As String
         Try
             Dim Pasta As String = DiretorioSistema & "\DADOS\IMAGENS\"
-            Dim Base As String = Path.GetFullPath(Pasta).TrimEnd("\"c) & "\"
+            Dim Base As String = Path.GetFullPath(Pasta).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
             Dim Caminho As String = Path.GetFullPath(Pasta & Nome)
             If Not Caminho.StartsWith(Base, StringComparison.OrdinalIgnoreCase) Then Return Nothing
             Return Caminho

@@ -122,6 +122,27 @@ Public Module ClinicaExemplo
             {"IDSeq", 1, "Destino", AgendaMedico, "TipoDestino", "U", "Origem", "RECEPCAO", "HoraEnvio", "08:15", "DataEnvio", DataBase.ToString("yyyyMMdd"),
              "Urgente", "N", "DataMensagem", DataBase.ToString("yyyyMMdd"), "HoraMensagem", "08:15", "TipoMensagem", "M", "Lida", "N", "CodPaciente", 1,
              "Mensagem", "Paciente Ana Pereira aguardando na recepcao"})
+
+        ' For the main form's own commands: the version installed (read as the current table layouts,
+        ' GUIA and MENSAGEM), a chart photo of patient 3 (DADOS\FOTOS\<last digit>\<code><counter>.JPG)
+        ' and a picture in DADOS\IMAGENS
+        File.AppendAllLines(Path.Combine(PastaSistema, "DOCTORS.INI"), {"[Instalacao]", "UltimaVersaoInstalada=6.0"})
+        Directory.CreateDirectory(Path.Combine(Dados, "FOTOS", "3"))
+        Directory.CreateDirectory(Path.Combine(Dados, "IMAGENS"))
+        Using Foto As New Drawing.Bitmap(4, 4)
+            Foto.Save(Path.Combine(Dados, "FOTOS", "3", "00000301.JPG"), Drawing.Imaging.ImageFormat.Jpeg)
+            Foto.Save(Path.Combine(Dados, "IMAGENS", "LOGO.JPG"), Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        ' ... and each patient's phonetic name (NomeFonetico), which the name search reads
+        Dim Pacientes As New BtrvTable(Path.Combine(Dados, "PACIENTE.DAT"), TabelasDoctors.Pacientes)
+        Pacientes.OpenTable()
+        Dim Status As Integer = Pacientes.MoveFirst()
+        Do While Status = 0
+            Pacientes.FieldValue("NomeFonetico") = ZenleTro.UString.StringFonetica(CStr(Pacientes.FieldValue("Nome")).Trim)
+            Pacientes.Update()
+            Status = Pacientes.MoveNext()
+        Loop
+        Pacientes.CloseTable()
     End Sub
 
     ''' <summary>Makes Arquivo an empty table of TableDef's layout (the engine stand-in resolves Windows-style paths).</summary>
