@@ -1718,6 +1718,7 @@ Public Class BtrvQuery
                     For I = 0 To J - 1
                         VetUpdate(I).Exp = VetCampos(I).Trim(" ", "'")
                         VetUpdate(I).FieldIndex = I
+                        VetUpdate(I).FieldName = Nothing
                         VetUpdate(I).TableIndex = 0
                         VetUpdate(I).ExpressaoConstante = True
                     Next

@@ -143,7 +143,7 @@ Partial Public Class frmUsuarioRemoteServer
                 Else
                     Dim sb As New System.Text.StringBuilder
                     sb.Append("{")
-                    sb.Append("'ERRO':'Comando inválido. Deve estar no formato RAIZ|SUBPASTA'")
+                    sb.Append("'ERRO':'Comando inválido. Deve estar no formato RAIZ|SUBPASTA',")
                     sb.Append("'ComandoEnviado':'" & Tarefa.Comando.Trim & "'")
                     sb.Append("}")
                     r = sb.ToString

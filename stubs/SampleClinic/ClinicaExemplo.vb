@@ -124,10 +124,12 @@ Public Module ClinicaExemplo
              "Mensagem", "Paciente Ana Pereira aguardando na recepcao"})
 
         ' For the main form's own commands: the version installed (read as the current table layouts,
-        ' GUIA and MENSAGEM), a chart photo of patient 3 (DADOS\FOTOS\<last digit>\<code><counter>.JPG)
+        ' GUIA and MENSAGEM), the chart-photo folders with a photo of patient 3 (DADOS\FOTOS\<last digit>\<code><counter>.JPG)
         ' and a picture in DADOS\IMAGENS
         File.AppendAllLines(Path.Combine(PastaSistema, "DOCTORS.INI"), {"[Instalacao]", "UltimaVersaoInstalada=6.0"})
-        Directory.CreateDirectory(Path.Combine(Dados, "FOTOS", "3"))
+        For Digito As Integer = 0 To 9
+            Directory.CreateDirectory(Path.Combine(Dados, "FOTOS", Digito.ToString))
+        Next
         Directory.CreateDirectory(Path.Combine(Dados, "IMAGENS"))
         Using Foto As New Drawing.Bitmap(4, 4)
             Foto.Save(Path.Combine(Dados, "FOTOS", "3", "00000301.JPG"), Drawing.Imaging.ImageFormat.Jpeg)
