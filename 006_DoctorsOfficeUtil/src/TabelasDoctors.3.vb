@@ -161,6 +161,27 @@ Partial Public Class TabelasDoctors
         boxer.AddField("Saldo", TBtrieveFieldType.IntegerPuro, 212, 4)
         boxer.AddField("SenhaSite", TBtrieveFieldType.Caracteres, 216, 10)
 
+        ' The version 6 fields that BUSCAR_PACIENTE and ClasseORMInfoPaciente read, named as the ORM
+        ' names them; their sizes are this catalogue's own.
+        boxer.AddField("CartaoNacionalSaude", TBtrieveFieldType.Caracteres, 226, 20)
+        boxer.AddField("ProfissaoPai", TBtrieveFieldType.Caracteres, 246, 30)
+        boxer.AddField("ProfissaoMae", TBtrieveFieldType.Caracteres, 276, 30)
+        boxer.AddField("PaiPaciente", TBtrieveFieldType.Caracteres, 306, 50)
+        boxer.AddField("IndicacaoPaciente", TBtrieveFieldType.Caracteres, 356, 50)
+        boxer.AddField("MaePaciente", TBtrieveFieldType.Caracteres, 406, 50)
+        boxer.AddField("ParentescoIndicacao", TBtrieveFieldType.Caracteres, 456, 20)
+        boxer.AddField("FoneAdicional2", TBtrieveFieldType.Caracteres, 476, 20)
+        boxer.AddField("TipoFoneAdicional2", TBtrieveFieldType.Caracteres, 496, 15)
+        boxer.AddField("ZAPFone1", TBtrieveFieldType.Caracteres, 511, 1)
+        boxer.AddField("ZAPFone2", TBtrieveFieldType.Caracteres, 512, 1)
+        boxer.AddField("ZAPFone3", TBtrieveFieldType.Caracteres, 513, 1)
+        boxer.AddField("FoneSMS", TBtrieveFieldType.Caracteres, 514, 20)
+        boxer.AddField("OperadoraFone1", TBtrieveFieldType.Caracteres, 534, 15)
+        boxer.AddField("OperadoraFone2", TBtrieveFieldType.Caracteres, 549, 15)
+        boxer.AddField("OperadoraFone3", TBtrieveFieldType.Caracteres, 564, 15)
+        boxer.AddField("NomeSocial", TBtrieveFieldType.Caracteres, 579, 50)
+        boxer.AddField("Filler", TBtrieveFieldType.Caracteres, 629, 100)
+
         boxer.AddIndex("CodPaciente", 0, "CodPaciente")
         boxer.AddIndex("Matricula", 1, "Matricula")
         boxer.AddIndex("AlteracaoPaciente", 2, "AlteracaoPaciente")

@@ -107,9 +107,13 @@ Public Class DorreVexComandosTests
         Assert.StartsWith("Nome de tabela inválido", Erro)
     End Sub
 
-    ' By phonetic name; a doctor who is not an administrator sees only his own patients, also with no filter
+    ' By code with all fields (guide, insurance, notes); by phonetic name; a doctor who is not an
+    ' administrator sees only his own patients, also with no filter
     <Fact>
     Public Sub BuscarPaciente_PorNome_VisibilidadeDoMedico()
+        Dim Ana As String = Texto("BUSCAR_PACIENTE", "1", "", "RECEPCAO")
+        Assert.Contains("|CARTAONACIONALSAUDE,String,20|", Ana)
+        Assert.Contains("|ANA PEREIRA|0001234500|12/2030||12345678909|ana@exemplo.com|", Ana)
         Assert.EndsWith(vbLf & "ANA PEREIRA|1|12345678909" & vbLf, Texto("BUSCAR_PACIENTE", "ana", "Nome,CodPaciente,CPF", "RECEPCAO"))
         Assert.DoesNotContain("CARLA", Texto("BUSCAR_PACIENTE", "CARLA", "Nome", "DRSILVA"))
         Assert.Equal("NOME,String,50" & vbLf & "ANA PEREIRA" & vbLf & "BRUNO COSTA" & vbLf, Texto("BUSCAR_PACIENTE", "", "Nome", "DRSILVA"))
