@@ -32,6 +32,7 @@ Public Class DorreVexClinica
         DorreVex.Globals.DiretorioSistema = Pasta
         DorreVex.Globals.UrlWSCalrolia = "http://localhost:23785/servicos.asmx"
         DorreVex.Globals.SetaDatasDefault(1900, 1, 1)
+        DorreVex.Globals.UpdateINIVariables()
         Form = New DorreVex.frmUsuarioRemoteServer(NS, Pasta, Cfg, DorreVex.Globals.UrlWSCalrolia, False, False)
     End Sub
 

@@ -12,8 +12,6 @@ Public Class DorreVexComandosTests
 
     Public Sub New(ByVal Clinica As DorreVexClinica)
         Me.Clinica = Clinica
-        ' As Principal.Main does: the installed version the commands read (current table layouts)
-        DorreVex.Globals.UpdateINIVariables()
     End Sub
 
     Private Function Campo(ByVal Nome As String) As FieldInfo
