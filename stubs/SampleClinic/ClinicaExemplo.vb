@@ -124,8 +124,8 @@ Public Module ClinicaExemplo
              "Mensagem", "Paciente Ana Pereira aguardando na recepcao"})
 
         ' For the main form's own commands: the version installed (read as the current table layouts,
-        ' GUIA and MENSAGEM), the chart-photo folders with a photo of patient 3 (DADOS\FOTOS\<last digit>\<code><counter>.JPG)
-        ' and a picture in DADOS\IMAGENS
+        ' GUIA and MENSAGEM), the chart-photo folders DADOS\FOTOS\<last digit of the code> with a photo
+        ' of patient 3 (<code 000000><counter 00>.JPG) and a picture in DADOS\IMAGENS
         File.AppendAllLines(Path.Combine(PastaSistema, "DOCTORS.INI"), {"[Instalacao]", "UltimaVersaoInstalada=6.0"})
         For Digito As Integer = 0 To 9
             Directory.CreateDirectory(Path.Combine(Dados, "FOTOS", Digito.ToString))
