@@ -278,4 +278,145 @@ Partial Public Class TabelasDoctors
 
 	End Function
 
+	' The survey tables (cmdEnvioPesquisa, cmdAgendaMedica): fields as their ORMs name them.
+	Public Shared Function Pesquisa() As BtrvTableDef
+
+		Dim tabela As New BtrvTableDef
+
+		tabela.DefaultTableName = "Pesquisa"
+		tabela.DefaultFileName = "PESQUISA.DAT"
+
+		tabela.AddField("CodPesquisa", TBtrieveFieldType.FT_LONG, 0, 4, enumFlagsCampoTableDef._AUTO_INCREMENT, 0)
+		tabela.AddField("CodPaciente", TBtrieveFieldType.FT_LONG, 4, 4)
+		tabela.AddField("CodModeloPesquisa", TBtrieveFieldType.FT_LONG, 8, 4)
+		tabela.AddField("CodMedico", TBtrieveFieldType.FT_LONG, 12, 4)
+		tabela.AddField("CodAtendimento", TBtrieveFieldType.FT_LONG, 16, 4)
+		tabela.AddField("DataHora", TBtrieveFieldType.FT_STRING, 20, 13)            ' 'YYYYMMDDHH:NN'
+		tabela.AddField("Status", TBtrieveFieldType.FT_STRING, 33, 1)
+		tabela.AddField("ObsStatus", TBtrieveFieldType.FT_STRING, 34, 200)
+		tabela.AddField("DataHoraResposta", TBtrieveFieldType.FT_STRING, 234, 13)
+		tabela.AddField("DataHoraAgendamento", TBtrieveFieldType.FT_STRING, 247, 13)
+		tabela.AddField("NomeAgenda", TBtrieveFieldType.FT_STRING, 260, 8)
+		tabela.AddField("Codigoagendamento", TBtrieveFieldType.FT_LONG, 268, 4)
+		tabela.AddField("DataEnviar", TBtrieveFieldType.FT_STRING, 272, 8)           ' 'YYYYMMDD'
+		tabela.AddField("TiposEnvios", TBtrieveFieldType.FT_STRING, 280, 10)
+		tabela.AddField("FonesEnvio", TBtrieveFieldType.FT_STRING, 290, 255)
+		tabela.AddField("FillerInt1", TBtrieveFieldType.FT_INTEGER, 545, 2)
+		tabela.AddField("FillerInt2", TBtrieveFieldType.FT_INTEGER, 547, 2)
+		tabela.AddField("FillerInt3", TBtrieveFieldType.FT_LONG, 549, 4)
+		tabela.AddField("Filler", TBtrieveFieldType.FT_STRING, 553, 250)
+		tabela.AddField("Mensagem", TBtrieveFieldType.FT_MEMO, 803, 50000)
+
+		tabela.AddIndex("CodPesquisa", 0, "CodPesquisa")
+		tabela.AddIndex("NomeAgenda+Codigoagendamento", 1, "NomeAgenda", "Codigoagendamento")
+		tabela.AddIndex("CodPaciente+DataHora", 2, "CodPaciente", "DataHora")
+
+		Return tabela
+
+	End Function
+
+	Public Shared Function PesquisaResposta() As BtrvTableDef
+
+		Dim tabela As New BtrvTableDef
+
+		tabela.DefaultTableName = "PesquisaResposta"
+		tabela.DefaultFileName = "PESQRESP.DAT"
+
+		tabela.AddField("CodPesquisaResposta", TBtrieveFieldType.FT_LONG, 0, 4, enumFlagsCampoTableDef._AUTO_INCREMENT, 0)
+		tabela.AddField("CodPesquisa", TBtrieveFieldType.FT_LONG, 4, 4)
+		tabela.AddField("CodPesquisaItem", TBtrieveFieldType.FT_LONG, 8, 4)
+		tabela.AddField("CodPaciente", TBtrieveFieldType.FT_LONG, 12, 4)
+		tabela.AddField("DataHoraResposta", TBtrieveFieldType.FT_STRING, 16, 13)    ' 'YYYYMMDDHH:NN'
+		tabela.AddField("Resposta", TBtrieveFieldType.FT_STRING, 29, 255)
+		tabela.AddField("FillerInt1", TBtrieveFieldType.FT_INTEGER, 284, 2)
+		tabela.AddField("FillerInt2", TBtrieveFieldType.FT_INTEGER, 286, 2)
+		tabela.AddField("FillerInt3", TBtrieveFieldType.FT_LONG, 288, 4)
+		tabela.AddField("Filler", TBtrieveFieldType.FT_STRING, 292, 250)
+		tabela.AddField("RespostaLonga", TBtrieveFieldType.FT_MEMO, 542, 50000)
+
+		tabela.AddIndex("CodPesquisaResposta", 0, "CodPesquisaResposta")
+		tabela.AddIndex("CodPesquisa+CodPesquisaItem", 1, "CodPesquisa", "CodPesquisaItem")
+
+		Return tabela
+
+	End Function
+
+	Public Shared Function ModeloPesquisa() As BtrvTableDef
+
+		Dim tabela As New BtrvTableDef
+
+		tabela.DefaultTableName = "ModeloPesquisa"
+		tabela.DefaultFileName = "MODPESQ.DAT"
+
+		tabela.AddField("CodModeloPesquisa", TBtrieveFieldType.FT_LONG, 0, 4, enumFlagsCampoTableDef._AUTO_INCREMENT, 0)
+		tabela.AddField("NomeModelo", TBtrieveFieldType.FT_STRING, 4, 100)
+		tabela.AddField("Status", TBtrieveFieldType.FT_STRING, 104, 1)
+		tabela.AddField("TipoModelo", TBtrieveFieldType.FT_INTEGER, 105, 2)
+		tabela.AddField("FillerInt1", TBtrieveFieldType.FT_INTEGER, 107, 2)
+		tabela.AddField("FillerInt2", TBtrieveFieldType.FT_INTEGER, 109, 2)
+		tabela.AddField("FillerInt3", TBtrieveFieldType.FT_LONG, 111, 4)
+		tabela.AddField("Filler", TBtrieveFieldType.FT_STRING, 115, 250)
+
+		tabela.AddIndex("CodModeloPesquisa", 0, "CodModeloPesquisa")
+		tabela.AddIndex("NomeModelo", 1, "NomeModelo")
+
+		Return tabela
+
+	End Function
+
+	Public Shared Function ModeloPesquisaItem() As BtrvTableDef
+
+		Dim tabela As New BtrvTableDef
+
+		tabela.DefaultTableName = "ModeloPesquisaItem"
+		tabela.DefaultFileName = "MODPESQI.DAT"
+
+		tabela.AddField("CodItemPesquisa", TBtrieveFieldType.FT_LONG, 0, 4, enumFlagsCampoTableDef._AUTO_INCREMENT, 0)
+		tabela.AddField("CodModeloPesquisa", TBtrieveFieldType.FT_LONG, 4, 4)
+		tabela.AddField("DescPergunta", TBtrieveFieldType.FT_STRING, 8, 255)
+		tabela.AddField("PerguntaSimplificada", TBtrieveFieldType.FT_STRING, 263, 100)
+		tabela.AddField("Tipo", TBtrieveFieldType.FT_INTEGER, 363, 2)
+		tabela.AddField("RespostaObrigatoria", TBtrieveFieldType.FT_STRING, 365, 1)
+		tabela.AddField("ListaOpcoes", TBtrieveFieldType.FT_STRING, 366, 255)
+		tabela.AddField("Status", TBtrieveFieldType.FT_STRING, 621, 1)
+		tabela.AddField("FillerInt1", TBtrieveFieldType.FT_INTEGER, 622, 2)
+		tabela.AddField("FillerInt2", TBtrieveFieldType.FT_INTEGER, 624, 2)
+		tabela.AddField("FillerInt3", TBtrieveFieldType.FT_LONG, 626, 4)
+		tabela.AddField("Filler", TBtrieveFieldType.FT_STRING, 630, 250)
+
+		tabela.AddIndex("CodItemPesquisa", 0, "CodItemPesquisa")
+		tabela.AddIndex("CodModeloPesquisa+CodItemPesquisa", 1, "CodModeloPesquisa", "CodItemPesquisa")
+
+		Return tabela
+
+	End Function
+
+	Public Shared Function PesquisaTipoAtend() As BtrvTableDef
+
+		Dim tabela As New BtrvTableDef
+
+		tabela.DefaultTableName = "PesquisaTipoAtend"
+		tabela.DefaultFileName = "PESQTPAT.DAT"
+
+		tabela.AddField("CodPesquisaTpAtend", TBtrieveFieldType.FT_LONG, 0, 4, enumFlagsCampoTableDef._AUTO_INCREMENT, 0)
+		tabela.AddField("CodTipoAtendimento", TBtrieveFieldType.FT_LONG, 4, 4)
+		tabela.AddField("TipoAtendimento", TBtrieveFieldType.FT_STRING, 8, 50)
+		tabela.AddField("DiasApos", TBtrieveFieldType.FT_INTEGER, 58, 2)
+		tabela.AddField("ModeloEnviar", TBtrieveFieldType.FT_LONG, 60, 4)
+		tabela.AddField("EnviarPesquisaSMS", TBtrieveFieldType.FT_STRING, 64, 1)
+		tabela.AddField("EnviarPesquisaZAP", TBtrieveFieldType.FT_STRING, 65, 1)
+		tabela.AddField("EnviarPesquisaEMAIL", TBtrieveFieldType.FT_STRING, 66, 1)
+		tabela.AddField("NomeAgenda", TBtrieveFieldType.FT_STRING, 67, 8)
+		tabela.AddField("FillerInt1", TBtrieveFieldType.FT_INTEGER, 75, 2)
+		tabela.AddField("FillerInt2", TBtrieveFieldType.FT_INTEGER, 77, 2)
+		tabela.AddField("FillerInt3", TBtrieveFieldType.FT_LONG, 79, 4)
+		tabela.AddField("Filler", TBtrieveFieldType.FT_STRING, 83, 250)
+
+		tabela.AddIndex("CodPesquisaTpAtend", 0, "CodPesquisaTpAtend")
+		tabela.AddIndex("NomeAgenda+CodTipoAtendimento", 1, "NomeAgenda", "CodTipoAtendimento")
+
+		Return tabela
+
+	End Function
+
 End Class

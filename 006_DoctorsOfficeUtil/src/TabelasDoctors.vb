@@ -252,6 +252,11 @@ Partial Public Class TabelasDoctors
             dataBase.Add("ESTOQUE", New PribeVio.BtrieveTableInfo(Path & "DADOS\ESTOQUE.DAT", Estoque))
             dataBase.Add("TIPOATENDIMENTO", New PribeVio.BtrieveTableInfo(Path & "DADOS\TIPOATEN.DAT", TipoAtendimento))
             dataBase.Add("LISTAENVIOMENSAGENS", New PribeVio.BtrieveTableInfo(Path & "DADOS\LSTMSG.DAT", ListaEnvioMensagens))
+            dataBase.Add("PESQUISA", New PribeVio.BtrieveTableInfo(Path & "DADOS\PESQUISA.DAT", Pesquisa))
+            dataBase.Add("PESQUISARESPOSTA", New PribeVio.BtrieveTableInfo(Path & "DADOS\PESQRESP.DAT", PesquisaResposta))
+            dataBase.Add("MODELOPESQUISA", New PribeVio.BtrieveTableInfo(Path & "DADOS\MODPESQ.DAT", ModeloPesquisa))
+            dataBase.Add("MODELOPESQUISAITEM", New PribeVio.BtrieveTableInfo(Path & "DADOS\MODPESQI.DAT", ModeloPesquisaItem))
+            dataBase.Add("PESQUISATIPOATEND", New PribeVio.BtrieveTableInfo(Path & "DADOS\PESQTPAT.DAT", PesquisaTipoAtend))
 
             '-Patch Para carregar a tabela AGENDA como AGENDA_<USUARIO>
 

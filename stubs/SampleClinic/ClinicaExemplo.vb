@@ -122,6 +122,31 @@ Public Module ClinicaExemplo
             {"IDSeq", 1, "Destino", AgendaMedico, "TipoDestino", "U", "Origem", "RECEPCAO", "HoraEnvio", "08:15", "DataEnvio", DataBase.ToString("yyyyMMdd"),
              "Urgente", "N", "DataMensagem", DataBase.ToString("yyyyMMdd"), "HoraMensagem", "08:15", "TipoMensagem", "M", "Lida", "N", "CodPaciente", 1,
              "Mensagem", "Paciente Ana Pereira aguardando na recepcao"})
+        CriaCadastrosDorreVex(Dados, Hoje)
+    End Sub
+
+    ''' <summary>
+    ''' For DorreVex's DADOS_CALROLIA, IMAGENS and PESQUISA tasks: Ana's contract rows (CLINICA.DAT), a 1x1 photo
+    ''' in DADOS\Imagens (IMAGENS.DAT code 1), and user 1 whose person record shows that photo, a survey.
+    ''' </summary>
+    Private Sub CriaCadastrosDorreVex(ByVal Dados As String, ByVal Hoje As String)
+        Insere(Path.Combine(Dados, "CLINICA.DAT"), TabelasDoctors.InformacoesClinicas,
+            {"CodPaciente", 1, "Formato", "assinatu", "Atributo", "Locação", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"},
+            {"CodPaciente", 1, "Formato", "eproteq", "Atributo", "Ativo", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"})
+        Directory.CreateDirectory(Path.Combine(Dados, "Imagens"))
+        File.WriteAllBytes(Path.Combine(Dados, "Imagens", "FOTO1.PNG"), Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAAAAAA6fptVAAAACklEQVR4nGP4DwABAQEAsTj2FAAAAABJRU5ErkJggg=="))
+        Insere(Path.Combine(Dados, "IMAGENS.DAT"), TabelasDoctors.Imagens,
+            {"CodImagem", 1, "TipoImagem", "F", "NomeArquivo", "FOTO1.PNG", "Titulo", "FOTO JOAO", "Extensao", "PNG"})
+        Insere(Path.Combine(Dados, "PESSOAS.DAT"), TabelasDoctors.DetalhePessoas, {"CodDetalhePessoa", 1, "Sexo", "M", "Foto", 1})
+        Insere(Path.Combine(Dados, "USUARIOS.DAT"), TabelasDoctors.UsuarioDoctors,
+            {"CodUsuario", 1, "Codigo", "1", "Nome", "JOAO DA SILVA", "CodMedico", CodMedico, "Ativo", 1, "CodDetalhePessoa", 1})
+        ' A satisfaction survey (template 1, two questions) sent for Ana's booking 1 of DRSILVA
+        Insere(Path.Combine(Dados, "MODPESQ.DAT"), TabelasDoctors.ModeloPesquisa, {"CodModeloPesquisa", 1, "NomeModelo", "SATISFACAO", "Status", "A", "TipoModelo", 1})
+        Insere(Path.Combine(Dados, "MODPESQI.DAT"), TabelasDoctors.ModeloPesquisaItem,
+            {"CodItemPesquisa", 1, "CodModeloPesquisa", 1, "DescPergunta", "Como foi o atendimento?", "Tipo", 1, "RespostaObrigatoria", "S", "ListaOpcoes", "Bom|Regular|Ruim", "Status", "A"},
+            {"CodItemPesquisa", 2, "CodModeloPesquisa", 1, "DescPergunta", "Comentarios", "Tipo", 2, "RespostaObrigatoria", "N", "Status", "A"})
+        Insere(Path.Combine(Dados, "PESQUISA.DAT"), TabelasDoctors.Pesquisa,
+            {"CodPesquisa", 1, "CodPaciente", 1, "CodModeloPesquisa", 1, "CodMedico", CodMedico, "Status", "E", "NomeAgenda", AgendaMedico, "Codigoagendamento", 1, "TiposEnvios", "S", "FonesEnvio", "11999990001"})
     End Sub
 
     ''' <summary>Makes Arquivo an empty table of TableDef's layout (the engine stand-in resolves Windows-style paths).</summary>

@@ -204,6 +204,17 @@ static int dupcheck(BFile *f, const unsigned char *d, uint32_t self) {
   return ST_OK;
 }
 
+/* Autoincrement key segments (type 15) holding 0 get the highest value in the file plus one, also
+ * handed back in the caller's data buffer. */
+static void autoinc(BFile *f, unsigned char *d, unsigned char *data, int dl) {
+  for (int i = 0; i < f->nseg; i++) {
+    Seg *s = &f->seg[i]; int n = s->len > 4 ? 4 : s->len; uint32_t max = 0;
+    if (s->type != 15 || rd(d + s->pos, n)) continue;
+    for (uint32_t j = 0; j < f->nrec; j++) if (f->rec[j].len >= s->pos + n && rd(f->rec[j].d + s->pos, n) > max) max = rd(f->rec[j].d + s->pos, n);
+    wr(d + s->pos, max + 1, n); if (s->pos + n <= dl) wr(data + s->pos, max + 1, n);
+  }
+}
+
 static void setcur(Handle *h, int key, Rec *r) {
   h->cur = 1; h->id = r->id; if (key >= 0) h->key = key;
   free(h->img); h->img = malloc(h->f->reclen > r->len ? h->f->reclen : r->len); memcpy(h->img, r->d, r->len);
@@ -288,6 +299,7 @@ static int16_t call(uint16_t op, unsigned char *pb, unsigned char *data, uint16_
     if (op == 3 && (!h->cur || (idx = findid(f, h->id)) < 0)) return ST_NOPOS;
     if (!(f->fflags & 1)) n = f->reclen; /* fixed-length file */
     r.d = calloc(1, (n > f->reclen ? n : f->reclen) + 1); memcpy(r.d, data, n); r.len = n;
+    if (op == 2) autoinc(f, r.d, data, *dl);
     if ((i = dupcheck(f, r.d, op == 3 ? h->id : 0))) { free(r.d); return i; }
     if (op == 2) {
       if (f->nrec + 1 > f->cap) { f->cap = f->cap * 2 + 8; f->rec = realloc(f->rec, f->cap * sizeof(Rec)); }

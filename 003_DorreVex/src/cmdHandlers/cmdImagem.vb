@@ -37,7 +37,7 @@ Namespace cmdHandlers
                         ' Never Nothing; an unknown code gives an empty mdlImagens.
                         Dim objImagem = getObjImagemByCodImagem(codImagem)
                         If objImagem IsNot Nothing Then
-                            Dim arquivo As String = DiretorioSistema + "\dados\imagens\" + objImagem.NomeArquivo
+                            Dim arquivo As String = DiretorioDadosPublico + "\Imagens\" + objImagem.NomeArquivo
                             If File.Exists(arquivo) Then
                                 Return ObtemArquivoImagemDisco(arquivo, 0, 0, 0)
                             End If
@@ -74,9 +74,8 @@ Namespace cmdHandlers
         End Function
 
         Public Shared Function ObtemArquivoImagemDisco(ByVal Arquivo As String, ByVal LarguraImagem As Integer, ByVal AlturaImagem As Integer, ByRef Tamanho As Integer, Optional ByRef msgErro As String = "") As Byte()
-            ' Upper-casing first lets the token match in any letter case.
-            Arquivo = Arquivo.ToUpper
-            Arquivo = Arquivo.Replace("@DIRETORIOSISTEMA", DiretorioSistema)
+            ' The token matches in any letter case; the rest of the path keeps its own.
+            Arquivo = Replace(Arquivo, "@DIRETORIOSISTEMA", DiretorioSistema, Compare:=CompareMethod.Text)
 
             Try
                 Dim imgBytes() As Byte = Nothing
@@ -186,7 +185,7 @@ Namespace cmdHandlers
                                 drImg = dtImg.Rows(0)
                                 If drImg IsNot Nothing Then
                                     FotoNome = GetImageFullPath(drImg("CAMINHOARQUIVO"), drImg("NOMEARQUIVO"))
-                                    Dim foto As Image = Image.FromFile(FotoNome)
+                                    Dim foto As Image = Image.FromFile(Path.GetFullPath(FotoNome))
                                     Try
                                         Using ms As New System.IO.MemoryStream
                                             ' Saving with RawFormat keeps the stored file's
