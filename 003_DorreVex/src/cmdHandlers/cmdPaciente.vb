@@ -158,7 +158,7 @@ Namespace cmdHandlers
                     Return False
                 End If
 
-                ModelPacienteStr = IIf(vetParamEntrada.Length >= 3, vetParamEntrada(2), "")
+                ModelPacienteStr = If(vetParamEntrada.Length >= 3, vetParamEntrada(2), "")
                 If ModelPacienteStr <> "" Then
                     ModelPaciente = JsonConvert.DeserializeObject(Of mdlPacienteInsertUpdate)(ModelPacienteStr)
                 Else
