@@ -132,7 +132,9 @@ Public Class DorreVexCadastrosTests
             Next
             Assert.Equal("True", Clinica.ExecutarTexto("WHATSAPP", "POSSUI_API_CADASTRADA"))
         Finally
-            ZenleTro.UIni.INIWrite(Ini, "Whatsapp", "ProvedorWhatsApp", "0")
+            For Each Chave In {"TOKEN", "INSTANCE", "ProvedorWhatsApp"}
+                ZenleTro.UIni.INIWrite(Ini, "Whatsapp", Chave, "")   ' no API for the other tests
+            Next
         End Try
         ' A send task short of parameters stops before any request
         Assert.StartsWith("erro; Exception no comando SEND_TEXT_MESSAGE.", Clinica.ExecutarTexto("WHATSAPP", "SEND_TEXT_MESSAGE", "11988880003"))
