@@ -127,14 +127,14 @@ Public Module ClinicaExemplo
 
     ''' <summary>
     ''' For DorreVex's DADOS_CALROLIA, IMAGENS and PESQUISA tasks: Ana's contract rows (CLINICA.DAT), a 1x1 photo
-    ''' in DADOS\Imagens (IMAGENS.DAT code 1), and user 1 whose person record shows that photo, a survey.
+    ''' in DADOS\IMAGENS (IMAGENS.DAT code 1), and user 1 whose person record shows that photo, a survey.
     ''' </summary>
     Private Sub CriaCadastrosDorreVex(ByVal Dados As String, ByVal Hoje As String)
         Insere(Path.Combine(Dados, "CLINICA.DAT"), TabelasDoctors.InformacoesClinicas,
             {"CodPaciente", 1, "Formato", "assinatu", "Atributo", "Locação", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"},
             {"CodPaciente", 1, "Formato", "eproteq", "Atributo", "Ativo", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"})
-        Directory.CreateDirectory(Path.Combine(Dados, "Imagens"))
-        File.WriteAllBytes(Path.Combine(Dados, "Imagens", "FOTO1.PNG"), Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAAAAAA6fptVAAAACklEQVR4nGP4DwABAQEAsTj2FAAAAABJRU5ErkJggg=="))
+        Directory.CreateDirectory(Path.Combine(Dados, "IMAGENS"))
+        File.WriteAllBytes(Path.Combine(Dados, "IMAGENS", "FOTO1.PNG"), Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAAAAAA6fptVAAAACklEQVR4nGP4DwABAQEAsTj2FAAAAABJRU5ErkJggg=="))
         Insere(Path.Combine(Dados, "IMAGENS.DAT"), TabelasDoctors.Imagens,
             {"CodImagem", 1, "TipoImagem", "F", "NomeArquivo", "FOTO1.PNG", "Titulo", "FOTO JOAO", "Extensao", "PNG"})
         Insere(Path.Combine(Dados, "PESSOAS.DAT"), TabelasDoctors.DetalhePessoas, {"CodDetalhePessoa", 1, "Sexo", "M", "Foto", 1})

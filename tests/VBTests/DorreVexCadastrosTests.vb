@@ -91,11 +91,11 @@ Public Class DorreVexCadastrosTests
 
     <Fact>
     Public Sub Imagens_PorCodigoCaminhoEPessoa()
-        Dim Foto = IO.File.ReadAllBytes(IO.Path.Combine(Clinica.Pasta, "DADOS", "Imagens", "FOTO1.PNG"))
+        Dim Foto = IO.File.ReadAllBytes(IO.Path.Combine(Clinica.Pasta, "DADOS", "IMAGENS", "FOTO1.PNG"))
         Assert.Equal(Foto, Clinica.Executar("IMAGENS", "OBTEM_POR_CODIMAGEM", "1"))
         Assert.Equal("Código de Imagem/Foto inválido ou inexistente", Clinica.ExecutarTexto("IMAGENS", "OBTEM_POR_CODIMAGEM", "x"))
         Assert.Null(Clinica.Executar("IMAGENS", "OBTEM_POR_CODIMAGEM", "99"))
-        Assert.Equal(Foto, Clinica.Executar("IMAGENS", "OBTEM_POR_CAMINHO", "\DADOS\Imagens\FOTO1.PNG"))
+        Assert.Equal(Foto, Clinica.Executar("IMAGENS", "OBTEM_POR_CAMINHO", "\DADOS\IMAGENS\FOTO1.PNG"))
         Assert.Null(Clinica.Executar("IMAGENS", "OBTEM_POR_CAMINHO", "\..\FOTO1.PNG"))   ' outside the system folder
         ' User 1's person record shows photo 1, re-encoded as PNG
         Dim Bytes = Clinica.Executar("IMAGENS", "OBTEM_IMAGEM_DETALHE_PESSOA", "1")

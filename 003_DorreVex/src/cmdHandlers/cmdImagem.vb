@@ -37,7 +37,7 @@ Namespace cmdHandlers
                         ' Never Nothing; an unknown code gives an empty mdlImagens.
                         Dim objImagem = getObjImagemByCodImagem(codImagem)
                         If objImagem IsNot Nothing Then
-                            Dim arquivo As String = DiretorioDadosPublico + "\Imagens\" + objImagem.NomeArquivo
+                            Dim arquivo As String = DiretorioDadosPublico + "\IMAGENS\" + objImagem.NomeArquivo
                             If File.Exists(arquivo) Then
                                 Return ObtemArquivoImagemDisco(arquivo, 0, 0, 0)
                             End If
@@ -148,15 +148,15 @@ Namespace cmdHandlers
 
         Private Shared Function GetImageFullPath(ByVal CaminhoArquivo As String, ByVal NomeArquivo As String) As String
             If CaminhoArquivo <> "" Then
-                ' No drive colon and no "\\" means a path relative to DADOS\Imagens: "fotos" and
-                ' "\fotos" both give DADOS\Imagens\fotos\name.
+                ' No drive colon and no "\\" means a path relative to DADOS\IMAGENS: "fotos" and
+                ' "\fotos" both give DADOS\IMAGENS\fotos\name.
                 If InStr(CaminhoArquivo, ":") = 0 And InStr(CaminhoArquivo, "\\") = 0 Then ' não é um caminho absoluto
-                    Return DiretorioDadosPublico + "\Imagens" + IIf(Left(CaminhoArquivo, 1) = "\", "", "\") + CaminhoArquivo + "\" + NomeArquivo
+                    Return DiretorioDadosPublico + "\IMAGENS" + IIf(Left(CaminhoArquivo, 1) = "\", "", "\") + CaminhoArquivo + "\" + NomeArquivo
                 Else
                     Return CaminhoArquivo + "\" + NomeArquivo
                 End If
             Else
-                Return DiretorioDadosPublico + "\Imagens\" + NomeArquivo
+                Return DiretorioDadosPublico + "\IMAGENS\" + NomeArquivo
             End If
         End Function
 
