@@ -78,6 +78,7 @@ Public Module ClinicaExemplo
         CriaTabela(Path.Combine(Dados, "PROFCONV.DAT"), TabelasDoctors.ProfissionalConvenio)
 
         Dim Hoje As String = DataBase.ToString("dd/MM/yyyy")
+        CriaCadastrosDorreVex(Dados, Hoje)
         Insere(Path.Combine(Dados, "CONVENIO.DAT"), TabelasDoctors.Convenios,
             {"CodConvenio", 1, "NomeConvenio", "PARTICULAR", "StatusConvenio", "A", "MostrarAgendamentoONLine", "S"},
             {"CodConvenio", 2, "NomeConvenio", "UNIMED", "StatusConvenio", "A", "MostrarAgendamentoONLine", "S"})
@@ -122,7 +123,6 @@ Public Module ClinicaExemplo
             {"IDSeq", 1, "Destino", AgendaMedico, "TipoDestino", "U", "Origem", "RECEPCAO", "HoraEnvio", "08:15", "DataEnvio", DataBase.ToString("yyyyMMdd"),
              "Urgente", "N", "DataMensagem", DataBase.ToString("yyyyMMdd"), "HoraMensagem", "08:15", "TipoMensagem", "M", "Lida", "N", "CodPaciente", 1,
              "Mensagem", "Paciente Ana Pereira aguardando na recepcao"})
-        CriaCadastrosDorreVex(Dados, Hoje)
     End Sub
 
     ''' <summary>
