@@ -125,30 +125,6 @@ Public Module ClinicaExemplo
              "Mensagem", "Paciente Ana Pereira aguardando na recepcao"})
     End Sub
 
-    ''' <summary>
-    ''' For DorreVex's DADOS_CALROLIA, IMAGENS and PESQUISA tasks: Ana's contract rows (CLINICA.DAT), a 1x1 photo
-    ''' in DADOS\IMAGENS (IMAGENS.DAT code 1), and user 1 whose person record shows that photo, a survey.
-    ''' </summary>
-    Private Sub CriaCadastrosDorreVex(ByVal Dados As String, ByVal Hoje As String)
-        Insere(Path.Combine(Dados, "CLINICA.DAT"), TabelasDoctors.InformacoesClinicas,
-            {"CodPaciente", 1, "Formato", "assinatu", "Atributo", "Locação", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"},
-            {"CodPaciente", 1, "Formato", "eproteq", "Atributo", "Ativo", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"})
-        Directory.CreateDirectory(Path.Combine(Dados, "IMAGENS"))
-        File.WriteAllBytes(Path.Combine(Dados, "IMAGENS", "FOTO1.PNG"), Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAAAAAA6fptVAAAACklEQVR4nGP4DwABAQEAsTj2FAAAAABJRU5ErkJggg=="))
-        Insere(Path.Combine(Dados, "IMAGENS.DAT"), TabelasDoctors.Imagens,
-            {"CodImagem", 1, "TipoImagem", "F", "NomeArquivo", "FOTO1.PNG", "Titulo", "FOTO JOAO", "Extensao", "PNG"})
-        Insere(Path.Combine(Dados, "PESSOAS.DAT"), TabelasDoctors.DetalhePessoas, {"CodDetalhePessoa", 1, "Sexo", "M", "Foto", 1})
-        Insere(Path.Combine(Dados, "USUARIOS.DAT"), TabelasDoctors.UsuarioDoctors,
-            {"CodUsuario", 1, "Codigo", "1", "Nome", "JOAO DA SILVA", "CodMedico", CodMedico, "Ativo", 1, "CodDetalhePessoa", 1})
-        ' A satisfaction survey (template 1, two questions) sent for Ana's booking 1 of DRSILVA
-        Insere(Path.Combine(Dados, "MODPESQ.DAT"), TabelasDoctors.ModeloPesquisa, {"CodModeloPesquisa", 1, "NomeModelo", "SATISFACAO", "Status", "A", "TipoModelo", 1})
-        Insere(Path.Combine(Dados, "MODPESQI.DAT"), TabelasDoctors.ModeloPesquisaItem,
-            {"CodItemPesquisa", 1, "CodModeloPesquisa", 1, "DescPergunta", "Como foi o atendimento?", "Tipo", 1, "RespostaObrigatoria", "S", "ListaOpcoes", "Bom|Regular|Ruim", "Status", "A"},
-            {"CodItemPesquisa", 2, "CodModeloPesquisa", 1, "DescPergunta", "Comentarios", "Tipo", 2, "RespostaObrigatoria", "N", "Status", "A"})
-        Insere(Path.Combine(Dados, "PESQUISA.DAT"), TabelasDoctors.Pesquisa,
-            {"CodPesquisa", 1, "CodPaciente", 1, "CodModeloPesquisa", 1, "CodMedico", CodMedico, "Status", "E", "NomeAgenda", AgendaMedico, "Codigoagendamento", 1, "TiposEnvios", "S", "FonesEnvio", "11999990001"})
-    End Sub
-
     ''' <summary>Makes Arquivo an empty table of TableDef's layout (the engine stand-in resolves Windows-style paths).</summary>
     Private Sub CriaTabela(ByVal Arquivo As String, ByVal TableDef As BtrvTableDef)
         Dim Status As Integer = BtrvTableFile.BtrvFiles.CreateTable(Arquivo, TableDef)
@@ -171,6 +147,30 @@ Public Module ClinicaExemplo
         Finally
             Tabela.CloseTable()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' For DorreVex's DADOS_CALROLIA, IMAGENS and PESQUISA tasks: Ana's contract rows (CLINICA.DAT), a 1x1 photo
+    ''' in DADOS\IMAGENS (IMAGENS.DAT code 1), and user 1 whose person record shows that photo, a survey.
+    ''' </summary>
+    Private Sub CriaCadastrosDorreVex(ByVal Dados As String, ByVal Hoje As String)
+        Insere(Path.Combine(Dados, "CLINICA.DAT"), TabelasDoctors.InformacoesClinicas,
+            {"CodPaciente", 1, "Formato", "assinatu", "Atributo", "Locação", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"},
+            {"CodPaciente", 1, "Formato", "eproteq", "Atributo", "Ativo", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"})
+        Directory.CreateDirectory(Path.Combine(Dados, "IMAGENS"))
+        File.WriteAllBytes(Path.Combine(Dados, "IMAGENS", "FOTO1.PNG"), Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAAAAAA6fptVAAAACklEQVR4nGP4DwABAQEAsTj2FAAAAABJRU5ErkJggg=="))
+        Insere(Path.Combine(Dados, "IMAGENS.DAT"), TabelasDoctors.Imagens,
+            {"CodImagem", 1, "TipoImagem", "F", "NomeArquivo", "FOTO1.PNG", "Titulo", "FOTO JOAO", "Extensao", "PNG"})
+        Insere(Path.Combine(Dados, "PESSOAS.DAT"), TabelasDoctors.DetalhePessoas, {"CodDetalhePessoa", 1, "Sexo", "M", "Foto", 1})
+        Insere(Path.Combine(Dados, "USUARIOS.DAT"), TabelasDoctors.UsuarioDoctors,
+            {"CodUsuario", 1, "Codigo", "1", "Nome", "JOAO DA SILVA", "CodMedico", CodMedico, "Ativo", 1, "CodDetalhePessoa", 1})
+        ' A satisfaction survey (template 1, two questions) sent for Ana's booking 1 of DRSILVA
+        Insere(Path.Combine(Dados, "MODPESQ.DAT"), TabelasDoctors.ModeloPesquisa, {"CodModeloPesquisa", 1, "NomeModelo", "SATISFACAO", "Status", "A", "TipoModelo", 1})
+        Insere(Path.Combine(Dados, "MODPESQI.DAT"), TabelasDoctors.ModeloPesquisaItem,
+            {"CodItemPesquisa", 1, "CodModeloPesquisa", 1, "DescPergunta", "Como foi o atendimento?", "Tipo", 1, "RespostaObrigatoria", "S", "ListaOpcoes", "Bom|Regular|Ruim", "Status", "A"},
+            {"CodItemPesquisa", 2, "CodModeloPesquisa", 1, "DescPergunta", "Comentarios", "Tipo", 2, "RespostaObrigatoria", "N", "Status", "A"})
+        Insere(Path.Combine(Dados, "PESQUISA.DAT"), TabelasDoctors.Pesquisa,
+            {"CodPesquisa", 1, "CodPaciente", 1, "CodModeloPesquisa", 1, "CodMedico", CodMedico, "Status", "E", "NomeAgenda", AgendaMedico, "Codigoagendamento", 1, "TiposEnvios", "S", "FonesEnvio", "11999990001"})
     End Sub
 
 End Module
