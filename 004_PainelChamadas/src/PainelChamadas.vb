@@ -290,6 +290,7 @@ End Class
 ''' Date conversion, name shortening and environment checks.
 ''' </summary>
 Public Class utilGeral
+  Inherits DoctorsOffice.Util.Utils.utilGeral
 
   Shared Function getDataStringFromInvertida(ByVal DataInvertida As String) As String
     ' Trim runs outside the Try, so Nothing throws instead of being returned.
