@@ -464,7 +464,7 @@ Public Class ClasseAgendaMedica
 
     'Retorna a coleção de horários livres da agenda a partir da data solicitada
     Public Function ObterHorariosLivres(Optional ByVal OpcaoData As enumPreferenciaData = enumPreferenciaData.eDataHoje, Optional ByVal DataDesejada As String = "", Optional ByVal OpcaoHorarios As enumPreferenciaHorario = enumPreferenciaHorario.eHorarioQualquerHorario, Optional ByVal HorarioDesejado As String = "",
-                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 50, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia = 0, Optional AnalisaFeriados As Boolean = True, Optional ColecaoResultadoAnterior As Collection = Nothing) As Collection
+                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 50, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia As Object = 0, Optional AnalisaFeriados As Boolean = True, Optional ColecaoResultadoAnterior As Collection = Nothing) As Collection
 
         Dim i As Integer
         Dim Data As String
@@ -643,7 +643,7 @@ ProximoDia:
     End Function
 
     Public Function ObterHorariosLivresAgendaOnLine(Optional ByVal OpcaoData As enumPreferenciaData = enumPreferenciaData.eDataHoje, Optional ByVal DataDesejada As String = "", Optional ByVal OpcaoHorarios As enumPreferenciaHorario = enumPreferenciaHorario.eHorarioQualquerHorario, Optional ByVal HorarioDesejado As String = "",
-                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 0, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia = 0) As Collection
+                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 0, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia As Object = 0) As Collection
 
         ' 0 means use AgendaOnLineMaximoHorarios from the INI, default 20.
         If QtdHorariosQueDevoRetornar = 0 Then QtdHorariosQueDevoRetornar = ObtemValorNumericoINI(NomeArquivoINIAgenda, SecaoINIAgenda, "AgendaOnLineMaximoHorarios", 20)
@@ -845,11 +845,11 @@ ProximoDia:
         Dim novoRegistroAgenda = New ClasseORMAgendaMedica
         ' Availability is checked again just before the insert, as a one-day, one-slot search
         ' on the given time.
-        Dim colecao = ObterHorariosLivres(enumPreferenciaData.eDataNoDia, Data, enumPreferenciaHorario.eHorarioEntreOsHorarios, Horario, 1, 1, 30, 0)
+        Dim colecao = ObterHorariosLivres(enumPreferenciaData.eDataNoDia, Data, enumPreferenciaHorario.eHorarioNoHorario, Horario, 1, 1, 30, 0)
 
         ' caso o horario esteja vago
         If colecao.Count > 0 Then
-            novoRegistroAgenda.DATA = Data
+            novoRegistroAgenda.DATA = AjustaData(Data)
             novoRegistroAgenda.HORA = Horario
             novoRegistroAgenda.USRMARCACAO = Usuario
             ' The patient name carries a reservation marker with the user name in quotes. No
@@ -878,11 +878,11 @@ ProximoDia:
     Public Function BloquearHorario(Data As String, Horario As String) As Boolean
 
         Dim novoRegistroAgenda = New ClasseORMAgendaMedica
-        Dim colecao = ObterHorariosLivres(enumPreferenciaData.eDataNoDia, Data, enumPreferenciaHorario.eHorarioEntreOsHorarios, Horario, 1, 1, 30, 0)
+        Dim colecao = ObterHorariosLivres(enumPreferenciaData.eDataNoDia, Data, enumPreferenciaHorario.eHorarioNoHorario, Horario, 1, 1, 30, 0)
 
         ' caso o horario esteja vago
         If colecao.Count > 0 Then
-            novoRegistroAgenda.DATA = Data
+            novoRegistroAgenda.DATA = AjustaData(Data)
             novoRegistroAgenda.HORA = Horario
             novoRegistroAgenda.USRMARCACAO = Usuario
             novoRegistroAgenda.NOMEPACIENTE = cAgendaHorarioBloqueado
@@ -2384,7 +2384,7 @@ Proximo:
 
     '- obtem a coleção de horários livres entre as datas recebidas como parâmetro
     Private Function ObterHorariosDeterminadosLivresAgendaOnLine(Optional ByVal OpcaoData As enumPreferenciaData = enumPreferenciaData.eDataHoje, Optional ByVal DataDesejada As String = "", Optional ByVal OpcaoHorarios As enumPreferenciaHorario = enumPreferenciaHorario.eHorarioQualquerHorario, Optional ByVal HorarioDesejado As String = "",
-                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 50, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia = 0) As Collection
+                                   Optional ByVal QtdDiasRetornar As Integer = 0, Optional ByVal QtdHorariosQueDevoRetornar As Integer = 50, Optional NumeroMaximoDeDias As Integer = 30, Optional QtMaximoHorariosPorDia As Object = 0) As Collection
 
         Dim QtDiasProcurados As Integer
         Dim Data As String
@@ -2622,6 +2622,7 @@ Proximo:
     Public Enum enumAgendaTipoConvenios
         eAgendaTipoConveniosAtende = 0
         eAgendaTipoConvenioNaoAtende = 1
+        Todos = eAgendaTipoConveniosAtende
     End Enum
 
     <Flags>
@@ -2652,6 +2653,7 @@ Proximo:
         eDataEntreOsDias = 4
         eDataQualquerDia = 5
         eDataIniciandoNoDia = 6
+        ProximosDiasUteis = eDataIniciandoNoDia
     End Enum
 
     Public Enum enumPreferenciaHorario
@@ -2661,12 +2663,15 @@ Proximo:
         eHorarioNoHorario = 3
         eHorarioEntreOsHorarios = 4
         eHorarioQualquerHorario = 5
+        Todos = eHorarioQualquerHorario
     End Enum
 
     Public Enum enumTipoAcessoAgenda
         eAcessoAgendaDoctorsOffice = 0
         eAcessoAgendaDorviNex = 1
         eAcessoAgendaAgendamentoOnLine = 2
+        Paciente = eAcessoAgendaAgendamentoOnLine
+        SomenteLeitura = eAcessoAgendaDorviNex
     End Enum
 
     Public Enum enumTipoRetornoAtendimentosPacienteAgenda
@@ -2680,6 +2685,8 @@ Proximo:
         eTipoRetornoColecoesCodigo = 0
         eTipoRetornoColecoesNome = 1
         eTipoRetornoColecoesCodigoNome = 2
+        ' The online agenda's list of insurers: its callers read each entry as a code
+        Descricoes = eTipoRetornoColecoesCodigo
     End Enum
 
     Public Enum enumTipoRetornoHorariosAgenda

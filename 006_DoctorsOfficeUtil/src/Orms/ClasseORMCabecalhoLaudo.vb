@@ -12,7 +12,7 @@ Namespace Orms
     ''' and Status are numeric.
     ''' </summary>
     Public Class ClasseORMCabecalhoLaudo
-        Inherits IClasseORM
+        Inherits ClasseORMBase
 
         ''' <summary>
         ''' The default of -1 returns all 15 names in declaration order. An index from 0 to 14
@@ -116,6 +116,12 @@ Namespace Orms
         Public Property Filler As String
 
         Public Property Obs As String
+        Public Property UsrAlteracao As String
+        Public Property QuemPegouResultado As String
+        Public Property ParentescoPegou As String
+        Public Property DataHoraAlteracao As String
+        Public Property EtiquetaImpressa As String
+        Public Property EMailEnviado As String
 
         ''' <summary>
         ''' Rows keep their table order. Any failing row aborts the call with no partial result.

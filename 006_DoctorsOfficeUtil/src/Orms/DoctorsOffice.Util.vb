@@ -11,7 +11,7 @@ Imports ZenleTro
 Namespace Orms
 
   Public Class ClasseORMTipoAtendimento
-    Inherits IClasseORM
+    Inherits ClasseORMBase
 
     Public Property CodTipoAtendimento As Integer
     Public Property TipoAtendimento As String
@@ -36,6 +36,7 @@ Namespace Orms
     Public Property Tipo As Short
     Public Property Fillerint1 As Short
     Public Property Filler3 As Integer
+    Public Property FormatoPreConsulta As String
 
     Public Function ObtemMembros(Optional ByVal IdxMembro As Integer = -1) As String()
       ' The order here matches the property declarations. Callers indexing by position depend on
