@@ -290,7 +290,6 @@ End Class
 ''' Date conversion, name shortening and environment checks.
 ''' </summary>
 Public Class utilGeral
-  Inherits DoctorsOffice.Util.Utils.utilGeral
 
   Shared Function getDataStringFromInvertida(ByVal DataInvertida As String) As String
     ' Trim runs outside the Try, so Nothing throws instead of being returned.
@@ -374,6 +373,17 @@ Public Class utilGeral
     Catch
       Return False
     End Try
+  End Function
+
+  ''' <summary>
+  ''' Reads "DD/MM/YYYY HH:mm", the form the panel joins and logs its call times in. Data is set
+  ''' only when the text fits, and the result tells whether it did.
+  ''' </summary>
+  Shared Function getDateTimeParseFromString(ByVal texto As String, ByRef data As Date) As Boolean
+    Dim lida As Date
+    If Not Date.TryParseExact(texto.Trim, "dd/MM/yyyy HH:mm", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, lida) Then Return False
+    data = lida
+    Return True
   End Function
 
   Shared Function ValidaDiretorioDoctors(ByVal caminho As String) As Boolean
