@@ -100,6 +100,69 @@ Public Class PainelChamadasTests
         Directory.Delete(pasta, True)
     End Sub
 
+    <Fact>
+    Public Sub PainelMostraEMarcaComoLidasAsChamadasDaEstacao()
+        ' The clinic: the sample one, with the panel P01 registered and two calls for it.
+        Dim clinica As String = NovaPasta()
+        SampleClinic.ClinicaExemplo.Cria(clinica, Today)
+        File.WriteAllLines(Path.Combine(clinica, "DADOS", "paineis.ini"), {"[P01]", "Descricao=Recepcao", "Tipo=paciente"})
+        Dim mensagens As New PribeVio.BtrvTable(Path.Combine(clinica, "DADOS", "MENSAGEM.DAT"), DoctorsOffice.Util.TabelasDoctors.Mensagens)
+        Assert.Equal(0, mensagens.OpenTable())
+        For Each m As String() In {
+                New String() {"10", "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=ANA PEREIRA;CONSULTORIO=Consultorio 2;CODPACIENTE=1;CODESPERA=1"},
+                New String() {"11", "TIPO=PAINEL_SENHA;NOMEPACIENTE=A015;CONSULTORIO=Guiche 3"}}
+            mensagens.Clear()
+            For Each campo As String() In {({"IDSeq", m(0)}), ({"Destino", "P01"}), ({"HoraEnvio", "10:" & m(0)}), ({"DataEnvio", Today.ToString("yyyyMMdd")}),
+                                             ({"Urgente", "N"}), ({"Lida", "N"}), ({"Mensagem", m(1)})}
+                mensagens.FieldValue(campo(0)) = campo(1)
+            Next
+            Assert.Equal(0, mensagens.Insert())
+        Next
+        mensagens.CloseTable()
+
+        ' The panel, from a folder of its own, with its settings in its exe's config, started as its users start it.
+        Dim programa As String = NovaPasta()
+        For Each arquivo As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
+            File.Copy(arquivo, Path.Combine(programa, Path.GetFileName(arquivo)))
+        Next
+        Directory.CreateDirectory(Path.Combine(programa, "Templates"))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Templates", "Template01.html"), Path.Combine(programa, "Templates", "Template01.html"))
+        Directory.CreateDirectory(Path.Combine(programa, "logs"))
+        Dim config As XDocument = XDocument.Load(Path.Combine(programa, "PainelChamadas.exe.config"))
+        For Each ajuste As String() In {({"DiretorioDoctors", clinica}), ({"DiretorioTemplates", Path.Combine(programa, "Templates")}), ({"NomeEstacao", "P01"})}
+            config.Descendants("add").Single(Function(e) e.@key = ajuste(0)).@value = ajuste(1)
+        Next
+        config.Save(Path.Combine(programa, "PainelChamadas.exe.config"))
+        Dim log As String = Path.Combine(programa, "logs", "lastpacientcalls.inf")
+        Dim psi As New ProcessStartInfo("mono", "PainelChamadas.exe") With {.UseShellExecute = False, .WorkingDirectory = programa}
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using painel As Process = Process.Start(psi)
+            ' It polls every 3 s and pauses 10 s after a call.
+            Dim limite As Date = Now.AddSeconds(90)
+            While Now < limite AndAlso Not (File.Exists(log) AndAlso File.ReadAllText(log).Contains("A015"))
+                Threading.Thread.Sleep(500)
+            End While
+            painel.Kill()
+            painel.WaitForExit()
+        End Using
+
+        Dim ultimas As String = File.ReadAllText(log)
+        Assert.Contains("NOMEPACIENTE=A015;", ultimas)
+        Assert.Contains("NOMEPACIENTE=ANA PEREIRA;", ultimas)
+        PainelChamadas.DAL.dalGenerics.AbreConexao(clinica)
+        Dim lidas As DataTable = PainelChamadas.DAL.dalGenerics.getDataTableFromSQL("select * from MENSAGEM where DESTINO='P01'")
+        Assert.Equal({"S", "S"}, lidas.Rows.Cast(Of DataRow).Select(Function(r) r("LIDA").ToString.Trim))
+        DoctorsOffice.Util.ClasseDataAccess.DataBasePath = clinica & "\dados"
+        Dim espera As New DoctorsOffice.Util.ClasseDataAccess
+        Dim fila As New DoctorsOffice.Util.Orms.ClasseORMEspera
+        Assert.True(espera.Init(DoctorsOffice.Util.TabelasDoctors.enumTabelasDoctors.Fila) AndAlso espera.GetById(fila, 1))
+        Assert.Equal("P", fila.Lida.Trim)
+        espera.CloseTable()
+        PainelChamadas.DAL.dalGenerics.FechaConexao()
+        Directory.Delete(programa, True)
+        Directory.Delete(clinica, True)
+    End Sub
+
     ''' <summary>As the panel starts without internet: the error news, then the clinic's news, then one page per change.</summary>
     Private Shared Function PaginasDeNoticias(quantas As Integer) As List(Of String)
         utilNews.setNewsErrorConexao("", "")
