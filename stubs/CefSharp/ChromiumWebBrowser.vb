@@ -1,24 +1,23 @@
 ' Stand-in for CefSharp.WinForms.ChromiumWebBrowser (a Chromium-rendered browser control).
 ' It renders nothing: it keeps the page it is given (Html, Address) and shows the page's text
-' (tags, scripts and styles left out) in a read-only text box.
+' (tags, scripts and styles left out) as a read-only text box.
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 
 Namespace CefSharp.WinForms
 
     Public Class ChromiumWebBrowser
-        Inherits Control
-
-        Private ReadOnly m_Text As TextBox
+        Inherits TextBox
 
         Public Property Address As String
         Public Property Html As String
 
         Public Sub New(address As String, Optional requestContext As Object = Nothing)
             Me.Address = address
-            m_Text = New TextBox With {.Multiline = True, .ReadOnly = True, .Dock = DockStyle.Fill,
-                                       .ScrollBars = ScrollBars.Vertical, .Font = New Drawing.Font(Drawing.FontFamily.GenericSansSerif, 14.0!)}
-            Controls.Add(m_Text)
+            Multiline = True
+            [ReadOnly] = True
+            ScrollBars = ScrollBars.Vertical
+            Font = New Drawing.Font(Drawing.FontFamily.GenericSansSerif, 14.0!)
         End Sub
 
         ''' <summary>Keeps the page and shows it; url becomes the address the page stands under.</summary>
@@ -45,7 +44,7 @@ Namespace CefSharp.WinForms
         End Property
 
         Private Sub ShowPage()
-            m_Text.Text = PageText.Replace(vbLf, vbCrLf)
+            Text = PageText.Replace(vbLf, vbCrLf)
         End Sub
 
         Private Shared Function TextOf(html As String) As String
