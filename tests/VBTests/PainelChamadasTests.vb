@@ -163,6 +163,16 @@ Public Class PainelChamadasTests
         Directory.Delete(clinica, True)
     End Sub
 
+    <Fact>
+    Public Sub SobreMostraAVersaoDoPainelEDoNavegador()
+        Using frm As New frmAboutPC
+            frm.Show()
+            Dim t As Type = GetType(frmAboutPC)
+            Assert.Equal("0.4", CType(t.GetProperty("lbVersao", Todos).GetValue(frm), Label).Text)
+            Assert.Contains("CefSharp: ", CType(t.GetProperty("lbOutrasInfos", Todos).GetValue(frm), Label).Text)
+        End Using
+    End Sub
+
     ''' <summary>As the panel starts without internet: the error news, then the clinic's news, then one page per change.</summary>
     Private Shared Function PaginasDeNoticias(quantas As Integer) As List(Of String)
         utilNews.setNewsErrorConexao("", "")
