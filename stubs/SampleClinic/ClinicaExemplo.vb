@@ -124,6 +124,11 @@ Public Module ClinicaExemplo
              "Urgente", "N", "DataMensagem", DataBase.ToString("yyyyMMdd"), "HoraMensagem", "08:15", "TipoMensagem", "M", "Lida", "N", "CodPaciente", 1,
              "Mensagem", "Paciente Ana Pereira aguardando na recepcao"})
 
+        ' For DorreVex's CONVENIO task: insurers of status N, one shown on the online agenda and one not
+        Insere(Path.Combine(Dados, "CONVENIO.DAT"), TabelasDoctors.Convenios,
+            {"CodConvenio", 31, "NomeConvenio", "SAUDE ONLINE", "StatusConvenio", "N", "MostrarAgendamentoONLine", "S"},
+            {"CodConvenio", 32, "NomeConvenio", "SAUDE BALCAO", "StatusConvenio", "N", "MostrarAgendamentoONLine", "N"})
+
         ' For the main form's own commands: the version installed (read as the current table layouts,
         ' GUIA and MENSAGEM), the chart-photo folders DADOS\FOTOS\<last digit of the code> with a photo
         ' of patient 3 (<code 000000><counter 00>.JPG) and a picture in DADOS\IMAGENS

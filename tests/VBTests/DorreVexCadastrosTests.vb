@@ -77,13 +77,10 @@ Public Class DorreVexCadastrosTests
         Assert.Null(Clinica.Executar("PACIENTE", "DESCONHECIDO"))
     End Sub
 
-    ' CONVENIO's GET_ALL / GET_CONVS_AGONLINE, REVENDA and DADOS_CALROLIA's AUTENTICA_USUARIO_CLINICA have
-    ' no answer in their handlers: they run without error and answer nothing.
+    ' REVENDA and DADOS_CALROLIA's AUTENTICA_USUARIO_CLINICA have no answer in their handlers: they run
+    ' without error and answer nothing.
     <Fact>
-    Public Sub ConvenioERevenda_RespondemNada()
-        Assert.Null(Clinica.Executar("CONVENIO", "GET_ALL"))
-        Assert.False(DorreVex.cmdHandlers.cmdConvenio.LastEventHadError)
-        Assert.Null(Clinica.Executar("CONVENIO", "GET_CONVS_AGONLINE"))
+    Public Sub RevendaEAutenticaUsuario_RespondemNada()
         Assert.Null(Clinica.Executar("REVENDA", "PING_CLIENTES"))
         Assert.False(DorreVex.cmdHandlers.cmdRevendas.LastEventHadError)
         Assert.Null(Clinica.Executar("DADOS_CALROLIA", "AUTENTICA_USUARIO_CLINICA"))

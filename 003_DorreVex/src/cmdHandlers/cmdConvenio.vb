@@ -31,11 +31,17 @@ Namespace cmdHandlers
             Try
                 Select Case Tarefa.Comando
                     Case "GET_ALL"
-                        If ObtemTodosConvenios() Then
+                        Dim Retorno As String = ObtemTodosConvenios()
+                        If Retorno <> "" Then
+                            Return System.Text.Encoding.UTF8.GetBytes(Retorno)
                         End If
                     Case "GET_CONVS_AGONLINE"
+                        Return System.Text.Encoding.UTF8.GetBytes(GetConveniosAgendaOnline(vetParametros(0)))
                 End Select
             Catch ex As Exception
+                LastEventDescription = "Erro: " & ex.Message
+                LastEventHadError = True
+                Return System.Text.Encoding.UTF8.GetBytes(LastEventDescription)
             End Try
         End Function
 
@@ -46,11 +52,13 @@ Namespace cmdHandlers
 
                 ListaConv = daoConvenio.dbSelectToList("select * from convenio")
                 If ListaConv.Count > 0 Then
+                    Return Newtonsoft.Json.JsonConvert.SerializeObject(ListaConv)
                 End If
 
 
             Catch ex As Exception
-
+                LastEventDescription = "Erro: " & ex.Message
+                LastEventHadError = True
             End Try
         End Function
 
@@ -58,7 +66,10 @@ Namespace cmdHandlers
             Dim consRet As String
 
             Dim res As List(Of mdlConvenio) = New List(Of mdlConvenio)
-
+            ' The insurers the online agenda offers: active and marked to show online
+            res = daoConvenio.dbSelectToList("select * from convenio where STATUSCONVENIO = 'N' AND MOSTRARAGENDAMENTOONLINE='S'")
+            consRet = Newtonsoft.Json.JsonConvert.SerializeObject(res)
+            Return consRet
         End Function
     End Class
 End Namespace

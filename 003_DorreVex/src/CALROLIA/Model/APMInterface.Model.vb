@@ -52,8 +52,8 @@ Namespace CALROLIA.Model
 
         End Sub
         ''' <summary>
-        ''' A missing column makes r.Item throw. A DBNull value becomes an empty string, so text
-        ''' fields end up "" and numeric fields end up 0.
+        ''' A missing column makes r.Item throw, but a missing Filler1 gives "". A DBNull value becomes
+        ''' an empty string, so text fields end up "" and numeric fields end up 0.
         ''' </summary>
         Sub New(ByVal r As DataRow)
             MyBase.New()
@@ -103,7 +103,8 @@ Namespace CALROLIA.Model
             Me.MoedaAnestesista = IIf(Short.TryParse(r.Item("MoedaAnestesista").ToString(), _shorttemp), _shorttemp, 0)
             Me.ValorMoedaAnestesist = IIf(Single.TryParse(r.Item("ValorMoedaAnestesist").ToString(), _singletemp), _singletemp, 0)
             Me.CasasDecimais = IIf(Short.TryParse(r.Item("CasasDecimais").ToString(), _shorttemp), _shorttemp, 0)
-            Me.Filler1 = r.Item("Filler1").ToString().Trim()
+            ' The CONVENIO layout DorreVex opens (DoctorsOfficeUtil's) has named fields in Filler1's bytes
+            Me.Filler1 = If(r.Table.Columns.Contains("Filler1"), r.Item("Filler1").ToString().Trim(), "")
             Me.ParticipaTISS = r.Item("ParticipaTISS").ToString().Trim()
         End Sub
         ''' <summary>
