@@ -66,7 +66,7 @@ Namespace cmdHandlers
             Dim consRet As String
 
             Dim res As List(Of mdlConvenio) = New List(Of mdlConvenio)
-            ' The insurers the online agenda offers: active and marked to show online
+            ' The insurers the online agendas offer, chosen as their list in cmdAgendaMedica: status N, shown online
             res = daoConvenio.dbSelectToList("select * from convenio where STATUSCONVENIO = 'N' AND MOSTRARAGENDAMENTOONLINE='S'")
             consRet = Newtonsoft.Json.JsonConvert.SerializeObject(res)
             Return consRet
