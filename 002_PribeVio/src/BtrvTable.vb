@@ -985,16 +985,18 @@ Public Class BtrvTable
         ' For the last field of a variable-length file, the text is whatever was read past the
         ' fixed part. Example: a fixed size of 200 and a returned length of 230 give a 30-byte
         ' note, trimmed of trailing spaces.
+        ' Text is read one byte a character (Latin-1), as SetBtrieveFieldValue writes it; the
+        ' system's default encoding (UTF-8 under Mono) would garble accented letters.
         If mvarIsVariableLength AndAlso FieldIndex = FieldCount - 1 Then
           'leitura de campo de tamano variavel deve considerar o tamanho anterior e por diferenca determina o tamanho deste campo
-          Return System.Text.Encoding.Default.GetString(Buffer, OffSet, mvarRecordSize - mvarRecordSizeFixed).TrimEnd()
+          Return System.Text.Encoding.GetEncoding(28591).GetString(Buffer, OffSet, mvarRecordSize - mvarRecordSizeFixed).TrimEnd()
         Else
-          Return System.Text.Encoding.Default.GetString(Buffer, OffSet, Field.Size).TrimEnd()
+          Return System.Text.Encoding.GetEncoding(28591).GetString(Buffer, OffSet, Field.Size).TrimEnd()
         End If
       Case TBtrieveFieldType.TReverseDate
         'dd/mm/yyyy
         'yyyymmdd
-        Dim Aux As String = System.Text.Encoding.Default.GetString(Buffer, OffSet, Field.Size)
+        Dim Aux As String = System.Text.Encoding.GetEncoding(28591).GetString(Buffer, OffSet, Field.Size)
         ' Stored as "yyyymmdd". Blank, underscore-filled or wrongly sized text gives
         ' Date.MinValue, or "" when DatesAsDateType is off.
         If Aux.Length <> 8 OrElse Aux = "________" OrElse Aux.Trim = "" Then
@@ -1461,7 +1463,7 @@ Public Class BtrvTable
   ''' Reads straight from Buffer, so it sees the last record read, not pending Row edits.
   ''' </summary>
   Public Function GetString(ByVal FieldIndex As Integer) As String
-    Return System.Text.Encoding.Default.GetString(Buffer, TableDef.Fields(FieldIndex).OffSet, TableDef.Fields(FieldIndex).Size).TrimEnd()
+    Return System.Text.Encoding.GetEncoding(28591).GetString(Buffer, TableDef.Fields(FieldIndex).OffSet, TableDef.Fields(FieldIndex).Size).TrimEnd()
   End Function
 
   ''' <summary>

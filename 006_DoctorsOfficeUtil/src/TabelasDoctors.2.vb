@@ -205,7 +205,11 @@ Partial Public Class TabelasDoctors
     btdef.AddField("NumAgendamento", TBtrieveFieldType.btInteger, 236, 2)
     btdef.AddField("QntAgendamentos", TBtrieveFieldType.btInteger, 238, 2)
     btdef.AddField("CodProximoAgendamento", TBtrieveFieldType.btInteger4bytes, 240, 4)
-    btdef.AddField("Filler", TBtrieveFieldType.btStrNullPad, 244, 13)
+    ' TipoAgendamento and EnviarPesquisa are taken from the start of the filler, in the order
+    ' DorreVex's mdlAgendaMedica writes its fields.
+    btdef.AddField("TipoAgendamento", TBtrieveFieldType.btStrNullPad, 244, 1)
+    btdef.AddField("EnviarPesquisa", TBtrieveFieldType.btStrNullPad, 245, 1)
+    btdef.AddField("Filler", TBtrieveFieldType.btStrNullPad, 246, 11)
     btdef.AddField("Observacao", TBtrieveFieldType.btStrNullPad, 257, 5000)
 
     ' Key 0 is the leading part of keys 1 and 2, which order a day's bookings by hour or by

@@ -433,7 +433,7 @@ Partial Public Class cmdAgendaMedica
                         Dim NovaData As String = ParametrosArray(6)
                         Dim NovaHora As String = ParametrosArray(7)
                         Dim PermitirAlteraAtendPac As String = ParametrosArray(8) 'Permite alterar AtendPac, sem perguntar, alterar o atendente e o usrmarcação criando a obsevação 
-                        Return System.Text.Encoding.UTF8.GetBytes(RemarcarAgendamento(CodAgendamento, NomeAgenda, NovaData, NovaHora, PermitirAlteraAtendPac).ToString)
+                        Return System.Text.Encoding.UTF8.GetBytes(RemarcarAgendamento(CodAgendamento, NomeAgenda, NomeAgenda, NovaData, NovaHora).ToString)
                     Case "AGENDAMENTOS_SMS"
                         Try
                             Dim agens As New mdlAgendaMedica
@@ -448,7 +448,7 @@ Partial Public Class cmdAgendaMedica
 
                                     Dim dats = agens.Data.Split(",")
                                     Dim dataIni As String = dats(0)
-                                    Dim dataFim As String = IIf(dats.Length > 1, dats(1), dats(0))
+                                    Dim dataFim As String = If(dats.Length > 1, dats(1), dats(0))
                                     Dim hora As String = agens.Hora
 
                                     Return utilWebService.DataSetToByteArray(ObtemAgendamentosParaSMS(agenas, dataIni, dataFim, hora, ""))

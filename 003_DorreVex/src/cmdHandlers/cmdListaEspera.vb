@@ -59,7 +59,7 @@ Public Class cmdListaEspera
     Private Shared Function GetListaEsperaByParams(ByVal Params() As String) As Byte()
         Try
             Dim NomeMedico As String = Params(1).ToString().ToLower().Trim()
-            Dim CodigoMedico As String = IIf(Params.Length >= 3, Params(2), "").ToString().ToUpper().Replace("'", "''")
+            Dim CodigoMedico As String = If(Params.Length >= 3, Params(2), "").ToString().ToUpper().Replace("'", "''")
             Dim strDataHoje As String = Format(Now.Day, "00") & "/" & Format(Now.Month, "00") & "/" & Now.Year.ToString()
             Dim strDataHojeV08 As String = Now.ToString("yyyyMMdd")
             Dim SQLEsperaDoDia As String = "Select ESPERA.*,Convenio.NomeConvenio as NomeConvenio from ESPERA left outer join Paciente on espera.codpaciente=paciente.codpaciente left outer join Convenio on ESPERA.codconvenio=convenio.codconvenio where Data='" & strDataHojeV08 & "'"
