@@ -83,6 +83,9 @@ Public Module ClinicaExemplo
         Insere(Path.Combine(Dados, "CONVENIO.DAT"), TabelasDoctors.Convenios,
             {"CodConvenio", 1, "NomeConvenio", "PARTICULAR", "StatusConvenio", "A", "MostrarAgendamentoONLine", "S"},
             {"CodConvenio", 2, "NomeConvenio", "UNIMED", "StatusConvenio", "A", "MostrarAgendamentoONLine", "S"})
+        ' TISS data of the insurers: their ANS registry (99999 marks a private one), as online booking looks them up
+        Insere(Path.Combine(Dados, "TISSCONV.DAT"), TabelasDoctors.TissConvenio,
+            {"CodConvenio", 1, "RegistroANS", "99999"}, {"CodConvenio", 2, "RegistroANS", "123456"})
         Insere(Path.Combine(Dados, "PACIENTE.DAT"), TabelasDoctors.Pacientes,
             {"CodPaciente", 1, "Nome", "ANA PEREIRA", "DtEntrada", Hoje, "DtNascimento", "15/03/1980", "AnoNascimento", "1980", "MesDiaNascimento", "0315",
              "CodMedico", CodMedico, "Sexo", "F", "Fone", "11999990001", "Cidade", "SAO PAULO", "Estado", "SP", "CodConvenio", 2, "NomeUsrMedico", AgendaMedico},

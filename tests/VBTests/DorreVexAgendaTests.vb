@@ -30,7 +30,8 @@ Public Class DorreVexAgendaTests
     End Function
 
     ' Online booking: a slot is reserved (and cannot be reserved twice), the reservation renewed,
-    ' booked for the patient found by CPF and birth date, then cancelled.
+    ' booked for the patient found by CPF and birth date with the insurer of the ANS code sent, then
+    ' cancelled.
     <Fact>
     Public Sub Reserva_Renova_Agenda_Cancela()
         Dim Reserva As String = Agenda("RESERVAR_HORARIO", "WEB;x;DRSILVA;" & Dia3 & ";10:00")
@@ -42,9 +43,9 @@ Public Class DorreVexAgendaTests
         Assert.Contains("DRA_8103", Agenda("RENOVAR_RESERVA", "WEB;x;DRSILVA;" & Dia3 & ";10:00;9999"))
 
         Assert.Equal("sucesso;Horário agendado com sucesso",
-                     Agenda("AGENDAR_HORARIO", "WEB;x;DRSILVA;" & Dia3 & ";10:00;123.456.789-09;Ana P;11999990001;;ana@exemplo.com;15/03/1980;99999;" & Cod & ";0;1"))
+                     Agenda("AGENDAR_HORARIO", "WEB;x;DRSILVA;" & Dia3 & ";10:00;123.456.789-09;Ana P;11999990001;;ana@exemplo.com;15/03/1980;123456;" & Cod & ";0;1"))
         Dim Row As DataRow = Linha("10:00")
-        Assert.Equal({Cod, "ANA PEREIRA", "1"}, {Row("CODAGENDAMENTO").ToString, Row("NOMEPACIENTE").ToString, Row("CODPACIENTE").ToString})
+        Assert.Equal({Cod, "ANA PEREIRA", "1", "2"}, {Row("CODAGENDAMENTO").ToString, Row("NOMEPACIENTE").ToString, Row("CODPACIENTE").ToString, Row("CONVENIO").ToString})
 
         Assert.Equal("sucesso;Horário excluído com sucesso", Agenda("EXCLUIR_AGENDAMENTO", "RECEPCAO;x;DRSILVA;" & Dia3 & ";10:00;" & Cod))
         Assert.Null(Linha("10:00"))
