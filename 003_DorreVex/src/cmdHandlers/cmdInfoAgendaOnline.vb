@@ -183,12 +183,12 @@ Namespace cmdHandlers
         Private Shared Function GetImageFullPath(ByVal CaminhoArquivo As String, ByVal NomeArquivo As String) As String
             If CaminhoArquivo <> "" Then
                 If InStr(CaminhoArquivo, ":") = 0 And InStr(CaminhoArquivo, "\\") = 0 Then
-                    Return DiretorioDadosPublico & "\Imagens" & IIf(Left(CaminhoArquivo, 1) = "\", "", "\") & CaminhoArquivo & "\" & NomeArquivo
+                    Return DiretorioDadosPublico & "\IMAGENS" & IIf(Left(CaminhoArquivo, 1) = "\", "", "\") & CaminhoArquivo & "\" & NomeArquivo
                 Else
                     Return CaminhoArquivo & "\" & NomeArquivo
                 End If
             Else
-                Return DiretorioDadosPublico & "\Imagens\" & NomeArquivo
+                Return DiretorioDadosPublico & "\IMAGENS\" & NomeArquivo
             End If
         End Function
         Private Shared Function carregaImagem(ByVal Codigo As String) As Byte()
@@ -211,7 +211,7 @@ Namespace cmdHandlers
                                 If DrImagem IsNot Nothing Then
                                     CaminhoImagem = GetImageFullPath(DrImagem("CAMINHOARQUIVO"), DrImagem("NOMEARQUIVO"))
 
-                                    Dim imgFoto As System.Drawing.Image = System.Drawing.Image.FromFile(CaminhoImagem)
+                                    Dim imgFoto As System.Drawing.Image = System.Drawing.Image.FromFile(Path.GetFullPath(CaminhoImagem))
 
                                     Try
                                         'Define a nova imagem
