@@ -40,6 +40,8 @@ Public Class DorreVexAgendaTests
         Assert.Contains("DRA_8101", Agenda("RESERVAR_HORARIO", "WEB;x;DRSILVA;" & Dia3 & ";10:00"))
         Assert.StartsWith("erro;", Agenda("RESERVAR_HORARIO", "WEB"))
         Assert.Equal("sucesso;Horário renovado com sucesso", Agenda("RENOVAR_RESERVA", "WEB;x;DRSILVA;" & Dia3 & ";10:00;" & Cod))
+        ' The renewed reservation's clock restarts now, for the sweep of abandoned reservations
+        Assert.Equal(Today, DorreVex.Principal.listReservas("DRSILVA_" & Cod).getDataHoraUltimaAlteracao.Date)
         Assert.Contains("DRA_8103", Agenda("RENOVAR_RESERVA", "WEB;x;DRSILVA;" & Dia3 & ";10:00;9999"))
 
         Assert.Equal("sucesso;Horário agendado com sucesso",

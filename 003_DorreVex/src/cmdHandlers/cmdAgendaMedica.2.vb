@@ -515,7 +515,7 @@ Partial Public Class cmdAgendaMedica
                             .Atendente = ParametrosArray(0)
                             .UsrMarcacao = ParametrosArray(0)
                             .NomePaciente = cAgendaStringHorarioReservado
-                            .DtUltimaAlteracao = DateAndTime.Now.ToString("yyyyMMdd")
+                            .DtUltimaAlteracao = DateAndTime.Now.ToString("dd/MM/yyyy")
                             .HoraUltimaAlteracao = DateAndTime.Now.ToString("HH:mm")
                         End With
                         Dim msgErro As String = ""
