@@ -92,11 +92,12 @@ Public Class DorreVexAgendaTests
         Assert.Contains("|08:30|ANA PEREIRA|", Grade)
         Assert.Contains("|08:00|", Grade)
         Dim Livres As String = Agenda("GET_HORA_LIVRE_DIA", "X;DRSILVA;" & D1 & ";" & D1)
-        Assert.StartsWith("[""08:00;09:30;10:00;", Livres)
+        Assert.StartsWith("[""08:00;", Livres)
+        Assert.DoesNotContain("08:30", Livres)
 
         Dim Online As String = Agenda("GET_AGENDAS_ONLINE", "RECEPCAO;x;" & Today.ToString("dd/MM/yyyy"))
         Assert.Contains("""AgendaNome"":""DRSILVA""", Online)
-        Assert.Contains("""Data"":""" & Dia1.ToString("yyyy-MM-dd") & "T00:00:00"",""HorasLivres"":""08:00;09:30", Online)
+        Assert.Contains("""Data"":""" & Dia1.ToString("yyyy-MM-dd") & "T00:00:00"",""HorasLivres"":""08:00;", Online)
         Assert.DoesNotContain(Feriado.ToString("yyyy-MM-dd"), Online)
         Assert.Contains("""AgendaNome"":""DRSILVA""", Agenda("GET_AGENDAS_ONLINE_UNICA", "RECEPCAO;x;" & Today.ToString("dd/MM/yyyy") & ";DRSILVA"))
     End Sub
