@@ -16,6 +16,9 @@ Public Class DorreVexAgendaTests
         Me.Clinica = Clinica
         ' Principal.Main keeps its main form here; the diary lines of a cancellation read its version.
         DorreVex.Principal.formPrincipal = Clinica.Form
+        ' The form makes the list of online reservations when it logs in to the cloud service; these
+        ' tests run without one.
+        If DorreVex.Principal.listReservas Is Nothing Then DorreVex.Principal.listReservas = New Dictionary(Of String, DorreVex.CALROLIA.Model.mdlAgendaMedica)
     End Sub
 
     Private Function Agenda(ByVal Comando As String, ByVal Parametros As String) As String
