@@ -49,8 +49,6 @@ Public Module ClinicaExemplo
             "[Medicos]",
             AgendaMedico & "=Joao da Silva," & CodMedico & ",CRM 12345-SP,M,Cardiologista,225120",
             "DRASOUZA=Maria Souza,2,CRM 54321-SP,F,Pediatra,225124"})
-        ' DOCTORS.INI [Instalacao]: the installed version (6 and later use the current ESPERA/MENSAGEM layouts)
-        File.AppendAllLines(Path.Combine(PastaSistema, "DOCTORS.INI"), {"[Instalacao]", "UltimaVersaoInstalada=6.0", "UltimaVersaoExecutada=6.0"})
         ' USUARIOS.INF: one line per user, name,password,doctor,super user, each encoded with the key PASSWORD
         Dim Usuarios() As String = {"[USUARIOS]", AgendaMedico & ",1234,1,0", "DRASOUZA,1234,1,0", "RECEPCAO,1234,0,1"}
         File.WriteAllLines(Path.Combine(PastaSistema, "USUARIOS.INF"), Usuarios.Select(Function(l) ZenleTro.UString.Crypt(l, "PASSWORD")), Text.Encoding.GetEncoding(28591))

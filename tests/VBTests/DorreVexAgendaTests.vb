@@ -139,7 +139,7 @@ Public Class DorreVexAgendaTests
         Assert.Null(Clinica.Executar("LISTAESPERA", "OBTEM_POR_CODESPERA", "1"))
     End Sub
 
-    ' The online agenda's details are saved to AGENDAS.INI and read back.
+    ' The online agenda's details are saved to AGENDAS.INI and read back, with the user's photo.
     <Fact>
     Public Sub InfoAgendaOnline_GravaELe()
         Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA",
@@ -148,5 +148,7 @@ Public Class DorreVexAgendaTests
         Assert.Contains("""NomeAgenda"":""Dra Souza Online"",""Logradouro_END"":""Rua A"",""Numero_END"":""10""", Info)
         Assert.Contains("""Fone"":""1133334444"",""Celular"":""11999998888"",""PermissoesTpAtend"":""S,N,S""", Info)
         Assert.Equal("ERRO: Falta de parametros", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", "DRASOUZA"))
+        ' User 1's person record has a photo (a PNG in DADOS\IMAGENS)
+        Assert.Contains("""Foto"":""iVBORw0KGgo", Clinica.ExecutarTexto("INFOAGENDAONLINE", "GET_INFORMACOES_AGENDA", "1"))
     End Sub
 End Class
