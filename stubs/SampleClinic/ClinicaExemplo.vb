@@ -41,6 +41,7 @@ Public Module ClinicaExemplo
     Public Sub Cria(ByVal PastaSistema As String, ByVal DataBase As Date)
         Dim Dados As String = Path.Combine(PastaSistema, "DADOS")
         Directory.CreateDirectory(Path.Combine(Dados, "TEMP"))
+        Directory.CreateDirectory(Path.Combine(PastaSistema, "TEMP")) ' frmTxConverter's work files
         Dim DiaConsulta As Date = ProximoDiaUtil(DataBase)
         Dim DiaFeriado As Date = ProximoDiaUtil(DiaConsulta)
 
@@ -122,6 +123,10 @@ Public Module ClinicaExemplo
             {"IDSeq", 1, "Destino", AgendaMedico, "TipoDestino", "U", "Origem", "RECEPCAO", "HoraEnvio", "08:15", "DataEnvio", DataBase.ToString("yyyyMMdd"),
              "Urgente", "N", "DataMensagem", DataBase.ToString("yyyyMMdd"), "HoraMensagem", "08:15", "TipoMensagem", "M", "Lida", "N", "CodPaciente", 1,
              "Mensagem", "Paciente Ana Pereira aguardando na recepcao"})
+
+        ' --- Texts (RTF) that DorreVex converts through frmTxConverter: a note ---
+        Insere(Path.Combine(Dados, "OBSGERAL.DAT"), TabelasDoctors.ObsGeral,
+            {"CodObs", 501, "TipoObs", "L", "Obs", "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Retorno em \b trinta dias\b0\par}"})
     End Sub
 
     ''' <summary>Makes Arquivo an empty table of TableDef's layout (the engine stand-in resolves Windows-style paths).</summary>

@@ -84,9 +84,9 @@ Public Class cmdObsLembrete
                         ' throws, and the catch returns the standard error.
                         Select Case TipoTextoRetornar
                             Case 1   'RTF
-                                txConvertido = .SaveToMemory(1, True)
-                            Case 2   'TXT
                                 txConvertido = .SaveToMemory(5, True)
+                            Case 2   'TXT
+                                txConvertido = .SaveToMemory(1, True)
                             Case 3   'HTML
                                 txConvertido = .SaveToMemory(4, True)
                             Case 4   'XML
