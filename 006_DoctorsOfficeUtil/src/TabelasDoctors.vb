@@ -201,6 +201,7 @@ Partial Public Class TabelasDoctors
             dataBase.Add("OBSPACIENTE", New PribeVio.BtrieveTableInfo(Path & "DADOS\OBS.DAT", ObsPaciente))
             dataBase.Add("DADOPACIENTE", New PribeVio.BtrieveTableInfo(Path & "DADOS\DADOPACI.DAT", DadosPaciente))
             dataBase.Add("OBSGERAL", New PribeVio.BtrieveTableInfo(Path & "DADOS\OBSGERAL.DAT", ObsGeral))
+            dataBase.Add("ANEXOS", New PribeVio.BtrieveTableInfo(Path & "DADOS\ANEXOS.DAT", Anexos))
             dataBase.Add("CONVENIO", New PribeVio.BtrieveTableInfo(Path & "DADOS\CONVENIO.DAT", Convenios))
             dataBase.Add("HISTORICO", New PribeVio.BtrieveTableInfo(Path & "DADOS\HISTORIC.DAT", Historico))
             dataBase.Add("CLINICA", New PribeVio.BtrieveTableInfo(Path & "DADOS\CLINICA.DAT", InformacoesClinicas))
@@ -444,6 +445,60 @@ Partial Public Class TabelasDoctors
             .AddField("Filler", PribeVio.TBtrieveFieldType.btrfString, 18, 37)
             .AddField("Obs", PribeVio.TBtrieveFieldType.btrfMemo, 55, 10000)
             .AddIndex("CodObsGeral", 0, "CodObs")
+        End With
+    End Function
+
+    ''' <summary>
+    ''' ANEXOS.DAT, the patients' attachments (ClasseORMAnexos, cmdAnexos, cmdLaudos): one field per ORM
+    ''' member in its order, the fixed part 848 bytes, then the Resumo memo.
+    ''' </summary>
+    Public Shared Function Anexos() As PribeVio.BtrvTableDef
+
+        Anexos = New PribeVio.BtrvTableDef
+        With Anexos
+            .DefaultTableName = "ANEXOS"
+            .DefaultFileName = "ANEXOS.DAT"
+            .AddField("IdSeq", PribeVio.TBtrieveFieldType.btrfInteger, 0, 4, PribeVio.enumFlagsCampoTableDef.btfCampoAutoincremento)
+            .AddField("Status", PribeVio.TBtrieveFieldType.btrfString, 4, 1)
+            .AddField("TituloAnexo", PribeVio.TBtrieveFieldType.btrfString, 5, 100)
+            .AddField("ExtensaoAnexo", PribeVio.TBtrieveFieldType.btrfString, 105, 10)
+            .AddField("TipoAnexo", PribeVio.TBtrieveFieldType.btrfInteger, 115, 2)
+            .AddField("NomeArquivo", PribeVio.TBtrieveFieldType.btrfString, 117, 100)
+            .AddField("CaminhoArquivo", PribeVio.TBtrieveFieldType.btrfString, 217, 200)
+            .AddField("Permissao", PribeVio.TBtrieveFieldType.btrfString, 417, 1)
+            .AddField("CodDonoAnexo", PribeVio.TBtrieveFieldType.btrfInteger, 418, 4)
+            .AddField("CodPaciente", PribeVio.TBtrieveFieldType.btrfInteger, 422, 4)
+            .AddField("ChaveHistorico", PribeVio.TBtrieveFieldType.btrfString, 426, 50)
+            .AddField("Assinado", PribeVio.TBtrieveFieldType.btrfString, 476, 1)
+            .AddField("NomeCertificado", PribeVio.TBtrieveFieldType.btrfString, 477, 100)
+            .AddField("DataAssinatura", PribeVio.TBtrieveFieldType.btrfString, 577, 8)
+            .AddField("HoraAssinatura", PribeVio.TBtrieveFieldType.btrfString, 585, 5)
+            .AddField("DocumentoAssinante", PribeVio.TBtrieveFieldType.btrfString, 590, 20)
+            .AddField("CodUsuarioAssinou", PribeVio.TBtrieveFieldType.btrfInteger, 610, 4)
+            .AddField("Medico", PribeVio.TBtrieveFieldType.btrfString, 614, 15)
+            .AddField("DataInsercao", PribeVio.TBtrieveFieldType.btrfString, 629, 8)
+            .AddField("HoraInsercao", PribeVio.TBtrieveFieldType.btrfString, 637, 5)
+            .AddField("DataAteracao", PribeVio.TBtrieveFieldType.btrfString, 642, 8)
+            .AddField("HoraAteracao", PribeVio.TBtrieveFieldType.btrfString, 650, 5)
+            .AddField("UsrInsercao", PribeVio.TBtrieveFieldType.btrfString, 655, 15)
+            .AddField("UsrAlteracao", PribeVio.TBtrieveFieldType.btrfString, 670, 15)
+            .AddField("FillerChave1", PribeVio.TBtrieveFieldType.btrfInteger, 685, 4)
+            .AddField("FillerInt1", PribeVio.TBtrieveFieldType.btrfInteger, 689, 4)
+            .AddField("FillerInt2", PribeVio.TBtrieveFieldType.btrfInteger, 693, 4)
+            .AddField("FillerInt3", PribeVio.TBtrieveFieldType.btrfInteger, 697, 4)
+            .AddField("EnviadoEmail", PribeVio.TBtrieveFieldType.btrfString, 701, 1)
+            .AddField("Compartilhado", PribeVio.TBtrieveFieldType.btrfString, 702, 1)
+            .AddField("Impresso", PribeVio.TBtrieveFieldType.btrfString, 703, 1)
+            .AddField("AcessadoOnline", PribeVio.TBtrieveFieldType.btrfString, 704, 1)
+            .AddField("FlagAnexo", PribeVio.TBtrieveFieldType.btrfString, 705, 1)
+            .AddField("CodAcesso", PribeVio.TBtrieveFieldType.btrfString, 706, 20)
+            .AddField("InseridoHistorico", PribeVio.TBtrieveFieldType.btrfString, 726, 1)
+            .AddField("MedicamentosDispensados", PribeVio.TBtrieveFieldType.btrfString, 727, 1)
+            .AddField("SenhaITI", PribeVio.TBtrieveFieldType.btrfString, 728, 20)
+            .AddField("Filler", PribeVio.TBtrieveFieldType.btrfString, 748, 100)
+            .AddField("Resumo", PribeVio.TBtrieveFieldType.btrfMemo, 848, 5000)
+            .AddIndex("IdSeq", 0, "IdSeq")
+            .AddIndex("CodPaciente", 1, "CodPaciente", "DataInsercao")
         End With
     End Function
 

@@ -127,6 +127,15 @@ Public Module ClinicaExemplo
         ' --- Texts (RTF) that DorreVex converts through frmTxConverter: a note ---
         Insere(Path.Combine(Dados, "OBSGERAL.DAT"), TabelasDoctors.ObsGeral,
             {"CodObs", 501, "TipoObs", "L", "Obs", "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Retorno em \b trinta dias\b0\par}"})
+        ' An exam report of ANA PEREIRA: header 700, exam 701 (procedure 4030), report 702
+        Insere(Path.Combine(Dados, "TABELA.DAT"), TabelasDoctors.TabelaAMB, {"CodProcedimento", 4030, "Procedimento", "HEMOGRAMA COMPLETO", "TemLaudo", 1})
+        Insere(Path.Combine(Dados, "CABLAUDO.DAT"), TabelasDoctors.CabecalhoLaudo,
+            {"CodCabLaudo", 700, "CodPaciente", 1, "Medico", "JOAO DA SILVA", "Solicitante", "MARIA SOUZA", "Usuario", AgendaMedico, "DtLancamento", Hoje, "Status", 2})
+        Insere(Path.Combine(Dados, "PROCPACI.DAT"), TabelasDoctors.ExamesPaciente,
+            {"CodExamePaciente", 701, "CodCabLaudo", 700, "CodPaciente", 1, "DataConsulta", DataBase.ToString("yyyyMMdd"), "CodProcedimento", 4030, "Estado", 2, "Tipo", "L"})
+        Insere(Path.Combine(Dados, "LAUDO.DAT"), TabelasDoctors.Laudos,
+            {"CodLaudo", 702, "CodExamePaciente", 701, "DataConsulta", Hoje, "CodPaciente", 1, "CodProcedimento", 4030, "Resultado", "N", "Status", 2,
+             "Laudo", "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Hemograma \b sem alteracoes\b0\par}"})
     End Sub
 
     ''' <summary>Makes Arquivo an empty table of TableDef's layout (the engine stand-in resolves Windows-style paths).</summary>

@@ -32,4 +32,18 @@ Public Class DorreVexTextosTests
         Assert.True(DorreVex.cmdHandlers.cmdObsLembrete.LastEventHadError)
         Assert.Null(Clinica.Executar("OBSGERAL", "GET_OBS"))
     End Sub
+
+    ' LAUDO: the report 701 of patient 1 as text (its RTF through frmTxConverter), the patient's
+    ' report headers, the reports shown to the patient and one of them by header; a bad exam code.
+    <Fact>
+    Public Sub Laudos_ObtemLaudoCabecalhosEExibicao()
+        Dim Laudo = Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("LAUDO", "GET_LAUDO_BY_CODEXAMPACI", "701;1"))
+        Assert.Contains("Hemograma sem alteracoes", Laudo("LaudoTexto").ToString())
+        Assert.Equal("HEMOGRAMA COMPLETO", Laudo("ProcedimentoNome").ToString().Trim())
+        Assert.Contains("""CodExamePaciente"":701", Clinica.ExecutarTexto("LAUDO", "GET_LAUDOHEADERS_BY_CODPACIENTE", "1"))
+        Assert.Contains("""CodCabLaudo"":700", Clinica.ExecutarTexto("LAUDO", "GET_LAUDOS_EXIBICAO", "1"))
+        Assert.Contains("""ExamesPaciCodExamePaciente"":701", Clinica.ExecutarTexto("LAUDO", "GET_LAUDO_EXIBICAO_BY_ID", "700;1"))
+        Assert.Equal("erro;Codigo de exame invalido", Clinica.ExecutarTexto("LAUDO", "GET_LAUDO_BY_CODEXAMPACI", "x"))
+        Assert.Null(Clinica.Executar("LAUDO", "GET_LAUDO"))
+    End Sub
 End Class
