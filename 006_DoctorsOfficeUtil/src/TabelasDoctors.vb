@@ -462,7 +462,7 @@ Partial Public Class TabelasDoctors
             .AddField("Status", PribeVio.TBtrieveFieldType.btrfString, 4, 1)
             .AddField("TituloAnexo", PribeVio.TBtrieveFieldType.btrfString, 5, 100)
             .AddField("ExtensaoAnexo", PribeVio.TBtrieveFieldType.btrfString, 105, 10)
-            .AddField("TipoAnexo", PribeVio.TBtrieveFieldType.btrfInteger, 115, 2)
+            .AddField("TipoAnexo", PribeVio.TBtrieveFieldType.btrfShort, 115, 2)
             .AddField("NomeArquivo", PribeVio.TBtrieveFieldType.btrfString, 117, 100)
             .AddField("CaminhoArquivo", PribeVio.TBtrieveFieldType.btrfString, 217, 200)
             .AddField("Permissao", PribeVio.TBtrieveFieldType.btrfString, 417, 1)
@@ -499,6 +499,63 @@ Partial Public Class TabelasDoctors
             .AddField("Resumo", PribeVio.TBtrieveFieldType.btrfMemo, 848, 5000)
             .AddIndex("IdSeq", 0, "IdSeq")
             .AddIndex("CodPaciente", 1, "CodPaciente", "DataInsercao")
+        End With
+    End Function
+
+    ''' <summary>
+    ''' ATRIBUTO.DAT, the history and printed-form attributes (ClasseORMAtributo), in DADOS or a user's own folder: one field per ORM member in its order.
+    ''' </summary>
+    Public Shared Function Atributo() As PribeVio.BtrvTableDef
+
+        Atributo = New PribeVio.BtrvTableDef
+        With Atributo
+            .DefaultTableName = "ATRIBUTO"
+            .DefaultFileName = "ATRIBUTO.DAT"
+            .AddField("CodAtributo", PribeVio.TBtrieveFieldType.btrfInteger, 0, 4, PribeVio.enumFlagsCampoTableDef.btfCampoAutoincremento)
+            .AddField("TipoAtributo", PribeVio.TBtrieveFieldType.btrfShort, 4, 2)
+            .AddField("TipoMascara", PribeVio.TBtrieveFieldType.btrfShort, 6, 2)
+            .AddField("Mascara", PribeVio.TBtrieveFieldType.btrfString, 8, 30)
+            .AddField("Maximo", PribeVio.TBtrieveFieldType.btrfMoney, 38, 4)
+            .AddField("Minimo", PribeVio.TBtrieveFieldType.btrfMoney, 42, 4)
+            .AddField("CorForaDeFaixa", PribeVio.TBtrieveFieldType.btrfMoney, 46, 4)
+            .AddField("CorDeFrente", PribeVio.TBtrieveFieldType.btrfMoney, 50, 4)
+            .AddField("ValoresGravados", PribeVio.TBtrieveFieldType.btrfString, 54, 1)
+            .AddField("ObrigaListaValores", PribeVio.TBtrieveFieldType.btrfShort, 55, 2)
+            .AddField("NomeAtributo", PribeVio.TBtrieveFieldType.btrfString, 57, 30)
+            .AddField("Formula", PribeVio.TBtrieveFieldType.btrfString, 87, 100)
+            .AddField("Filler", PribeVio.TBtrieveFieldType.btrfString, 187, 20)
+            .AddField("FillerInt1", PribeVio.TBtrieveFieldType.btrfShort, 207, 2)
+            .AddField("FillerInt2", PribeVio.TBtrieveFieldType.btrfShort, 209, 2)
+            .AddField("FillerInt3", PribeVio.TBtrieveFieldType.btrfShort, 211, 2)
+            .AddField("FillerLong1", PribeVio.TBtrieveFieldType.btrfMoney, 213, 4)
+            .AddField("FillerLong2", PribeVio.TBtrieveFieldType.btrfMoney, 217, 4)
+            .AddField("FillerLong3", PribeVio.TBtrieveFieldType.btrfMoney, 221, 4)
+            .AddIndex("CodAtributo", 0, "CodAtributo")
+            .AddIndex("NomeAtributo", 1, "NomeAtributo")
+        End With
+    End Function
+
+    ''' <summary>
+    ''' VALORES.DAT, the lists of values of each attribute (ClasseORMValor), beside ATRIBUTO.DAT: one field per ORM member in its order.
+    ''' </summary>
+    Public Shared Function Valor() As PribeVio.BtrvTableDef
+
+        Valor = New PribeVio.BtrvTableDef
+        With Valor
+            .DefaultTableName = "VALORES"
+            .DefaultFileName = "VALORES.DAT"
+            .AddField("CodValorUnico", PribeVio.TBtrieveFieldType.btrfInteger, 0, 4, PribeVio.enumFlagsCampoTableDef.btfCampoAutoincremento)
+            .AddField("CodAtributo", PribeVio.TBtrieveFieldType.btrfShort, 4, 2, PribeVio.enumFlagsCampoTableDef.btfCampoAutoincremento)
+            .AddField("CodValor", PribeVio.TBtrieveFieldType.btrfString, 6, 10)
+            .AddField("Abreviatura", PribeVio.TBtrieveFieldType.btrfString, 16, 10)
+            .AddField("Fonetico", PribeVio.TBtrieveFieldType.btrfString, 26, 30)
+            .AddField("TeclaAtalho", PribeVio.TBtrieveFieldType.btrfString, 56, 1)
+            .AddField("UsaAutoComplete", PribeVio.TBtrieveFieldType.btrfShort, 57, 2)
+            .AddField("Filler", PribeVio.TBtrieveFieldType.btrfString, 59, 20)
+            .AddField("FillerInt", PribeVio.TBtrieveFieldType.btrfShort, 79, 2)
+            .AddField("Valor", PribeVio.TBtrieveFieldType.btrfString, 81, 255)
+            .AddIndex("CodValorUnico", 0, "CodValorUnico")
+            .AddIndex("CodAtributo", 1, "CodAtributo")
         End With
     End Function
 

@@ -136,6 +136,47 @@ Public Module ClinicaExemplo
         Insere(Path.Combine(Dados, "LAUDO.DAT"), TabelasDoctors.Laudos,
             {"CodLaudo", 702, "CodExamePaciente", 701, "DataConsulta", Hoje, "CodPaciente", 1, "CodProcedimento", 4030, "Resultado", "N", "Status", 2,
              "Laudo", "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Hemograma \b sem alteracoes\b0\par}"})
+        ' A history entry of ANA PEREIRA (line 1 text, line 2 an RTF attachment in DADOS\ANEXOS)
+        Dim Anexos As String = Path.Combine(Dados, "ANEXOS")
+        Directory.CreateDirectory(Anexos)
+        File.WriteAllText(Path.Combine(Anexos, "hist801.rtf"), "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Eletrocardiograma \b normal\b0\par}")
+        Insere(Path.Combine(Dados, "HISTORIC.DAT"), TabelasDoctors.Historico,
+            {"CodPaciente", 1, "DataConsulta", Hoje, "Atributo", "@QUEIXA", "Observacao", "", "CodMedico", CodMedico, "PosicaoAtributoHistorico", 1, "PosicaoHistoricoDia", 1, "Historico", "Dor toracica leve"},
+            {"CodPaciente", 1, "DataConsulta", Hoje, "Atributo", "@EXAMES", "Observacao", "A", "CodMedico", CodMedico, "PosicaoAtributoHistorico", 2, "PosicaoHistoricoDia", 1, "Historico", "ECG%%\hist801.rtf%%"})
+        ' An attachment (a signed prescription PDF) of ANA PEREIRA
+        File.WriteAllText(Path.Combine(Anexos, "receita801.pdf"), "%PDF-1.4 receita de exemplo")
+        Insere(Path.Combine(Dados, "ANEXOS.DAT"), TabelasDoctors.Anexos,
+            {"IdSeq", 801, "Status", "A", "TituloAnexo", "Receita", "ExtensaoAnexo", "pdf", "TipoAnexo", 1, "NomeArquivo", "receita801.pdf", "CaminhoArquivo", "\DADOS\ANEXOS",
+             "CodPaciente", 1, "Medico", AgendaMedico, "DataInsercao", DataBase.ToString("yyyyMMdd"), "HoraInsercao", "10:00", "UsrInsercao", AgendaMedico, "CodAcesso", "AB12CD"})
+        ' A drug with its notes, the prescription's header and the RCE texts
+        Insere(Path.Combine(Dados, "REMEDIO.DAT"), TabelasDoctors.Medicamentos,
+            {"CodMedicamento", 61, "NomeMedicamento", "DIPIRONA 500MG", "TipoMedicamento", "ANALGESICO", "NomeComercial1", "NOVALGINA", "TipoUso", 1,
+             "Descricao", "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Tomar um comprimido de 6 em 6 horas\par}"})
+        Insere(Path.Combine(Dados, "INFOMED.DAT"), TabelasDoctors.InfoMedicamentos, {"CodMedicamento", 61, "Tipo", 1, "Descricao", "Analgesico e antitermico"})
+        Dim PastaMedico As String = Path.Combine(Dados, AgendaMedico)
+        Directory.CreateDirectory(PastaMedico)
+        File.WriteAllText(Path.Combine(PastaMedico, "cabecalho.txt"), "Dr. Joao da Silva - CRM 12345")
+        File.AppendAllLines(Path.Combine(PastaSistema, AgendaMedico & ".ini"), {
+            "[RECEITA]", "ImprimeData=S", "ImprimeCabecalho=S", "Cabecalho=@dirsistemaDADOS\" & AgendaMedico & "\cabecalho.txt",
+            "[Atestado]", "ImprimeData=S", "Cabecalho=@dirsistemaDADOS\" & AgendaMedico & "\cabecalho.txt"})
+        File.WriteAllText(Path.Combine(Dados, "RCE1.RTF"), "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Receita de controle especial\par}")
+        File.WriteAllText(Path.Combine(Dados, "RCE2.RTF"), "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Segunda via\par}")
+        ' Printed forms: the doctor's certificate models, the exams groups (shared: share.inf's 7th column) and a routine
+        File.WriteAllText(Path.Combine(PastaMedico, "atestado.inf"), "001=Atestado de comparecimento")
+        File.WriteAllText(Path.Combine(PastaMedico, "atestado.001"), "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Atesto que o paciente compareceu a consulta\par}")
+        File.WriteAllLines(Path.Combine(PastaSistema, "share.inf"), {AgendaMedico & ",1,1,1,1,1,1"})
+        File.WriteAllLines(Path.Combine(Dados, "exames.001"), {"HEMOGRAMA COMPLETO", "GLICEMIA DE JEJUM"})
+        CriaTabela(Path.Combine(Dados, "ATRIBUTO.DAT"), TabelasDoctors.Atributo)
+        CriaTabela(Path.Combine(Dados, "VALORES.DAT"), TabelasDoctors.Valor)
+        Insere(Path.Combine(Dados, "ATRIBUTO.DAT"), TabelasDoctors.Atributo, {"CodAtributo", 1, "TipoAtributo", 1, "NomeAtributo", "LABORATORIO"})
+        Insere(Path.Combine(Dados, "VALORES.DAT"), TabelasDoctors.Valor, {"CodValorUnico", 1, "CodAtributo", 1, "CodValor", "1", "Valor", "HEMOGRAMA COMPLETO"})
+        ' Stock: a supplier's quotation (item GUID) for a stock item
+        Insere(Path.Combine(Dados, "ESTOQUE.DAT"), TabelasDoctors.Estoque, {"CodMaterial", 77, "ProdutoEstoque", "LUVA DE PROCEDIMENTO", "Quantidade", 20, "Unidade", "CX"})
+        Insere(Path.Combine(Dados, "FORNECED.DAT"), TabelasDoctors.Fornecedores, {"CodFornecedor", 5, "NomeFornecedor", "DISTRIBUIDORA SAUDE", "Email1", "vendas@exemplo.com"})
+        Insere(Path.Combine(Dados, "COTACAO.DAT"), TabelasDoctors.Cotacao,
+            {"IdSeq", 901, "Guid", "COT-901", "DataAbriu", DataBase.ToString("yyyyMMdd"), "UserAbriu", AgendaMedico, "DataLimite", "20991231", "Status", "2"})
+        Insere(Path.Combine(Dados, "COTACAOITENS.DAT"), TabelasDoctors.CotacaoItens,
+            {"IdSeq", 902, "Guid", "ITEM-902", "CodCotacao", 901, "CodFornecedor", 5, "CodMaterial", 77, "QtdSolicitada", 10, "Unidade", "CX"})
     End Sub
 
     ''' <summary>Makes Arquivo an empty table of TableDef's layout (the engine stand-in resolves Windows-style paths).</summary>

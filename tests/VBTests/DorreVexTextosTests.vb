@@ -42,7 +42,7 @@ Public Class DorreVexTextosTests
         Assert.Equal("HEMOGRAMA COMPLETO", Laudo("ProcedimentoNome").ToString().Trim())
         Assert.Contains("""CodExamePaciente"":701", Clinica.ExecutarTexto("LAUDO", "GET_LAUDOHEADERS_BY_CODPACIENTE", "1"))
         Assert.Contains("""CodCabLaudo"":700", Clinica.ExecutarTexto("LAUDO", "GET_LAUDOS_EXIBICAO", "1"))
-        Assert.Contains("""ExamesPaciCodExamePaciente"":701", Clinica.ExecutarTexto("LAUDO", "GET_LAUDO_EXIBICAO_BY_ID", "700;1"))
+        Assert.Contains("""ExamesPaciCodExamePaciente"":""701""", Clinica.ExecutarTexto("LAUDO", "GET_LAUDO_EXIBICAO_BY_ID", "700;1"))
         Assert.Equal("erro;Codigo de exame invalido", Clinica.ExecutarTexto("LAUDO", "GET_LAUDO_BY_CODEXAMPACI", "x"))
         Assert.Null(Clinica.Executar("LAUDO", "GET_LAUDO"))
     End Sub
