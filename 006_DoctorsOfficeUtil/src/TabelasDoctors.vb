@@ -230,6 +230,8 @@ Partial Public Class TabelasDoctors
             dataBase.Add("PRECO", New PribeVio.BtrieveTableInfo(Path & "DADOS\PRECOS.DAT", Precos))
             dataBase.Add("TAXA", New PribeVio.BtrieveTableInfo(Path & "DADOS\TAXAS.DAT", Taxas))
             dataBase.Add("MEDICAMENTO", New PribeVio.BtrieveTableInfo(Path & "DADOS\REMEDIO.DAT", Medicamentos))
+            ' The same file under the table's own name (DefaultTableName), as 003's SQL names it.
+            dataBase.Add("MEDICAMENTOS", New PribeVio.BtrieveTableInfo(Path & "DADOS\REMEDIO.DAT", Medicamentos))
             dataBase.Add("INFOMEDICAMENTO", New PribeVio.BtrieveTableInfo(Path & "DADOS\INFOMED.DAT", InfoMedicamentos))
             dataBase.Add("CUSTOADICIONAL", New PribeVio.BtrieveTableInfo(Path & "DADOS\CUSTOS.DAT", CustosAdicionais))
             dataBase.Add("INTERNACAO", New PribeVio.BtrieveTableInfo(Path & "DADOS\INTERNA.DAT", Internacao))

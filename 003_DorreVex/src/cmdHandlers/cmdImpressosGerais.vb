@@ -569,8 +569,8 @@ erro:
 
     Private Shared Function CaminhoDentroDe(ByVal pastaBase As String, ByVal caminho As String) As Boolean
         Dim baseCompleta As String = Path.GetFullPath(pastaBase & "\")
-        If Not baseCompleta.EndsWith("\") Then
-            baseCompleta = baseCompleta & "\"
+        If Not baseCompleta.EndsWith(Path.DirectorySeparatorChar) Then
+            baseCompleta = baseCompleta & Path.DirectorySeparatorChar
         End If
         Dim caminhoCompleto As String = Path.GetFullPath(caminho)
         Return caminhoCompleto.StartsWith(baseCompleta, StringComparison.OrdinalIgnoreCase)

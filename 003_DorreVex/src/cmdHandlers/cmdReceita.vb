@@ -97,7 +97,7 @@ Public Class cmdReceita
         Dim RceEquivalencia As String = ""
 
         Try
-            Rce1 = My.Computer.FileSystem.ReadAllText(DiretorioSistema & "\Dados\RCE1.RTF")
+            Rce1 = My.Computer.FileSystem.ReadAllText(DiretorioSistema & "\DADOS\RCE1.RTF")
 
             If (Rce1 <> "") Then
                 Dim mTXMacro As New utilMacros(Usuario, Convert.ToInt32(CodigoPaciente))
@@ -113,7 +113,7 @@ Public Class cmdReceita
                 Rce1 = Rce1.Replace("</body>", "")
                 Rce1 = Rce1.Replace("</html>", "")
 
-                Rce2 = My.Computer.FileSystem.ReadAllText(DiretorioSistema & "\Dados\RCE2.RTF")
+                Rce2 = My.Computer.FileSystem.ReadAllText(DiretorioSistema & "\DADOS\RCE2.RTF")
 
                 If (Rce2 <> "") Then
                     Rce2 = mTXMacro.SubstituiMacrosComuns(Rce2, 0, 0, 0)
