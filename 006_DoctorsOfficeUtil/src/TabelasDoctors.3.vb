@@ -135,7 +135,7 @@ Partial Public Class TabelasDoctors
         Return boxer
     End Function
     ''' <summary>
-    ''' The GUIA.DAT record is 226 bytes, ending with SenhaSite at 216–225. Key 0 is CodPaciente
+    ''' The GUIA.DAT record is 697 bytes: SenhaSite at 216–225, then the newer members. Key 0 is CodPaciente
     ''' alone, even though DtConsulta follows it at offset 4.
     ''' </summary>
     Public Shared Function InfoPaciente() As BtrvTableDef
@@ -160,6 +160,25 @@ Partial Public Class TabelasDoctors
         boxer.AddField("SaldoFisioterapia", TBtrieveFieldType.IntegerCurto, 210, 2)
         boxer.AddField("Saldo", TBtrieveFieldType.IntegerPuro, 212, 4)
         boxer.AddField("SenhaSite", TBtrieveFieldType.Caracteres, 216, 10)
+        ' The members ClasseORMInfoPaciente adds after SenhaSite, in its order (697 bytes in all).
+        boxer.AddField("CartaoNacionalSaude", TBtrieveFieldType.Caracteres, 226, 20)
+        boxer.AddField("ProfissaoPai", TBtrieveFieldType.Caracteres, 246, 30)
+        boxer.AddField("ProfissaoMae", TBtrieveFieldType.Caracteres, 276, 30)
+        boxer.AddField("PaiPaciente", TBtrieveFieldType.Caracteres, 306, 50)
+        boxer.AddField("IndicacaoPaciente", TBtrieveFieldType.Caracteres, 356, 50)
+        boxer.AddField("MaePaciente", TBtrieveFieldType.Caracteres, 406, 50)
+        boxer.AddField("ParentescoIndicacao", TBtrieveFieldType.Caracteres, 456, 20)
+        boxer.AddField("FoneAdicional2", TBtrieveFieldType.Caracteres, 476, 20)
+        boxer.AddField("TipoFoneAdicional2", TBtrieveFieldType.Caracteres, 496, 10)
+        boxer.AddField("ZAPFone1", TBtrieveFieldType.Caracteres, 506, 20)
+        boxer.AddField("ZAPFone2", TBtrieveFieldType.Caracteres, 526, 20)
+        boxer.AddField("ZAPFone3", TBtrieveFieldType.Caracteres, 546, 20)
+        boxer.AddField("FoneSMS", TBtrieveFieldType.Caracteres, 566, 1)
+        boxer.AddField("OperadoraFone1", TBtrieveFieldType.Caracteres, 567, 10)
+        boxer.AddField("OperadoraFone2", TBtrieveFieldType.Caracteres, 577, 10)
+        boxer.AddField("OperadoraFone3", TBtrieveFieldType.Caracteres, 587, 10)
+        boxer.AddField("NomeSocial", TBtrieveFieldType.Caracteres, 597, 50)
+        boxer.AddField("Filler", TBtrieveFieldType.Caracteres, 647, 50)
 
         boxer.AddIndex("CodPaciente", 0, "CodPaciente")
         boxer.AddIndex("Matricula", 1, "Matricula")

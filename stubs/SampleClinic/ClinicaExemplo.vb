@@ -126,7 +126,8 @@ Public Module ClinicaExemplo
 
         ' --- Texts (RTF) that DorreVex converts through frmTxConverter: a note ---
         Insere(Path.Combine(Dados, "OBSGERAL.DAT"), TabelasDoctors.ObsGeral,
-            {"CodObs", 501, "TipoObs", "L", "Obs", "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Retorno em \b trinta dias\b0\par}"})
+            {"CodObs", 501, "TipoObs", "L", "Obs", "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Retorno em \b trinta dias\b0\par}"},
+            {"CodObs", 502, "TipoObs", "C", "Obs", "Entrega em ate 5 dias"})
         ' An exam report of ANA PEREIRA: header 700, exam 701 (procedure 4030), report 702
         Insere(Path.Combine(Dados, "TABELA.DAT"), TabelasDoctors.TabelaAMB, {"CodProcedimento", 4030, "Procedimento", "HEMOGRAMA COMPLETO", "TemLaudo", 1})
         Insere(Path.Combine(Dados, "CABLAUDO.DAT"), TabelasDoctors.CabecalhoLaudo,
@@ -141,12 +142,12 @@ Public Module ClinicaExemplo
         Directory.CreateDirectory(Anexos)
         File.WriteAllText(Path.Combine(Anexos, "hist801.rtf"), "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Eletrocardiograma \b normal\b0\par}")
         Insere(Path.Combine(Dados, "HISTORIC.DAT"), TabelasDoctors.Historico,
-            {"CodPaciente", 1, "DataConsulta", Hoje, "Atributo", "@QUEIXA", "Observacao", "", "CodMedico", CodMedico, "PosicaoAtributoHistorico", 1, "PosicaoHistoricoDia", 1, "Historico", "Dor toracica leve"},
-            {"CodPaciente", 1, "DataConsulta", Hoje, "Atributo", "@EXAMES", "Observacao", "A", "CodMedico", CodMedico, "PosicaoAtributoHistorico", 2, "PosicaoHistoricoDia", 1, "Historico", "ECG%%\hist801.rtf%%"})
+            {"CodPaciente", 1, "DataConsulta", Hoje, "Atributo", "QUEIXA", "Observacao", "", "CodMedico", CodMedico, "PosicaoAtributoHistorico", 1, "PosicaoHistoricoDia", 1, "Historico", "Dor toracica leve"},
+            {"CodPaciente", 1, "DataConsulta", Hoje, "Atributo", "EXAMES", "Observacao", "A", "CodMedico", CodMedico, "PosicaoAtributoHistorico", 2, "PosicaoHistoricoDia", 1, "Historico", "ECG%%\hist801.rtf%%"})
         ' An attachment (a signed prescription PDF) of ANA PEREIRA
         File.WriteAllText(Path.Combine(Anexos, "receita801.pdf"), "%PDF-1.4 receita de exemplo")
         Insere(Path.Combine(Dados, "ANEXOS.DAT"), TabelasDoctors.Anexos,
-            {"IdSeq", 801, "Status", "A", "TituloAnexo", "Receita", "ExtensaoAnexo", "pdf", "TipoAnexo", 1, "NomeArquivo", "receita801.pdf", "CaminhoArquivo", "\DADOS\ANEXOS",
+            {"IdSeq", 801, "Status", "A", "TituloAnexo", "Receita", "ExtensaoAnexo", "pdf", "TipoAnexo", 1, "NomeArquivo", "receita801.pdf", "CaminhoArquivo", Anexos,
              "CodPaciente", 1, "Medico", AgendaMedico, "DataInsercao", DataBase.ToString("yyyyMMdd"), "HoraInsercao", "10:00", "UsrInsercao", AgendaMedico, "CodAcesso", "AB12CD"})
         ' A drug with its notes, the prescription's header and the RCE texts
         Insere(Path.Combine(Dados, "REMEDIO.DAT"), TabelasDoctors.Medicamentos,
@@ -155,9 +156,10 @@ Public Module ClinicaExemplo
         Insere(Path.Combine(Dados, "INFOMED.DAT"), TabelasDoctors.InfoMedicamentos, {"CodMedicamento", 61, "Tipo", 1, "Descricao", "Analgesico e antitermico"})
         Dim PastaMedico As String = Path.Combine(Dados, AgendaMedico)
         Directory.CreateDirectory(PastaMedico)
+        File.WriteAllLines(Path.Combine(PastaMedico, "padrao.his"), {"T" & vbTab & "QUEIXA" & vbTab & "Queixa principal"})
         File.WriteAllText(Path.Combine(PastaMedico, "cabecalho.txt"), "Dr. Joao da Silva - CRM 12345")
         File.AppendAllLines(Path.Combine(PastaSistema, AgendaMedico & ".ini"), {
-            "[RECEITA]", "ImprimeData=S", "ImprimeCabecalho=S", "Cabecalho=@dirsistemaDADOS\" & AgendaMedico & "\cabecalho.txt",
+            "[RECEITA]", "ImprimeData=S", "ExigirSenhaAbrirImpresso=1", "ImprimeCabecalho=S", "Cabecalho=@dirsistemaDADOS\" & AgendaMedico & "\cabecalho.txt",
             "[Atestado]", "ImprimeData=S", "Cabecalho=@dirsistemaDADOS\" & AgendaMedico & "\cabecalho.txt"})
         File.WriteAllText(Path.Combine(Dados, "RCE1.RTF"), "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Receita de controle especial\par}")
         File.WriteAllText(Path.Combine(Dados, "RCE2.RTF"), "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Segunda via\par}")
@@ -176,7 +178,7 @@ Public Module ClinicaExemplo
         Insere(Path.Combine(Dados, "COTACAO.DAT"), TabelasDoctors.Cotacao,
             {"IdSeq", 901, "Guid", "COT-901", "DataAbriu", DataBase.ToString("yyyyMMdd"), "UserAbriu", AgendaMedico, "DataLimite", "20991231", "Status", "2"})
         Insere(Path.Combine(Dados, "COTACAOITENS.DAT"), TabelasDoctors.CotacaoItens,
-            {"IdSeq", 902, "Guid", "ITEM-902", "CodCotacao", 901, "CodFornecedor", 5, "CodMaterial", 77, "QtdSolicitada", 10, "Unidade", "CX"})
+            {"IdSeq", 902, "Guid", "{ITEM-902}", "CodCotacao", 901, "CodFornecedor", 5, "CodMaterial", 77, "QtdSolicitada", 10, "Unidade", "CX", "CodObsGeral", 502})
     End Sub
 
     ''' <summary>Makes Arquivo an empty table of TableDef's layout (the engine stand-in resolves Windows-style paths).</summary>

@@ -211,7 +211,7 @@ Namespace cmdHandlers
                         If arquivoNome <> "" Then
                             If arquivoNome.Contains(".pdf") Then
                                 Dim caminhoArquivo As String = ""
-                                caminhoArquivo = DiretorioSistema & "\dados\anexos" & arquivoNome
+                                caminhoArquivo = DiretorioSistema & "\DADOS\ANEXOS" & arquivoNome
                                 If File.Exists(caminhoArquivo) Then
                                     objAnexoHistorico.TipoAnexo = 1
                                     objAnexoHistorico.ArquivoAnexo = File.ReadAllBytes(caminhoArquivo)
@@ -230,7 +230,7 @@ Namespace cmdHandlers
                                 End If
                             ElseIf arquivoNome.Contains(".txt") Then
                                 Dim caminhoArquivo As String = ""
-                                caminhoArquivo = DiretorioSistema & "\dados\anexos" & arquivoNome
+                                caminhoArquivo = DiretorioSistema & "\DADOS\ANEXOS" & arquivoNome
                                 If File.Exists(caminhoArquivo) Then
                                     objAnexoHistorico.TipoAnexo = 2
                                     objAnexoHistorico.TextoAnexo = System.Text.Encoding.UTF8.GetBytes(File.ReadAllText(caminhoArquivo))
@@ -250,7 +250,7 @@ Namespace cmdHandlers
                                 End If
                             ElseIf arquivoNome.Contains(".rtf") Then
                                 Dim caminhoArquivo As String = ""
-                                caminhoArquivo = DiretorioSistema & "\dados\anexos" & arquivoNome
+                                caminhoArquivo = DiretorioSistema & "\DADOS\ANEXOS" & arquivoNome
                                 If File.Exists(caminhoArquivo) Then
                                     Dim txconverter As New frmTxConverter
                                     Dim arquivoTexto As String = ""
@@ -912,7 +912,7 @@ Namespace cmdHandlers
                 If vetParams.Length > 8 Then strAtributo = vetParams(8).Trim
 
                 'if data is invalid...abort
-                If Not utilGeral.getDataNormalParse(strAtributo, dtaDataConsulta) Then
+                If Not utilGeral.getDataNormalParse(strdataConsulta, dtaDataConsulta) Then
                     LastEventDescription = "Não foi possível interpretar a DATA do histórico informada"
                     LastEventHadError = True
                     msgErro = LastEventDescription
