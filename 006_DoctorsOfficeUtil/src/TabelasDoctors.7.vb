@@ -389,8 +389,11 @@ Partial Public Class TabelasDoctors
         tableDef.AddField("PosicaoPreConsultaDia", TBtrieveFieldType.BString, 46, 1)
         ' CodMedico here is a 2-byte integer, while Lembrete stores it in 4 bytes.
         tableDef.AddField("CodMedico", TBtrieveFieldType.BInteger16, 47, 2)
-        ' The blob starts at 47 + 2 = 49, right after the fixed fields.
-        tableDef.AddField("PreCons", TBtrieveFieldType.BBlob, 49, 32000)
+        ' The line and the pre-consultation of the day, as ClasseORMPreConsulta and 003's SQL name them.
+        tableDef.AddField("CodLinhaPreCons", TBtrieveFieldType.TByte, 49, 1)
+        tableDef.AddField("CodPreConsDia", TBtrieveFieldType.TByte, 50, 1)
+        ' The blob starts at 47 + 2 + 2 = 51, right after the fixed fields.
+        tableDef.AddField("PreCons", TBtrieveFieldType.BBlob, 51, 32000)
 
         tableDef.AddIndex("CodPaciente+DataConsulta", 0, New String() {"CodPaciente", "DataConsulta"})
         tableDef.AddIndex("Atributo+DataConsulta", 1, New String() {"Atributo", "DataConsulta"})

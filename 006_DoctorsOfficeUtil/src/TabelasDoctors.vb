@@ -204,6 +204,7 @@ Partial Public Class TabelasDoctors
             dataBase.Add("ANEXOS", New PribeVio.BtrieveTableInfo(Path & "DADOS\ANEXOS.DAT", Anexos))
             dataBase.Add("CONVENIO", New PribeVio.BtrieveTableInfo(Path & "DADOS\CONVENIO.DAT", Convenios))
             dataBase.Add("HISTORICO", New PribeVio.BtrieveTableInfo(Path & "DADOS\HISTORIC.DAT", Historico))
+            dataBase.Add("PRECONSULTA", New PribeVio.BtrieveTableInfo(Path & "DADOS\PRECONS.DAT", PreConsulta))
             dataBase.Add("CLINICA", New PribeVio.BtrieveTableInfo(Path & "DADOS\CLINICA.DAT", InformacoesClinicas))
             dataBase.Add("TXTPACI", New PribeVio.BtrieveTableInfo(Path & "DADOS\TXTPACI.DAT", TextoAnexoHistorico))
             dataBase.Add("GUIA", New PribeVio.BtrieveTableInfo(Path & "DADOS\GUIA.DAT", InfoPaciente))

@@ -140,10 +140,12 @@ Public Module ClinicaExemplo
         ' A history entry of ANA PEREIRA (line 1 text, line 2 an RTF attachment in DADOS\ANEXOS)
         Dim Anexos As String = Path.Combine(Dados, "ANEXOS")
         Directory.CreateDirectory(Anexos)
+        Directory.CreateDirectory(Path.Combine(Dados, "IMAGENS"))
         File.WriteAllText(Path.Combine(Anexos, "hist801.rtf"), "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Eletrocardiograma \b normal\b0\par}")
         Insere(Path.Combine(Dados, "HISTORIC.DAT"), TabelasDoctors.Historico,
             {"CodPaciente", 1, "DataConsulta", Hoje, "Atributo", "QUEIXA", "Observacao", "", "CodMedico", CodMedico, "PosicaoAtributoHistorico", 1, "PosicaoHistoricoDia", 1, "Historico", "Dor toracica leve"},
-            {"CodPaciente", 1, "DataConsulta", Hoje, "Atributo", "EXAMES", "Observacao", "A", "CodMedico", CodMedico, "PosicaoAtributoHistorico", 2, "PosicaoHistoricoDia", 1, "Historico", "ECG%%\hist801.rtf%%"})
+            {"CodPaciente", 1, "DataConsulta", Hoje, "Atributo", "EXAMES", "Observacao", "A", "CodMedico", CodMedico, "PosicaoAtributoHistorico", 2, "PosicaoHistoricoDia", 1, "Historico", "ECG%%\hist801.rtf%%"},
+            {"CodPaciente", 3, "DataConsulta", Hoje, "Atributo", "QUEIXA", "Observacao", "", "CodMedico", 2, "PosicaoAtributoHistorico", 1, "PosicaoHistoricoDia", 1, "Historico", "Febre"})
         ' An attachment (a signed prescription PDF) of ANA PEREIRA
         File.WriteAllText(Path.Combine(Anexos, "receita801.pdf"), "%PDF-1.4 receita de exemplo")
         Insere(Path.Combine(Dados, "ANEXOS.DAT"), TabelasDoctors.Anexos,
