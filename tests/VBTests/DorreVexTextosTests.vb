@@ -46,4 +46,121 @@ Public Class DorreVexTextosTests
         Assert.Equal("erro;Codigo de exame invalido", Clinica.ExecutarTexto("LAUDO", "GET_LAUDO_BY_CODEXAMPACI", "x"))
         Assert.Null(Clinica.Executar("LAUDO", "GET_LAUDO"))
     End Sub
+
+    ' HISTORICO: a line updated, the formatted history with its positions, an RTF attachment as HTML,
+    ' a history and a pre-consultation inserted, an image attached, a history format as JSON;
+    ' a bad date, too few parameters, a missing date and an unknown code.
+    <Fact>
+    Public Sub Historico_AtualizaInsereAnexaEFormata()
+        Dim Data = Today.ToString("dd/MM/yyyy"), DataInv = Today.ToString("yyyyMMdd")
+        Assert.Equal("sucesso;Historico alterado com sucesso", Clinica.ExecutarTexto("HISTORICO", "UPDATE", Data & ";1;1;1;Sem febre"))
+        Dim Formatado = Clinica.ExecutarTexto("HISTORICO", "OBTER_HISTORICOFORMATADO_COMPOSICOES_EX", "DRSILVA;1;" & Data & ";1;1")
+        Assert.Contains("|QUEIXA||Dor toracica leve<CR><LF>Sem febre|1|1", Formatado)
+        Assert.Contains("A|EXAMES|\hist801.rtf%%|ECG|1|2", Formatado)
+        Dim Anexo = Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("HISTORICO", "OBTER_ANEXO_HISTORICO", "1;" & Data & ";1;EXAMES"))
+        Assert.Contains("Eletrocardiograma <b>normal", UTF8.GetString(System.Convert.FromBase64String(Anexo("TextoAnexo").ToString())))
+        Dim Linhas = "[{""Atributo"":""QUEIXA"",""Obs"":"""",""Historico"":""Cefaleia""}]"
+        Assert.StartsWith("sucesso;", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_HISTORICO", "1;2;" & DataInv & ";padrao;false;" & Linhas & ";"))
+        Assert.Contains("|QUEIXA||Cefaleia|", Clinica.ExecutarTexto("HISTORICO", "OBTER_HISTORICOFORMATADO_COMPOSICOES_EX", "DRSILVA;2;" & Data & ";;"))
+        Assert.StartsWith("sucesso;", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_PRECONSULTA", "1;2;" & DataInv & ";padrao;;1;" & Linhas))
+        Dim Png = "iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mNk+M9QDwADhgGAWjR9awAAAABJRU5ErkJggg=="
+        Assert.Equal("sucesso;Imagem salva com sucesso", Clinica.ExecutarTexto("HISTORICO", "ANEXAR_IMAGEM_HISTORICO", "3;" & DataInv & ";2;QUEIXA;1;1;png;" & Png))
+        Assert.Contains(".jpg|Febre|", Clinica.ExecutarTexto("HISTORICO", "OBTER_HISTORICOFORMATADO_COMPOSICOES_EX", "DRASOUZA;3;" & Data & ";;"))
+        Assert.Contains("""Texto"":""Queixa principal""", Clinica.ExecutarTexto("HISTORICO", "OBTER_TEXTO_FORMATO_HISTORICO", "1;DRSILVA;padrao.his;4;"))
+        Assert.Equal("erro|Erro na conversão da data do histórico", Clinica.ExecutarTexto("HISTORICO", "UPDATE", "2026-99-99;1;1;1;x"))
+        Assert.Equal("erro;Quantidade de parâmetros incorreta", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_HISTORICO", "1;2"))
+        Assert.StartsWith("Data de histórico inválida", Clinica.ExecutarTexto("HISTORICO", "OBTER_ANEXO_HISTORICO", "1"))
+        Assert.Null(Clinica.Executar("HISTORICO", "LISTAR_FORMATOS_HISTORICO"))
+        Assert.Null(Clinica.Executar("HISTORICO", "APAGAR"))
+    End Sub
+
+    ' RECEITA: the drugs as JSON (description from RTF) and as a table, one drug, the header file,
+    ' the portal's list type written and read, the prescription settings and the RCE texts as HTML;
+    ' a missing parameter, an unknown drug and an unknown code.
+    <Fact>
+    Public Sub Receita_MedicamentosCabecalhoConfiguracaoERce()
+        Dim Todos = Clinica.ExecutarTexto("RECEITA", "GET_ALL_MEDICAMENTOS", "0;DRSILVA;DRSILVA")
+        Assert.Contains("""NomeMedicamento"":""DIPIRONA 500MG""", Todos)
+        Assert.Contains("""Descricao"":""Tomar um comprimido de 6 em 6 horas", Todos)
+        Assert.Contains("61|DIPIRONA 500MG|ANALGESICO|NOVALGINA", Clinica.ExecutarTexto("RECEITA", "GET_ALL_MEDICAMENTOS", "2"))
+        Assert.Contains("""NomeComercial1"":""NOVALGINA""", Clinica.ExecutarTexto("RECEITA", "GET_MEDICAMENTO", "61;DRSILVA;DRSILVA"))
+        Assert.Equal("Dr.&nbsp;Joao&nbsp;da&nbsp;Silva&nbsp;-&nbsp;CRM&nbsp;12345", Clinica.ExecutarTexto("RECEITA", "GET_CABECALHO_RODAPE", "DRSILVA;0"))
+        Assert.Equal("sucesso", Clinica.ExecutarTexto("RECEITA", "SET_TIPO_LISTA_REMEDIO", "DRSILVA;2"))
+        Assert.Equal("2", Clinica.ExecutarTexto("RECEITA", "GET_TIPO_LISTA_REMEDIO", "DRSILVA"))
+        Assert.StartsWith(";;S;;S;;;Municipio=;DataLocal=", Clinica.ExecutarTexto("RECEITA", "GET_CONFIG_RECEITA", "DRSILVA"))
+        Dim Rce = Clinica.ExecutarTexto("RECEITA", "GET_RCE", "DRSILVA;1")
+        Assert.Matches("<p>Receita de controle especial</p>[\s\S]*§§[\s\S]*<p>Segunda via</p>", Rce)
+        Assert.StartsWith("erro; Exception no comando SET_TIPO_LISTA_REMEDIO", Clinica.ExecutarTexto("RECEITA", "SET_TIPO_LISTA_REMEDIO", "DRSILVA"))
+        Assert.True(DorreVex.cmdHandlers.cmdReceita.LastEventHadError)
+        Assert.Equal("", Clinica.ExecutarTexto("RECEITA", "GET_MEDICAMENTO", "999;DRSILVA;DRSILVA"))
+        Assert.Null(Clinica.Executar("RECEITA", "GET_RECEITA"))
+    End Sub
+
+    ' ANEXOS: an attachment by id (with its patient and doctor), the list by date and patient, its
+    ' file, the access code asked for where the form requires it, a signed PDF saved and read back by
+    ' its temporary id, one saved from its ORM and one updated; a bad ORM and an unknown code.
+    <Fact>
+    Public Sub Anexos_ObtemSalvaEAtualiza()
+        Dim Anexo = Clinica.ExecutarTexto("ANEXOS", "GET_ANEXO_BY_ID", "801")
+        Assert.Contains("""NomeArquivo"":""receita801.pdf""", Anexo)
+        Assert.Contains("""NomePaciente"":""ANA PEREIRA""", Anexo)
+        Assert.Contains("801|A|1|receita801.pdf|1", Clinica.ExecutarTexto("ANEXOS", "GET_ANEXOS_BY_FILTER_DATA", ";20000101;20991231;1"))
+        Assert.Equal("%PDF-1.4 receita de exemplo", Clinica.ExecutarTexto("ANEXOS", "GET_ARQUIVO_ANEXO", "801"))
+        Assert.Equal("0001", Clinica.ExecutarTexto("ANEXOS", "GET_CODIGO_ACESSO_ANEXO", "DRSILVA;1;RECEITA"))
+        Assert.Equal("0", Clinica.ExecutarTexto("ANEXOS", "GET_CODIGO_ACESSO_ANEXO", "DRSILVA;1;ATESTADO"))
+        Dim Pdf = System.Convert.ToBase64String(UTF8.GetBytes("%PDF-1.4 assinado"))
+        Dim Salvo = Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("ANEXOS", "SAVE_FROM_DOCTORSSIGN",
+            "2;Receita assinada;1;1;S;DRSILVA;1;" & Pdf & "|dominio=tmp802;nomecertificado=JOAO DA SILVA;datasign=" & Today.ToString("yyyyMMdd") & ";horasign=10:00"))
+        Assert.Equal("Receita assinada", Salvo("TituloAnexo").ToString().Trim())
+        Assert.Contains("""IdSeq"":" & Salvo("IdSeq").ToString() & ",", Clinica.ExecutarTexto("ANEXOS", "GET_ANEXO_BY_TEMPID", "tmp802"))
+        Assert.Equal("%PDF-1.4 assinado", Clinica.ExecutarTexto("ANEXOS", "GET_ARQUIVO_ANEXO", Salvo("IdSeq").ToString()))
+        Dim Orm = "{""TituloAnexo"":""Atestado"",""TipoAnexo"":2,""CodPaciente"":3,""Status"":""A""}"
+        Dim Inserido = Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("ANEXOS", "SAVE_FROM_ORM", "DRASOUZA|" & Orm & "|" & Pdf & "|"))
+        Assert.Equal("DRASOUZA", Inserido("UsrInsercao").ToString().Trim())
+        Inserido("TituloAnexo") = "Atestado revisado"
+        Assert.Equal("sucesso", Clinica.ExecutarTexto("ANEXOS", "UPDATE_ANEXO_FROM_ORM", Inserido.ToString(Newtonsoft.Json.Formatting.None)))
+        Assert.Contains("""TituloAnexo"":""Atestado revisado""", Clinica.ExecutarTexto("ANEXOS", "GET_ANEXO_BY_ID", Inserido("IdSeq").ToString()))
+        Assert.Equal("erro;Codigo do paciente inválido ou não informado", Clinica.ExecutarTexto("ANEXOS", "SAVE_FROM_ORM", "DRASOUZA|{}|" & Pdf & "|"))
+        Assert.Null(Clinica.Executar("ANEXOS", "APAGAR_ANEXO", "801"))
+    End Sub
+
+    ' IMPRESSOSGERAIS: the doctor's certificate models, one certificate through the converter, the
+    ' header of certificates and of another form, the exam groups, their exams and routines, the
+    ' form settings; an unknown model, a missing parameter, a user outside the system and an unknown code.
+    <Fact>
+    Public Sub ImpressosGerais_AtestadosCabecalhosEExames()
+        Assert.Equal("001=Atestado de comparecimento", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_MODELOS_ATESTADO", "DRSILVA"))
+        Assert.Contains("Atesto que o paciente compareceu a consulta", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_ATESTADO", "DRSILVA;1;1"))
+        Assert.StartsWith("Dr.&nbsp;Joao", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_CABECALHO_RODAPE_ATESTADO", "DRSILVA;0;Atestado"))
+        Assert.StartsWith("Dr.&nbsp;Joao", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_CABECALHO_RODAPE_IMPRESSOS", "DRSILVA;0;RECEITA"))
+        Assert.Contains("""NomeAtributo"":""LABORATORIO""", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_GRUPO_EXAMES", "DRSILVA;DRSILVA"))
+        Assert.Contains("""Valor"":""HEMOGRAMA COMPLETO""", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_EXAMES_FROM_GRUPO", "DRSILVA;DRSILVA;1"))
+        Assert.Equal("HEMOGRAMA COMPLETO;GLICEMIA DE JEJUM;", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_EXAMES_ROTINAS", "DRSILVA;DRSILVA;1"))
+        Assert.StartsWith(";;S;;;;;Municipio=;DataLocal=", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_CONFIG_IMPRESSOS", "DRSILVA;Atestado"))
+        Assert.Equal("erro;Arquivo não encontrado", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_ATESTADO", "DRSILVA;9;1"))
+        Assert.StartsWith("erro; Exception no comando GET_ATESTADO", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_ATESTADO", "DRSILVA"))
+        Assert.Equal("Erro;Usuario inválido", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_CONFIG_IMPRESSOS", "..\..\FORA;Atestado"))
+        Assert.Null(Clinica.Executar("IMPRESSOSGERAIS", "GET_RECEITA"))
+    End Sub
+
+    ' ESTOQUE: a supplier's quotation by its item's GUID (header, supplier, items with their note and
+    ' the stock item's name), the supplier's offer and contact data updated; a bad offer, an unknown
+    ' supplier and an unknown code.
+    <Fact>
+    Public Sub Estoque_CotacaoOfertaEFornecedor()
+        Dim Cotacao = Clinica.ExecutarTexto("ESTOQUE", "COTACAO_GET_BY_GUID", "{ITEM-902}")
+        Assert.Contains("""NomeFornecedor"":""DISTRIBUIDORA SAUDE""", Cotacao)
+        Assert.Contains("""Observacoes"":""Entrega em ate 5 dias""", Cotacao)
+        Assert.Contains("""ListMaterial"":{""77"":""LUVA DE PROCEDIMENTO""}", Cotacao)
+        Dim Oferta = "[{""IDSeq"":902,""QtdOfertada"":10,""VlPorUnidade"":2.5,""Frete"":5,""Prazo"":3,""Observacoes"":""Entrega em 3 dias""}]"
+        Assert.Equal("sucesso;Oferta feita com sucesso", Clinica.ExecutarTexto("ESTOQUE", "COTACAO_UPDATE_OFERTAS", Oferta))
+        Cotacao = Clinica.ExecutarTexto("ESTOQUE", "COTACAO_GET_BY_GUID", "{ITEM-902}")
+        Assert.Contains("""ValorFinal"":30.0", Cotacao)
+        Assert.Contains("""Observacoes"":""Entrega em 3 dias""", Cotacao)
+        Assert.DoesNotContain("erro", Clinica.ExecutarTexto("ESTOQUE", "UPDATE_DADOS_FORNECEDOR", "5;1133334444;;;compras@exemplo.com;;Carlos"))
+        Assert.Contains("""Contato"":""Carlos""", Clinica.ExecutarTexto("ESTOQUE", "COTACAO_GET_BY_GUID", "{ITEM-902}"))
+        Assert.StartsWith("erro;", Clinica.ExecutarTexto("ESTOQUE", "COTACAO_UPDATE_OFERTAS", "[{""IDSeq"":"))
+        Assert.StartsWith("erro;", Clinica.ExecutarTexto("ESTOQUE", "UPDATE_DADOS_FORNECEDOR", "99;;;;;;"))
+        Assert.Null(Clinica.Executar("ESTOQUE", "BAIXA"))
+    End Sub
 End Class
