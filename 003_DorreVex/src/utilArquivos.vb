@@ -323,16 +323,14 @@ Public Class utilArquivos
 
             'Monta a string do arquivo
             Dim pathArquivo As String = (CaminhoSalvar & "\" & NomeArquivo).Replace("\\", "\")
-            pathArquivo = pathArquivo.ToUpper
-            pathArquivo = pathArquivo.Replace("@DIRETORIOSISTEMA", DiretorioSistema)
+            pathArquivo = Replace(pathArquivo, "@DIRETORIOSISTEMA", DiretorioSistema, Compare:=CompareMethod.Text)
 
             If pathArquivo.Substring(0, 1) = "\" Then
                 pathArquivo = DiretorioSistema + pathArquivo
             End If
 
             Dim dirArquivo As String = (CaminhoSalvar & "\").Replace("\\", "\")
-            dirArquivo = dirArquivo.ToUpper
-            dirArquivo = dirArquivo.Replace("@DIRETORIOSISTEMA", DiretorioSistema)
+            dirArquivo = Replace(dirArquivo, "@DIRETORIOSISTEMA", DiretorioSistema, Compare:=CompareMethod.Text)
 
             If dirArquivo.Substring(0, 1) = "\" Then
                 dirArquivo = DiretorioSistema + dirArquivo
@@ -343,8 +341,8 @@ Public Class utilArquivos
                 Return False
             End If
 
-            If Not IO.Directory.Exists(CaminhoSalvar) Then
-                IO.Directory.CreateDirectory(CaminhoSalvar)
+            If Not IO.Directory.Exists(dirArquivo) Then
+                IO.Directory.CreateDirectory(dirArquivo)
             End If
 
             'SALVA O ARQUIVO

@@ -42,7 +42,7 @@ Public Module BtrvFiles
         PutShort(Spec, 0, Field.OffSet + 1)
         PutShort(Spec, 2, Field.Size)
         PutShort(Spec, 4, Flags)
-        Spec(10) = ExtendedType(Field.BtrieveType)
+        Spec(10) = If((Field.Flags And enumFlagsCampoTableDef.eTipoCampoAutoIncremento) <> 0, CByte(15), ExtendedType(Field.BtrieveType)) ' 15: autoincrement
         Spec(14) = CByte(Index.KeyNumber)
         Segments.Add(Spec)
       Next

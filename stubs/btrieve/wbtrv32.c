@@ -288,6 +288,13 @@ static int16_t call(uint16_t op, unsigned char *pb, unsigned char *data, uint16_
     if (op == 3 && (!h->cur || (idx = findid(f, h->id)) < 0)) return ST_NOPOS;
     if (!(f->fflags & 1)) n = f->reclen; /* fixed-length file */
     r.d = calloc(1, (n > f->reclen ? n : f->reclen) + 1); memcpy(r.d, data, n); r.len = n;
+    for (int k = 0; op == 2 && k < f->nseg; k++) { /* autoincrement key left zero: one past the highest */
+      Seg *sg = &f->seg[k]; int w = sg->len > 4 ? 4 : sg->len, z = 1; uint32_t mx = 0;
+      if (sg->type != 15) continue;
+      for (int b = 0; b < sg->len; b++) if (r.d[sg->pos + b]) z = 0;
+      for (uint32_t j = 0; z && j < f->nrec; j++) if (rd(f->rec[j].d + sg->pos, w) > mx) mx = rd(f->rec[j].d + sg->pos, w);
+      if (z) wr(r.d + sg->pos, mx + 1, w);
+    }
     if ((i = dupcheck(f, r.d, op == 3 ? h->id : 0))) { free(r.d); return i; }
     if (op == 2) {
       if (f->nrec + 1 > f->cap) { f->cap = f->cap * 2 + 8; f->rec = realloc(f->rec, f->cap * sizeof(Rec)); }

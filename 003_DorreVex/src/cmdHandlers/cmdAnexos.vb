@@ -686,6 +686,7 @@ Public Class cmdAnexos
                 If dbAnexos.GetById(ormAnexos, CLng(IdAnexo)) Then
                     Dim ar() As Byte
                     Dim FilePath As String = ormAnexos.CaminhoArquivo & "\" & ormAnexos.NomeArquivo
+                    If FilePath.StartsWith("\DADOS", StringComparison.Ordinal) Then FilePath = DiretorioSistema & FilePath ' saved without the drive (ObterPastaSalvarPDF)
                     If FileIO.FileSystem.FileExists(FilePath) Then ar = FileIO.FileSystem.ReadAllBytes(FilePath) : Return ar
                     Return Nothing
                 End If
