@@ -114,7 +114,7 @@ Public Class DorreVexTextosTests
         Assert.Equal("Receita assinada", Salvo("TituloAnexo").ToString().Trim())
         Assert.Contains("""IdSeq"":" & Salvo("IdSeq").ToString() & ",", Clinica.ExecutarTexto("ANEXOS", "GET_ANEXO_BY_TEMPID", "tmp802"))
         Assert.Equal("%PDF-1.4 assinado", Clinica.ExecutarTexto("ANEXOS", "GET_ARQUIVO_ANEXO", Salvo("IdSeq").ToString()))
-        Dim Orm = "{""TituloAnexo"":""Atestado"",""TipoAnexo"":2,""CodPaciente"":3,""Status"":""A""}"
+        Dim Orm = "{""TituloAnexo"":""Atestado"",""TipoAnexo"":2,""CodPaciente"":3,""Status"":""A"",""Resumo"":""""}"
         Dim Inserido = Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("ANEXOS", "SAVE_FROM_ORM", "DRASOUZA|" & Orm & "|" & Pdf & "|"))
         Assert.Equal("DRASOUZA", Inserido("UsrInsercao").ToString().Trim())
         Inserido("TituloAnexo") = "Atestado revisado"
