@@ -79,6 +79,7 @@ Public Module ClinicaExemplo
         CriaTabela(Path.Combine(Dados, "PROFCONV.DAT"), TabelasDoctors.ProfissionalConvenio)
 
         Dim Hoje As String = DataBase.ToString("dd/MM/yyyy")
+        CriaCadastrosDorreVex(Dados, Hoje)
         Insere(Path.Combine(Dados, "CONVENIO.DAT"), TabelasDoctors.Convenios,
             {"CodConvenio", 1, "NomeConvenio", "PARTICULAR", "StatusConvenio", "A", "MostrarAgendamentoONLine", "S"},
             {"CodConvenio", 2, "NomeConvenio", "UNIMED", "StatusConvenio", "A", "MostrarAgendamentoONLine", "S"})
@@ -140,7 +141,6 @@ Public Module ClinicaExemplo
         ' A history entry of ANA PEREIRA (line 1 text, line 2 an RTF attachment in DADOS\ANEXOS)
         Dim Anexos As String = Path.Combine(Dados, "ANEXOS")
         Directory.CreateDirectory(Anexos)
-        Directory.CreateDirectory(Path.Combine(Dados, "IMAGENS"))
         File.WriteAllText(Path.Combine(Anexos, "hist801.rtf"), "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Eletrocardiograma \b normal\b0\par}")
         Insere(Path.Combine(Dados, "HISTORIC.DAT"), TabelasDoctors.Historico,
             {"CodPaciente", 1, "DataConsulta", Hoje, "Atributo", "QUEIXA", "Observacao", "", "CodMedico", CodMedico, "PosicaoAtributoHistorico", 1, "PosicaoHistoricoDia", 1, "Historico", "Dor toracica leve"},
@@ -181,6 +181,29 @@ Public Module ClinicaExemplo
             {"IdSeq", 901, "Guid", "COT-901", "DataAbriu", DataBase.ToString("yyyyMMdd"), "UserAbriu", AgendaMedico, "DataLimite", "20991231", "Status", "2"})
         Insere(Path.Combine(Dados, "COTACAOITENS.DAT"), TabelasDoctors.CotacaoItens,
             {"IdSeq", 902, "Guid", "{ITEM-902}", "CodCotacao", 901, "CodFornecedor", 5, "CodMaterial", 77, "QtdSolicitada", 10, "Unidade", "CX", "CodObsGeral", 502})
+
+        ' For the main form's own commands: the version installed (read as the current table layouts,
+        ' GUIA and MENSAGEM), the chart-photo folders DADOS\FOTOS\<last digit of the code> with a photo
+        ' of patient 3 (<code 000000><counter 00>.JPG) and a picture in DADOS\IMAGENS
+        File.AppendAllLines(Path.Combine(PastaSistema, "DOCTORS.INI"), {"[Instalacao]", "UltimaVersaoInstalada=6.0"})
+        For Digito As Integer = 0 To 9
+            Directory.CreateDirectory(Path.Combine(Dados, "FOTOS", Digito.ToString))
+        Next
+        Directory.CreateDirectory(Path.Combine(Dados, "IMAGENS"))
+        Using Foto As New Drawing.Bitmap(4, 4)
+            Foto.Save(Path.Combine(Dados, "FOTOS", "3", "00000301.JPG"), Drawing.Imaging.ImageFormat.Jpeg)
+            Foto.Save(Path.Combine(Dados, "IMAGENS", "LOGO.JPG"), Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        ' ... and each patient's phonetic name (NomeFonetico), which the name search reads
+        Dim Pacientes As New BtrvTable(Path.Combine(Dados, "PACIENTE.DAT"), TabelasDoctors.Pacientes)
+        Pacientes.OpenTable()
+        Dim Status As Integer = Pacientes.MoveFirst()
+        Do While Status = 0
+            Pacientes.FieldValue("NomeFonetico") = ZenleTro.UString.StringFonetica(CStr(Pacientes.FieldValue("Nome")).Trim)
+            Pacientes.Update()
+            Status = Pacientes.MoveNext()
+        Loop
+        Pacientes.CloseTable()
     End Sub
 
     ''' <summary>Makes Arquivo an empty table of TableDef's layout (the engine stand-in resolves Windows-style paths).</summary>
@@ -205,6 +228,30 @@ Public Module ClinicaExemplo
         Finally
             Tabela.CloseTable()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' For DorreVex's DADOS_CALROLIA, IMAGENS and PESQUISA tasks: Ana's contract rows (CLINICA.DAT), a 1x1 photo
+    ''' in DADOS\IMAGENS (IMAGENS.DAT code 1), and user 1 whose person record shows that photo, a survey.
+    ''' </summary>
+    Private Sub CriaCadastrosDorreVex(ByVal Dados As String, ByVal Hoje As String)
+        Insere(Path.Combine(Dados, "CLINICA.DAT"), TabelasDoctors.InformacoesClinicas,
+            {"CodPaciente", 1, "Formato", "assinatu", "Atributo", "Locação", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"},
+            {"CodPaciente", 1, "Formato", "eproteq", "Atributo", "Ativo", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"})
+        Directory.CreateDirectory(Path.Combine(Dados, "IMAGENS"))
+        File.WriteAllBytes(Path.Combine(Dados, "IMAGENS", "FOTO1.PNG"), Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAAAAAA6fptVAAAACklEQVR4nGP4DwABAQEAsTj2FAAAAABJRU5ErkJggg=="))
+        Insere(Path.Combine(Dados, "IMAGENS.DAT"), TabelasDoctors.Imagens,
+            {"CodImagem", 1, "TipoImagem", "F", "NomeArquivo", "FOTO1.PNG", "Titulo", "FOTO JOAO", "Extensao", "PNG"})
+        Insere(Path.Combine(Dados, "PESSOAS.DAT"), TabelasDoctors.DetalhePessoas, {"CodDetalhePessoa", 1, "Sexo", "M", "Foto", 1})
+        Insere(Path.Combine(Dados, "USUARIOS.DAT"), TabelasDoctors.UsuarioDoctors,
+            {"CodUsuario", 1, "Codigo", "1", "Nome", "JOAO DA SILVA", "CodMedico", CodMedico, "Ativo", 1, "CodDetalhePessoa", 1})
+        ' A satisfaction survey (template 1, two questions) sent for Ana's booking 1 of DRSILVA
+        Insere(Path.Combine(Dados, "MODPESQ.DAT"), TabelasDoctors.ModeloPesquisa, {"CodModeloPesquisa", 1, "NomeModelo", "SATISFACAO", "Status", "A", "TipoModelo", 1})
+        Insere(Path.Combine(Dados, "MODPESQI.DAT"), TabelasDoctors.ModeloPesquisaItem,
+            {"CodItemPesquisa", 1, "CodModeloPesquisa", 1, "DescPergunta", "Como foi o atendimento?", "Tipo", 1, "RespostaObrigatoria", "S", "ListaOpcoes", "Bom|Regular|Ruim", "Status", "A"},
+            {"CodItemPesquisa", 2, "CodModeloPesquisa", 1, "DescPergunta", "Comentarios", "Tipo", 2, "RespostaObrigatoria", "N", "Status", "A"})
+        Insere(Path.Combine(Dados, "PESQUISA.DAT"), TabelasDoctors.Pesquisa,
+            {"CodPesquisa", 1, "CodPaciente", 1, "CodModeloPesquisa", 1, "CodMedico", CodMedico, "Status", "E", "NomeAgenda", AgendaMedico, "Codigoagendamento", 1, "TiposEnvios", "S", "FonesEnvio", "11999990001"})
     End Sub
 
 End Module

@@ -37,7 +37,7 @@ Namespace cmdHandlers
                         ' Never Nothing; an unknown code gives an empty mdlImagens.
                         Dim objImagem = getObjImagemByCodImagem(codImagem)
                         If objImagem IsNot Nothing Then
-                            Dim arquivo As String = DiretorioSistema + "\dados\imagens\" + objImagem.NomeArquivo
+                            Dim arquivo As String = DiretorioDadosPublico + "\IMAGENS\" + objImagem.NomeArquivo
                             If File.Exists(arquivo) Then
                                 Return ObtemArquivoImagemDisco(arquivo, 0, 0, 0)
                             End If
@@ -74,9 +74,8 @@ Namespace cmdHandlers
         End Function
 
         Public Shared Function ObtemArquivoImagemDisco(ByVal Arquivo As String, ByVal LarguraImagem As Integer, ByVal AlturaImagem As Integer, ByRef Tamanho As Integer, Optional ByRef msgErro As String = "") As Byte()
-            ' Upper-casing first lets the token match in any letter case.
-            Arquivo = Arquivo.ToUpper
-            Arquivo = Arquivo.Replace("@DIRETORIOSISTEMA", DiretorioSistema)
+            ' The token matches in any letter case; the rest of the path keeps its own.
+            Arquivo = Replace(Arquivo, "@DIRETORIOSISTEMA", DiretorioSistema, Compare:=CompareMethod.Text)
 
             Try
                 Dim imgBytes() As Byte = Nothing
@@ -149,15 +148,15 @@ Namespace cmdHandlers
 
         Private Shared Function GetImageFullPath(ByVal CaminhoArquivo As String, ByVal NomeArquivo As String) As String
             If CaminhoArquivo <> "" Then
-                ' No drive colon and no "\\" means a path relative to DADOS\Imagens: "fotos" and
-                ' "\fotos" both give DADOS\Imagens\fotos\name.
+                ' No drive colon and no "\\" means a path relative to DADOS\IMAGENS: "fotos" and
+                ' "\fotos" both give DADOS\IMAGENS\fotos\name.
                 If InStr(CaminhoArquivo, ":") = 0 And InStr(CaminhoArquivo, "\\") = 0 Then ' não é um caminho absoluto
-                    Return DiretorioDadosPublico + "\Imagens" + IIf(Left(CaminhoArquivo, 1) = "\", "", "\") + CaminhoArquivo + "\" + NomeArquivo
+                    Return DiretorioDadosPublico + "\IMAGENS" + IIf(Left(CaminhoArquivo, 1) = "\", "", "\") + CaminhoArquivo + "\" + NomeArquivo
                 Else
                     Return CaminhoArquivo + "\" + NomeArquivo
                 End If
             Else
-                Return DiretorioDadosPublico + "\Imagens\" + NomeArquivo
+                Return DiretorioDadosPublico + "\IMAGENS\" + NomeArquivo
             End If
         End Function
 
@@ -186,7 +185,7 @@ Namespace cmdHandlers
                                 drImg = dtImg.Rows(0)
                                 If drImg IsNot Nothing Then
                                     FotoNome = GetImageFullPath(drImg("CAMINHOARQUIVO"), drImg("NOMEARQUIVO"))
-                                    Dim foto As Image = Image.FromFile(FotoNome)
+                                    Dim foto As Image = Image.FromFile(Path.GetFullPath(FotoNome))
                                     Try
                                         Using ms As New System.IO.MemoryStream
                                             ' Saving with RawFormat keeps the stored file's
