@@ -11,6 +11,7 @@ Public Class DorreVexTextosTests
         Me.Clinica = Clinica
     End Sub
 
+    ' frmTxConverter (007's wrapper over the control's stand-in): an RTF of its own as plain text, HTML and RTF.
     <Fact>
     Public Sub TxConverter_ConverteRtfEmTextoHtmlERtf()
         Dim conversor As New DorreVex.frmTxConverter
