@@ -52,9 +52,12 @@ Public Class DocServ
         Dim Arq As Integer
 
         If Not FileIO.FileSystem.FileExists(DiretorioSistema & "\SERVIDOR.INF") Then Return False
+        Dim Tamanho As Integer = Len(InfoServidor)
+        ' Mono's Len leaves out the VBFixedArray field: the stations are then added here.
+        If Tamanho < Maximo * Len(New TNetEstacao) Then Tamanho += Maximo * Len(New TNetEstacao)
         Arq = FreeFile()
         Try
-            FileOpen(Arq, DiretorioSistema & "\SERVIDOR.INF", OpenMode.Random, OpenAccess.Read, OpenShare.Shared, Len(InfoServidor))
+            FileOpen(Arq, DiretorioSistema & "\SERVIDOR.INF", OpenMode.Random, OpenAccess.Read, OpenShare.Shared, Tamanho)
             Try
                 FileGet(Arq, InfoServidor, 1)
             Catch Ex As Exception

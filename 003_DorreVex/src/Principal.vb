@@ -250,8 +250,9 @@ Public Class Principal
         End If
 
         ' Example: "c:\doctors\" becomes "C:\DOCTORS". Paths built later as folder & "\FILE" then
-        ' get a single separator.
-        DiretorioSistema = DiretorioSistema.TrimEnd("\").ToUpper
+        ' get a single separator. A case-sensitive file system (Mono off Windows) keeps the case.
+        DiretorioSistema = DiretorioSistema.TrimEnd("\")
+        If IO.Path.DirectorySeparatorChar = "\"c Then DiretorioSistema = DiretorioSistema.ToUpper
 
         cfgDoctors.CarregarConfiguracao(DiretorioSistema & "\DOCTORS.CFG")
         ' Waits up to 5 tries, 2500 ms apart, for DOCSERV to answer. The sleep also follows the

@@ -236,7 +236,8 @@ Partial Public Class frmUsuarioRemoteServer
 
         Dim reg As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", False)
         Try
-            Dim keys() As String = reg.GetValueNames()
+            ' Off Windows the Run key may be missing: then no value names it.
+            Dim keys() As String = If(reg Is Nothing, New String() {}, reg.GetValueNames())
             Dim i As Integer = 0
 
             For i = 0 To keys.GetUpperBound(0)
@@ -256,7 +257,7 @@ Partial Public Class frmUsuarioRemoteServer
             End If
 
         Finally
-            reg.Close()
+            If reg IsNot Nothing Then reg.Close()
 
         End Try
 

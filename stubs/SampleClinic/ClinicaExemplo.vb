@@ -3,7 +3,8 @@
 ' the file's own XOR through UString.Crypt), the doctor's agenda INI, DADOS\AGENDAS.INI and every
 ' table file of TabelasDoctors.DataBaseDoctorsOffice (plus the ones ClasseAgendaMedica opens), each
 ' made empty from its TableDef by BtrvTableFile and given a few rows through PribeVio's BtrvTable.
-' It makes no licence key: SERVIDOR.INF and DOCTORS.CFG are not written.
+' SERVIDOR.INF and DOCTORS.CFG come from ServidorExemplo; the command line also sets win.ini's
+' [Doctors] DiretorioSistema (in $WINDIR) to the folder, as the installation does.
 Imports System.IO
 Imports PribeVio
 Imports DoctorsOffice.Util
@@ -21,6 +22,7 @@ Public Module ClinicaExemplo
         End If
         Dim DataBase As Date = If(Args.Length > 1, Date.ParseExact(Args(1), "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture), Today)
         Cria(Args(0), DataBase)
+        ZenleTro.UIni.WinINIWrite("Doctors", "DiretorioSistema", Path.GetFullPath(Args(0)))
         Console.WriteLine("Sistema de exemplo criado em " & Args(0))
         Return 0
     End Function
@@ -43,6 +45,7 @@ Public Module ClinicaExemplo
         Directory.CreateDirectory(Path.Combine(Dados, "TEMP"))
         Dim DiaConsulta As Date = ProximoDiaUtil(DataBase)
         Dim DiaFeriado As Date = ProximoDiaUtil(DiaConsulta)
+        ServidorExemplo.Cria(PastaSistema, DataBase)
 
         ' DOCTORS.INI [Medicos]: user = full name, doctor code, info, sex, specialty, CBO (as Geral.ObtemUsuario reads it)
         File.WriteAllLines(Path.Combine(PastaSistema, "DOCTORS.INI"), {
