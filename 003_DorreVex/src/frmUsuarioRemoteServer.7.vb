@@ -85,10 +85,11 @@ Partial Public Class frmUsuarioRemoteServer
     Private Sub btReiniciar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btReiniciar.Click
         ' fechar todas conexões
         Dim contFechadas As Integer = 0
-        ' Counts tables that are open; the connection is closed and reopened only when at least
-        ' one is open, and the count is logged as the number of tables closed.
+        ' Counts Btrieve tables that are open (the memory tables among them are no BtrvTable); the
+        ' connection is closed and reopened only when at least one is open, and the count is logged
+        ' as the number of tables closed.
         For i As Integer = 0 To Cn.SQL.Tables.Count - 1
-            If Not Cn.SQL.Tables(i) Is Nothing Then
+            If TypeOf Cn.SQL.Tables(i) Is BtrvTable Then
                 If CType(Cn.SQL.Tables(i), BtrvTable).IsOpen Then
                     contFechadas += 1
                 End If
