@@ -508,7 +508,8 @@ Partial Public Class frmUsuarioRemoteServer
             ParamsLinha += " /restart"
         End If
 
-        Process.Start(Application.StartupPath & "\DORREVEX.EXE", ParamsLinha)
+        ' The program's own file: its name's case counts off Windows.
+        Process.Start(Application.ExecutablePath, ParamsLinha)
 
         Finalizar()
     End Sub
@@ -620,7 +621,8 @@ Partial Public Class frmUsuarioRemoteServer
 
     Private Function CaminhoDentroDaPasta(Pasta As String, NomeArquivo As String) As Boolean
         Try
-            Dim Base As String = Path.GetFullPath(Pasta).TrimEnd("\"c) & "\"
+            ' The separator goes in before GetFullPath, which gives it the file system's own form.
+            Dim Base As String = Path.GetFullPath(Pasta.TrimEnd("\"c) & "\")
             Dim Completo As String = Path.GetFullPath(Path.Combine(Base, NomeArquivo))
             Return Completo.StartsWith(Base, StringComparison.OrdinalIgnoreCase)
         Catch
