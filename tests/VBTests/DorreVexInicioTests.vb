@@ -248,13 +248,22 @@ Public Class DorreVexServicoTests
         Clica("btFechar")
     End Sub
 
-    ' Login (debug mode's button) logs in; Atualiza Agendas sends the online agendas to the stand-in;
-    ' Atualizar finds no newer file there; SQL opens frmSQL and Debug frmDebugger.
+    ' Login (debug mode's button) logs in; Obter tarefa fetches a queued task and sends its result;
+    ' Atualiza Agendas sends the online agendas to the stand-in; Atualizar finds no newer file there;
+    ' SQL opens frmSQL and Debug frmDebugger.
     <Fact>
     Public Sub BotoesDoServico_LogamEnviamAgendasEAbremForms()
         Membro("Logado") = False
         Clica("btLogin")
         Assert.True(CBool(Membro("Logado")))
+        File.WriteAllText(Path.Combine(Nuvem.Pasta, "tarefas", "901.txt"), "TipoComando=GET_VERSAO" & vbLf)
+        Clica("btProximatarefa")
+        Dim Res As String = Path.Combine(Nuvem.Pasta, "resultados", "901.res"), Limite As Date = Now.AddSeconds(30)
+        While Not File.Exists(Res) AndAlso Now < Limite
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        Assert.Equal("4.10", File.ReadAllText(Res))
         For Each Arq As String In Directory.GetFiles(Path.Combine(Nuvem.Pasta, "agendas"))
             File.Delete(Arq)
         Next
