@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The cloud service stand-in (stubs/CloudService, copied beside the tests) on its fixed port
+''' The cloud service stand-in (stubs/CloudService, from its build folder) on its fixed port
 ''' 23785, with its own state folder; a task goes in as tarefas\N.txt and its result comes back as
 ''' resultados\N.res.
 ''' </summary>
@@ -15,9 +15,15 @@ Public Class NuvemLocal
     Private ReadOnly Servico As Process
 
     Public Sub New()
-        If Responde() Then Throw New InvalidOperationException("a porta 23785 já está em uso: só um CloudService por vez")
-        Servico = Mono(Path.Combine(AppContext.BaseDirectory, "CloudService.exe"), """" & Pasta & """")
+        ' Only one stand-in at a time: another one still running gets a minute to end
         Dim Limite As Date = Now.AddSeconds(60)
+        While Responde()
+            If Now > Limite Then Throw New InvalidOperationException("a porta 23785 já está em uso: só um CloudService por vez")
+            Threading.Thread.Sleep(500)
+        End While
+        Dim Raiz As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", ".."))
+        Servico = Mono(Path.Combine(Raiz, "stubs", "CloudService", "bin", "Debug", "CloudService.exe"), """" & Pasta & """")
+        Limite = Now.AddSeconds(60)
         While Not Responde()
             If Servico.HasExited OrElse Now > Limite Then Throw New TimeoutException("CloudService não respondeu na porta 23785")
             Threading.Thread.Sleep(200)
