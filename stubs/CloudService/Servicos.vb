@@ -5,7 +5,7 @@
 '   tarefas\<protocolo>.buf      the bytes queued with that task (UsuarioObterBuffer)
 '   resultados\<protocolo>.status and .res   the status and the (unzipped) result sent back
 '   atualizacoes\*               the files offered as updates
-'   agendas\<NS>.json            the online agendas received
+'   agendas\<NS>.json            the online agendas received ("/" in the serial becomes "_")
 '   cliente.txt                  optional Campo=valor lines the login answer takes (Assinante=True ...)
 Imports System.IO.Compression
 Imports System.Web.Services
@@ -118,7 +118,7 @@ Public Class Servicos
     <WebMethod(), SoapDocumentMethod("http://www.clinicservice.example/ConsumidorAgendaAtualizaHorariosAgendaOnline", RequestNamespace:="http://www.clinicservice.example/", ResponseNamespace:="http://www.clinicservice.example/", Use:=SoapBindingUse.Literal, ParameterStyle:=SoapParameterStyle.Wrapped)>
     Public Function ConsumidorAgendaAtualizaHorariosAgendaOnline(ByVal NS As String, ByVal PWD As String, ByVal VersaoDorreVex As String, ByVal cli As ClasseCliente, ByVal extraInfos As String) As ClasseResultado
         If cli Is Nothing Then Return New ClasseResultado With {.Status = 1, .Resultado = "Cliente não informado"}
-        File.WriteAllText(Path.Combine(Pasta("agendas"), Path.GetFileName(NS) & ".json"), If(cli.ListaAgendasConfig, ""))
+        File.WriteAllText(Path.Combine(Pasta("agendas"), NS.Replace("/", "_") & ".json"), If(cli.ListaAgendasConfig, ""))
         Return New ClasseResultado With {.Status = 0}
     End Function
 
