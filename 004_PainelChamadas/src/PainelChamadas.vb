@@ -390,7 +390,7 @@ Public Class utilGeral
 
     Try
       ' The folder counts as valid only if this marker file is present.
-      If System.IO.File.Exists(caminho & "\doctors.ini") Then
+      If System.IO.File.Exists(caminho & "\DOCTORS.INI") Then
         Return True
       End If
     Catch ex As Exception

@@ -263,7 +263,7 @@ Public Class frmConfigGeral
     Private Sub MontaComboNomesPaineis()
 
         cbxNomePainel.Items.Clear()
-        PaineisINI = txtDiretorioDoctors.Text + "\dados\paineis.ini"
+        PaineisINI = txtDiretorioDoctors.Text + "\DADOS\paineis.ini"
         Dim PainelCodigo As String = ""
         Dim PainelDescricao As String = ""
         Dim PainelTipo As String = ""
@@ -482,8 +482,8 @@ Public Class frmConfigGeral
         MontaComboBackgrounds(txtDiretorioTemplates.Text)
         txtNomeEstacao.Text = cfgNomeEstacao
         txtDiretorioDoctors.Text = cfgDiretorioDoctors
-        ' Here the Doctors folder counts as valid when doctors.ini exists inside it.
-        If Not File.Exists(txtDiretorioDoctors.Text + "\doctors.ini") Then
+        ' Here the Doctors folder counts as valid when DOCTORS.INI exists inside it.
+        If Not File.Exists(txtDiretorioDoctors.Text + "\DOCTORS.INI") Then
             lbErroDirSistema.Visible = True
         Else
             lbErroDirSistema.Visible = False

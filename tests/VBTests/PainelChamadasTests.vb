@@ -63,25 +63,6 @@ Public Class PainelChamadasTests
     End Sub
 
     <Fact>
-    Public Sub ConfigGeralRecusaPastaSemDoctorsIni()
-        Dim pasta As String = NovaPasta()
-        Using frm As New frmConfigGeral
-            Dim t As Type = GetType(frmConfigGeral)
-            Dim valida As MethodInfo = t.GetMethod("AjustaControlesEValidaConfiguracoes", Todos)
-            CType(t.GetProperty("txtDiretorioDoctors", Todos).GetValue(frm), TextBox).Text = pasta
-
-            Assert.False(CBool(valida.Invoke(frm, Nothing)))
-            Assert.Equal("Caminho inválido", CType(t.GetProperty("lbErroDirSistema", Todos).GetValue(frm), Label).Text)
-
-            ' With doctors.ini the folder is taken, and the check moves on to the registered panels.
-            File.WriteAllText(Path.Combine(pasta, "doctors.ini"), "")
-            Assert.False(CBool(valida.Invoke(frm, Nothing)))
-            Assert.StartsWith("Painéis não cadastrados", CType(t.GetProperty("lbErroNomePainel", Todos).GetValue(frm), Label).Text)
-        End Using
-        Directory.Delete(pasta, True)
-    End Sub
-
-    <Fact>
     Public Sub NoticiasDaClinicaSeRevezam()
         Dim pasta As String = NovaPasta()
         Directory.CreateDirectory(Path.Combine(pasta, "DADOS"))
@@ -102,37 +83,10 @@ Public Class PainelChamadasTests
 
     <Fact>
     Public Sub PainelMostraEMarcaComoLidasAsChamadasDaEstacao()
-        ' The clinic: the sample one, with the panel P01 registered and two calls for it.
-        Dim clinica As String = NovaPasta()
-        SampleClinic.ClinicaExemplo.Cria(clinica, Today)
-        File.WriteAllLines(Path.Combine(clinica, "DADOS", "paineis.ini"), {"[P01]", "Descricao=Recepcao", "Tipo=paciente"})
-        Dim mensagens As New PribeVio.BtrvTable(Path.Combine(clinica, "DADOS", "MENSAGEM.DAT"), DoctorsOffice.Util.TabelasDoctors.Mensagens)
-        Assert.Equal(0, mensagens.OpenTable())
-        For Each m As String() In {
-                New String() {"10", "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=ANA PEREIRA;CONSULTORIO=Consultorio 2;CODPACIENTE=1;CODESPERA=1"},
-                New String() {"11", "TIPO=PAINEL_SENHA;NOMEPACIENTE=A015;CONSULTORIO=Guiche 3"}}
-            mensagens.Clear()
-            For Each campo As String() In {({"IDSeq", m(0)}), ({"Destino", "P01"}), ({"HoraEnvio", "10:" & m(0)}), ({"DataEnvio", Today.ToString("yyyyMMdd")}),
-                                             ({"Urgente", "N"}), ({"Lida", "N"}), ({"Mensagem", m(1)})}
-                mensagens.FieldValue(campo(0)) = campo(1)
-            Next
-            Assert.Equal(0, mensagens.Insert())
-        Next
-        mensagens.CloseTable()
-
-        ' The panel, from a folder of its own, with its settings in its exe's config, started as its users start it.
-        Dim programa As String = NovaPasta()
-        For Each arquivo As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
-            File.Copy(arquivo, Path.Combine(programa, Path.GetFileName(arquivo)))
-        Next
-        Directory.CreateDirectory(Path.Combine(programa, "Templates"))
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Templates", "Template01.html"), Path.Combine(programa, "Templates", "Template01.html"))
-        Directory.CreateDirectory(Path.Combine(programa, "logs"))
-        Dim config As XDocument = XDocument.Load(Path.Combine(programa, "PainelChamadas.exe.config"))
-        For Each ajuste As String() In {({"DiretorioDoctors", clinica}), ({"DiretorioTemplates", Path.Combine(programa, "Templates")}), ({"NomeEstacao", "P01"})}
-            config.Descendants("add").Single(Function(e) e.@key = ajuste(0)).@value = ajuste(1)
-        Next
-        config.Save(Path.Combine(programa, "PainelChamadas.exe.config"))
+        Dim clinica As String = ClinicaComMensagens(
+            "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=ANA PEREIRA;CONSULTORIO=Consultorio 2;CODPACIENTE=1;CODESPERA=1",
+            "TIPO=PAINEL_SENHA;NOMEPACIENTE=A015;CONSULTORIO=Guiche 3")
+        Dim programa As String = PastaDoPainel(clinica)
         Dim log As String = Path.Combine(programa, "logs", "lastpacientcalls.inf")
         Dim psi As New ProcessStartInfo("mono", "PainelChamadas.exe") With {.UseShellExecute = False, .WorkingDirectory = programa}
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
@@ -149,17 +103,68 @@ Public Class PainelChamadasTests
         Dim ultimas As String = File.ReadAllText(log)
         Assert.Contains("NOMEPACIENTE=A015;", ultimas)
         Assert.Contains("NOMEPACIENTE=ANA PEREIRA;", ultimas)
-        PainelChamadas.DAL.dalGenerics.AbreConexao(clinica)
-        Dim lidas As DataTable = PainelChamadas.DAL.dalGenerics.getDataTableFromSQL("select * from MENSAGEM where DESTINO='P01'")
-        Assert.Equal({"S", "S"}, lidas.Rows.Cast(Of DataRow).Select(Function(r) r("LIDA").ToString.Trim))
+        Assert.Equal({"S", "S"}, LidasDaEstacao(clinica))
         DoctorsOffice.Util.ClasseDataAccess.DataBasePath = clinica & "\dados"
         Dim espera As New DoctorsOffice.Util.ClasseDataAccess
         Dim fila As New DoctorsOffice.Util.Orms.ClasseORMEspera
         Assert.True(espera.Init(DoctorsOffice.Util.TabelasDoctors.enumTabelasDoctors.Fila) AndAlso espera.GetById(fila, 1))
         Assert.Equal("P", fila.Lida.Trim)
         espera.CloseTable()
-        PainelChamadas.DAL.dalGenerics.FechaConexao()
         Directory.Delete(programa, True)
+        Directory.Delete(clinica, True)
+    End Sub
+
+    <Fact>
+    Public Sub MensagensDeConfiguracaoMudamAsNoticiasEOVisual()
+        Dim clinica As String = ClinicaComMensagens(
+            "TIPO=PAINEL_CONFIG_NEWSCLINICA;ANIMAR=false;SOM=false",
+            "TIPO=PAINEL_CONFIG_VISUAL;ANIMAR=false;SOM=false;SALVAR=false;FontColorTituloNews=#FF0000,FundoColorChamadaAtual=#008000")
+
+        ' Started with the news block on; after the start the clinic publishes a news item, then the messages come.
+        Dim paginas As String() = PaginasDoPainel(clinica, "noticias", "chamadas", "chamadas")
+
+        Assert.DoesNotContain("Vacinas amanha", paginas(0))
+        Assert.Contains("<div class=""NewsTitulo"">Vacinas amanha</div>", paginas(2))
+        Assert.DoesNotContain("color:#FF0000", paginas(2))
+        Assert.Contains(".NewsTitulo{color:#FF0000;}", paginas(3))
+        Assert.Contains(".quadroLimitadorPacAtual{background-color:#008000;}", paginas(3))
+        Assert.Equal({"S", "S"}, LidasDaEstacao(clinica))
+        Directory.Delete(clinica, True)
+    End Sub
+
+    <Fact>
+    Public Sub OpcoesRefreshMostraDeNovoAPaginaComAsChamadas()
+        Dim clinica As String = ClinicaComMensagens(
+            "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=ANA PEREIRA;CONSULTORIO=Consultorio 2",
+            "TIPO=PAINEL_CONFIG_VISUAL;ANIMAR=false;SOM=false;SALVAR=false;FontColorTituloNews=#FF0000")
+
+        Dim paginas As String() = PaginasDoPainel(clinica, "chamadas", "chamadas", "Refresh")
+
+        ' The look a config message previews lasts until the page is refreshed from the template.
+        Assert.Contains("color:#FF0000", paginas(2))
+        Assert.DoesNotContain("color:#FF0000", paginas(3))
+        Assert.Contains("<customcss />", paginas(3))
+        Assert.Contains("<b>ANA PEREIRA</b>", paginas(3))
+        Directory.Delete(clinica, True)
+    End Sub
+
+    <Fact>
+    Public Sub ConfigGeralRecusaPastaSemDoctorsIniEGravaOsAjustes()
+        Dim clinica As String = ClinicaComMensagens()
+        Dim vazia As String = NovaPasta()
+        Dim programa As String = PastaDoPainel(clinica, "DiretorioDoctors=", "DiretorioTemplates=", "NomeEstacao=")
+
+        Dim resultado As String() = NoDominioDoPainel(programa, AddressOf ConfiguraPeloFormulario, "clinica", clinica, "vazia", vazia)
+
+        Assert.Equal({"False Caminho inválido", "True P01"}, resultado)
+        Dim gravados = XDocument.Load(Path.Combine(programa, "PainelChamadas.exe.config")).Descendants("add").ToDictionary(Function(e) e.@key, Function(e) e.@value)
+        Assert.Equal(clinica, gravados("DiretorioDoctors"))
+        Assert.Equal("P01", gravados("NomeEstacao"))
+        Assert.Equal(Path.Combine(programa, "Templates"), gravados("DiretorioTemplates"))
+        Assert.Equal("Template01.html", gravados("TemplateHTMLEmUso"))
+        Assert.Equal("3000", gravados("IntervaloAtualizacaoDados"))
+        Directory.Delete(programa, True)
+        Directory.Delete(vazia, True)
         Directory.Delete(clinica, True)
     End Sub
 
@@ -171,6 +176,138 @@ Public Class PainelChamadasTests
             Assert.Equal("0.4", CType(t.GetProperty("lbVersao", Todos).GetValue(frm), Label).Text)
             Assert.Contains("CefSharp: ", CType(t.GetProperty("lbOutrasInfos", Todos).GetValue(frm), Label).Text)
         End Using
+    End Sub
+
+    ''' <summary>The sample clinic with the panel P01 registered and the given messages for it (IDSEQ 10, 11, ...).</summary>
+    Private Shared Function ClinicaComMensagens(ParamArray textos As String()) As String
+        Dim clinica As String = NovaPasta()
+        SampleClinic.ClinicaExemplo.Cria(clinica, Today)
+        File.WriteAllLines(Path.Combine(clinica, "DADOS", "paineis.ini"), {"[P01]", "Descricao=Recepcao", "Tipo=paciente"})
+        Dim mensagens As New PribeVio.BtrvTable(Path.Combine(clinica, "DADOS", "MENSAGEM.DAT"), DoctorsOffice.Util.TabelasDoctors.Mensagens)
+        Assert.Equal(0, mensagens.OpenTable())
+        For i As Integer = 0 To textos.Length - 1
+            mensagens.Clear()
+            For Each campo As String() In {({"IDSeq", (10 + i).ToString}), ({"Destino", "P01"}), ({"HoraEnvio", "10:" & (10 + i).ToString}),
+                                             ({"DataEnvio", Today.ToString("yyyyMMdd")}), ({"Urgente", "N"}), ({"Lida", "N"}), ({"Mensagem", textos(i)})}
+                mensagens.FieldValue(campo(0)) = campo(1)
+            Next
+            Assert.Equal(0, mensagens.Insert())
+        Next
+        mensagens.CloseTable()
+        Return clinica
+    End Function
+
+    Private Shared Function LidasDaEstacao(clinica As String) As String()
+        Dim mensagens As New PribeVio.BtrvTable(Path.Combine(clinica, "DADOS", "MENSAGEM.DAT"), DoctorsOffice.Util.TabelasDoctors.Mensagens)
+        Dim lidas As New List(Of String)
+        Assert.Equal(0, mensagens.OpenTable())
+        Dim status As Integer = mensagens.MoveFirst()
+        While status = 0
+            If mensagens.FieldValue("Destino").ToString.Trim = "P01" Then lidas.Add(mensagens.FieldValue("Lida").ToString.Trim)
+            status = mensagens.MoveNext()
+        End While
+        mensagens.CloseTable()
+        Return lidas.ToArray
+    End Function
+
+    ''' <summary>
+    ''' The panel installed in a folder of its own (its files, Templates, logs), its exe's settings pointing at the clinic,
+    ''' its Templates and the station P01, then the given "key=value" settings.
+    ''' </summary>
+    Private Shared Function PastaDoPainel(clinica As String, ParamArray ajustes As String()) As String
+        Dim programa As String = NovaPasta()
+        For Each arquivo As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
+            File.Copy(arquivo, Path.Combine(programa, Path.GetFileName(arquivo)))
+        Next
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Templates"), Path.Combine(programa, "Templates"))
+        Directory.CreateDirectory(Path.Combine(programa, "logs"))
+        Dim config As XDocument = XDocument.Load(Path.Combine(programa, "PainelChamadas.exe.config"))
+        For Each ajuste As String In {"DiretorioDoctors=" & clinica, "DiretorioTemplates=" & Path.Combine(programa, "Templates"), "NomeEstacao=P01"}.Concat(ajustes)
+            config.Descendants("add").Single(Function(e) e.@key = ajuste.Split("="c)(0)).@value = ajuste.Substring(ajuste.IndexOf("="c) + 1)
+        Next
+        config.Save(Path.Combine(programa, "PainelChamadas.exe.config"))
+        Return programa
+    End Function
+
+    ''' <summary>
+    ''' Runs acao as in the panel's own process: in a domain whose base is the panel's folder and whose configuration
+    ''' file is its exe's (in the test host's domain ConfigurationManager reads the test host's file, where the panel's
+    ''' appSettings are not). dados are name/value pairs for acao; acao leaves its answer as "resultado".
+    ''' </summary>
+    Private Shared Function NoDominioDoPainel(programa As String, acao As CrossAppDomainDelegate, ParamArray dados As String()) As String()
+        Dim dominio As AppDomain = AppDomain.CreateDomain("painel", Nothing, New AppDomainSetup With {
+            .ApplicationBase = programa, .ConfigurationFile = Path.Combine(programa, "PainelChamadas.exe.config")})
+        Try
+            For i As Integer = 0 To dados.Length - 1 Step 2
+                dominio.SetData(dados(i), dados(i + 1))
+            Next
+            dominio.DoCallBack(acao)
+            Return CType(dominio.GetData("resultado"), String())
+        Finally
+            AppDomain.Unload(dominio)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The panel started on the clinic with two news blocks, and its page after the start and after each step:
+    ''' "noticias" (the clinic publishes a news item for P01), "chamadas" (a poll of MENSAGEM) or "Refresh" (Opções > Refresh).
+    ''' </summary>
+    Private Shared Function PaginasDoPainel(clinica As String, ParamArray passos As String()) As String()
+        Dim programa As String = PastaDoPainel(clinica, "UtilizaBlocoDeNoticias=True", "QtdeBlocosDeNoticias=2")
+        Try
+            Return NoDominioDoPainel(programa, AddressOf Paginas, "clinica", clinica, "passos", String.Join("|", passos))
+        Finally
+            Directory.Delete(programa, True)
+        End Try
+    End Function
+
+    Private Shared Sub Paginas()
+        Dim dominio As AppDomain = AppDomain.CurrentDomain
+        ' No internet here: the panel's check fails at a closed local port and it goes on without outside news.
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        ' As Main starts it once the settings are valid.
+        CfgGlobal.AtualizaVariaveisGlobaisDeConfiguracao()
+        frmPainelChamadasMain.Splash = New SplashScreen1
+        Using frm As New frmPainelChamadasMain
+            Dim t As Type = GetType(frmPainelChamadasMain)
+            Dim browser As CefSharp.WinForms.ChromiumWebBrowser = t.GetProperty("browser", Todos).GetValue(frm)
+            Dim paginas As New List(Of String) From {browser.Html}
+            For Each passo As String In CStr(dominio.GetData("passos")).Split("|"c)
+                If passo = "noticias" Then
+                    File.WriteAllLines(Path.Combine(CStr(dominio.GetData("clinica")), "DADOS", "PaineisNoticias.INI"),
+                                       {"[N1]", "Paineis=P01", "Titulo=Vacinas amanha", "Ativada=true", "Fixar=true"})
+                ElseIf passo = "chamadas" Then
+                    frm.ChecarPorNovasChamadas()
+                Else
+                    CType(t.GetProperty("RefreshToolStripMenuItem", Todos).GetValue(frm), ToolStripMenuItem).PerformClick()
+                End If
+                paginas.Add(browser.Html)
+            Next
+            dominio.SetData("resultado", paginas.ToArray)
+        End Using
+    End Sub
+
+    ''' <summary>In the configuration screen: the folders as the user picks them, the panel chosen, Salvar.</summary>
+    Private Shared Sub ConfiguraPeloFormulario()
+        Dim dominio As AppDomain = AppDomain.CurrentDomain
+        Dim t As Type = GetType(frmConfigGeral)
+        Dim resultado As New List(Of String)
+        Using frm As New frmConfigGeral
+            frm.Show()
+            Application.DoEvents()
+            Dim controle = Function(nome As String) CType(t.GetProperty(nome, Todos).GetValue(frm), Control)
+            Dim valida = Function() CBool(t.GetMethod("AjustaControlesEValidaConfiguracoes", Todos).Invoke(frm, Nothing))
+            controle("txtDiretorioTemplates").Text = Path.Combine(utilArquivos.getDiretorioAplicacao, "Templates")
+            t.GetMethod("AjustaCombosDeTemplates", Todos).Invoke(frm, {""})
+            controle("txtDiretorioDoctors").Text = CStr(dominio.GetData("vazia"))
+            resultado.Add(valida() & " " & controle("lbErroDirSistema").Text)
+            controle("txtDiretorioDoctors").Text = CStr(dominio.GetData("clinica"))
+            Dim aceita As Boolean = valida()
+            CType(controle("cbxNomePainel"), ComboBox).SelectedIndex = 0
+            resultado.Add(aceita & " " & controle("txtNomeEstacao").Text)
+            t.GetMethod("btSalvar_Click", Todos).Invoke(frm, {Nothing, EventArgs.Empty})
+        End Using
+        dominio.SetData("resultado", resultado.ToArray)
     End Sub
 
     ''' <summary>As the panel starts without internet: the error news, then the clinic's news, then one page per change.</summary>
