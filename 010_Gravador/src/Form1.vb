@@ -690,6 +690,9 @@ Public Class Form1
             Dim resposta = MessageBox.Show("Deseja salvar o áudio capturado?", "Salvar", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If resposta = DialogResult.Yes Then
                 SalvarGravacao()
+                ' The save (now, or when the stopped device reports) converts the take and closes the form itself;
+                ' going on here would delete the temporary WAV before that.
+                Exit Sub
             End If
         End If
         ' This is zeroed before Close so that FormClosing does not ask the same question again.

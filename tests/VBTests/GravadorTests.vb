@@ -1,0 +1,200 @@
+Imports System.Drawing
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports NAudio.Wave
+Imports Xunit
+
+' 010_Gravador: the recorder (Form1) and the player (frmPlay) run on their own UI thread, as Module1.Main
+' runs them, over the stand-in sound device (stubs/winmm: a 440 Hz tone in, real-time output) and
+' MP3 codec (stubs/NAudio.Lame, stubs/msacm32). Needs a display (xvfb-run).
+Public Class GravadorTests
+    Private Shared ReadOnly Modulo As Type = GetType(Gravador.Form1).Assembly.GetType("Gravador.Module1")
+    Private ReadOnly Pasta As String = Path.Combine(Path.GetTempPath(), "gravador_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(Pasta)
+        Definir("_mp3FinalPath", "")
+        Definir("janelaEmbutida", False)
+        Definir("janelaReduzida", False)
+        Definir("CorFundo", SystemColors.Control)
+    End Sub
+
+    Private Shared Sub Definir(nome As String, valor As Object)
+        Modulo.GetField(nome).SetValue(Nothing, valor)
+    End Sub
+
+    Private Shared Function Membro(o As Object, nome As String) As Object
+        Dim p = o.GetType().GetProperty(nome, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
+        If p IsNot Nothing Then Return p.GetValue(o)
+        Return o.GetType().GetField(nome, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(o)
+    End Function
+
+    Private Shared Sub Esperar(cond As Func(Of Boolean), Optional ms As Integer = 15000)
+        Dim fim = DateTime.Now.AddMilliseconds(ms)
+        While Not cond() AndAlso DateTime.Now < fim
+            Thread.Sleep(50)
+        End While
+        Assert.True(cond())
+    End Sub
+
+    ''' <summary>The one UI thread these tests share, as the program has one (Module1.Main).</summary>
+    Private Shared ReadOnly Ui As Control = CriarUi()
+
+    Private Shared Function CriarUi() As Control
+        Dim c As Control = Nothing
+        Dim pronto As New ManualResetEventSlim()
+        Dim t As New Thread(Sub()
+                                c = New Control()
+                                c.CreateControl()
+                                ' Mono's WindowsFormsSynchronizationContext posts (NAudio's RecordingStopped and
+                                ' PlaybackStopped) through one static control, made on the process's first UI
+                                ' thread; in a test process that is this thread, which lives as long as the tests.
+                                Dim campo = GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static Or BindingFlags.NonPublic)
+                                If campo IsNot Nothing Then campo.SetValue(Nothing, c)
+                                pronto.Set()
+                                Application.Run()
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        pronto.Wait()
+        Return c
+    End Function
+
+    ''' <summary>Shows a new form on the UI thread; fechado is set when it closes.</summary>
+    Private Shared Function Abrir(criar As Func(Of Form), ByRef fechado As ManualResetEventSlim) As Form
+        Dim f As Form = Nothing
+        Dim fim As New ManualResetEventSlim()
+        Ui.BeginInvoke(New Action(Sub()
+                                      f = criar()
+                                      AddHandler f.FormClosed, Sub() fim.Set()
+                                      f.Show()
+                                  End Sub))
+        Esperar(Function() f IsNot Nothing AndAlso (f.IsHandleCreated OrElse fim.IsSet))
+        fechado = fim
+        Return f
+    End Function
+
+    Private Shared Function Botao(f As Form, nome As String) As Button
+        Return DirectCast(Membro(f, nome), Button)
+    End Function
+
+    Private Shared Sub Clicar(f As Form, nome As String, Optional espera As Boolean = True)
+        Dim a As Action = Sub() Botao(f, nome).PerformClick()
+        If espera Then f.Invoke(a) Else f.BeginInvoke(a)
+    End Sub
+
+    Private Shared Function Na(Of T)(f As Form, v As Func(Of T)) As T
+        Return DirectCast(f.Invoke(v), T)
+    End Function
+
+    ''' <summary>Waits for a modal window (message box or file dialog) and answers it on its own thread.</summary>
+    Private Shared Sub Responder(tipo As String, resposta As Action(Of Form))
+        Dim m As Form = Nothing
+        Esperar(Function()
+                    m = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType().FullName.EndsWith(tipo) AndAlso x.Visible)
+                    Return m IsNot Nothing
+                End Function)
+        m.Invoke(Sub() resposta(m))
+    End Sub
+
+    Private Shared Function Filho(c As Control, texto As String) As Control
+        For Each k As Control In c.Controls
+            If k.Text = texto Then Return k
+            Dim achado = Filho(k, texto)
+            If achado IsNot Nothing Then Return achado
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Fills the file dialog's name box (it shows gravacao.mp3) and presses its button.</summary>
+    Private Shared Sub EscolherArquivo(caminho As String, botaoTexto As String)
+        Responder("DialogForm", Sub(d)
+                                    Filho(d, "gravacao.mp3").Text = caminho
+                                    DirectCast(Filho(d, botaoTexto), Button).PerformClick()
+                                End Sub)
+    End Sub
+
+    Private Shared Function TamanhoWav(f As Form) As Long
+        Dim p = CStr(Membro(f, "_tempWavPath"))
+        Return If(File.Exists(p), New FileInfo(p).Length, 0)
+    End Function
+
+    Private Shared Function Duracao(mp3 As String) As Double
+        Using r As New AudioFileReader(mp3)
+            Return r.TotalTime.TotalSeconds
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub GravaPausaRetomaESalvaNoNomeDaLinhaDeComando()
+        Dim mp3 = Path.Combine(Pasta, "consulta.mp3")
+        Definir("_mp3FinalPath", mp3)
+        Dim fechado As ManualResetEventSlim = Nothing
+        Dim f = Abrir(Function() New Gravador.Form1(), fechado)
+        Clicar(f, "btnIniciar")
+        Esperar(Function() TamanhoWav(f) > 44100)
+        Dim wav = CStr(Membro(f, "_tempWavPath"))
+        Clicar(f, "btnPausar")
+        Dim pausado = TamanhoWav(f)
+        Thread.Sleep(500)
+        Assert.Equal(pausado, TamanhoWav(f))
+        Clicar(f, "btnPausar")
+        Esperar(Function() TamanhoWav(f) > pausado + 44100)
+        Clicar(f, "btnSalvar")
+        Assert.True(fechado.Wait(15000))
+        Assert.False(File.Exists(wav))
+        Assert.InRange(Duracao(mp3), 0.8, 5)
+    End Sub
+
+    <Fact>
+    Public Sub SalvaPausadoNoNomeEscolhido()
+        Dim mp3 = Path.Combine(Pasta, "escolhido.mp3")
+        Dim fechado As ManualResetEventSlim = Nothing
+        Dim f = Abrir(Function() New Gravador.Form1(), fechado)
+        Clicar(f, "btnIniciar")
+        Esperar(Function() TamanhoWav(f) > 22050)
+        Clicar(f, "btnPausar")
+        Clicar(f, "btnSalvar", False)
+        EscolherArquivo(mp3, "Save")
+        Assert.True(fechado.Wait(15000))
+        Assert.InRange(Duracao(mp3), 0.2, 5)
+    End Sub
+
+    <Fact>
+    Public Sub NovaDescartaAGravacao()
+        Dim fechado As ManualResetEventSlim = Nothing
+        Dim f = Abrir(Function() New Gravador.Form1(), fechado)
+        Clicar(f, "btnIniciar")
+        Esperar(Function() TamanhoWav(f) > 22050)
+        Dim wav = CStr(Membro(f, "_tempWavPath"))
+        Clicar(f, "btnNova")
+        Assert.False(File.Exists(wav))
+        Assert.NotEqual(wav, CStr(Membro(f, "_tempWavPath")))
+        Assert.True(Na(f, Function() Botao(f, "btnIniciar").Enabled AndAlso Not Botao(f, "btnSalvar").Enabled))
+        ' Leaving now asks nothing: the take was discarded.
+        Clicar(f, "btlSair")
+        Assert.True(fechado.Wait(15000))
+        Assert.Empty(Directory.GetFiles(Pasta))
+    End Sub
+
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub SairPerguntaSeSalva(salvar As Boolean)
+        Dim mp3 = Path.Combine(Pasta, "saida.mp3")
+        Definir("_mp3FinalPath", mp3)
+        Dim fechado As ManualResetEventSlim = Nothing
+        Dim f = Abrir(Function() New Gravador.Form1(), fechado)
+        Clicar(f, "btnIniciar")
+        Esperar(Function() Na(f, Function() CStr(Membro(f, "lbTempo").Text)) <> "00:00")
+        Dim wav = CStr(Membro(f, "_tempWavPath"))
+        Clicar(f, "btlSair", False)
+        Responder("MessageBoxForm", Sub(m) m.DialogResult = If(salvar, DialogResult.Yes, DialogResult.No))
+        Assert.True(fechado.Wait(15000))
+        Assert.False(File.Exists(wav))
+        Assert.Equal(salvar, File.Exists(mp3))
+    End Sub
+End Class
