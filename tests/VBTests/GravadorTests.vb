@@ -63,16 +63,18 @@ Public Class GravadorTests
         Return c
     End Function
 
-    ''' <summary>Shows a new form on the UI thread; fechado is set when it closes.</summary>
-    Private Shared Function Abrir(criar As Func(Of Form), ByRef fechado As ManualResetEventSlim) As Form
+    ''' <summary>Shows a new form on the UI thread, by default until its Load is over; fechado is set when it closes.</summary>
+    Private Shared Function Abrir(criar As Func(Of Form), ByRef fechado As ManualResetEventSlim, Optional carregar As Boolean = True) As Form
         Dim f As Form = Nothing
         Dim fim As New ManualResetEventSlim()
+        Dim carregado As New ManualResetEventSlim()
         Ui.BeginInvoke(New Action(Sub()
                                       f = criar()
+                                      AddHandler f.Load, Sub() carregado.Set()
                                       AddHandler f.FormClosed, Sub() fim.Set()
                                       f.Show()
                                   End Sub))
-        Esperar(Function() f IsNot Nothing AndAlso (f.IsHandleCreated OrElse fim.IsSet))
+        Esperar(Function() f IsNot Nothing AndAlso (carregado.IsSet OrElse Not carregar))
         fechado = fim
         Return f
     End Function
@@ -196,5 +198,94 @@ Public Class GravadorTests
         Assert.True(fechado.Wait(15000))
         Assert.False(File.Exists(wav))
         Assert.Equal(salvar, File.Exists(mp3))
+    End Sub
+
+    ''' <summary>A 1.5 s tone written as MP3 through the same LameMP3FileWriter the recorder uses.</summary>
+    Private Function FazerMp3() As String
+        Dim mp3 = Path.Combine(Pasta, "tom.mp3")
+        Dim tom = New NAudio.Wave.SampleProviders.SignalGenerator(44100, 1) With {.Frequency = 440, .Gain = 0.5}
+        Dim pcm = New NAudio.Wave.SampleProviders.SampleToWaveProvider(tom.Take(TimeSpan.FromSeconds(1.5)))
+        Using w As New NAudio.Lame.LameMP3FileWriter(mp3, pcm.WaveFormat, 128, Nothing)
+            Dim buf(17639) As Byte, n As Integer
+            Do
+                n = pcm.Read(buf, 0, buf.Length)
+                w.Write(buf, 0, n)
+            Loop While n > 0
+        End Using
+        Return mp3
+    End Function
+
+    Private Shared Function Posicao(f As Form) As Double
+        Return DirectCast(Membro(f, "reader"), AudioFileReader).CurrentTime.TotalSeconds
+    End Function
+
+    Private Shared Function Texto(f As Form, nome As String) As String
+        Return Na(f, Function() DirectCast(Membro(f, nome), Control).Text)
+    End Function
+
+    <Fact>
+    Public Sub TocaAteOFimPausaEReinicia()
+        Definir("_mp3FinalPath", FazerMp3())
+        Dim fechado As ManualResetEventSlim = Nothing
+        Dim f = Abrir(Function() New Gravador.frmPlay(), fechado)
+        Assert.Equal("00:01", Texto(f, "lblDuracao"))
+        Clicar(f, "btnIniciar")
+        Esperar(Function() Posicao(f) > 0.3)
+        Clicar(f, "btnPausar")
+        Dim pausado = Posicao(f)
+        Thread.Sleep(500)
+        Assert.Equal(pausado, Posicao(f))
+        Clicar(f, "btnIniciar")
+        ' PlaybackStopped at the end leaves only restart enabled and the position at the length.
+        Esperar(Function() Na(f, Function() Botao(f, "btnNova").Enabled AndAlso Not Botao(f, "btnPausar").Enabled))
+        Assert.Equal("00:01", Texto(f, "lblPosicao"))
+        Assert.InRange(Posicao(f), 1.4, 1.6)
+        Clicar(f, "btnNova")
+        Assert.InRange(Posicao(f), 0, 0.5)
+        Esperar(Function() Posicao(f) > 0.3)
+        f.Invoke(Sub() f.Close())
+        Assert.True(fechado.Wait(15000))
+    End Sub
+
+    <Fact>
+    Public Sub PlayerSemArquivoPergunta()
+        Dim mp3 = FazerMp3()
+        Dim fechado As ManualResetEventSlim = Nothing
+        Dim f = Abrir(Function() New Gravador.frmPlay(), fechado, False)
+        EscolherArquivo(mp3, "Open")
+        Esperar(Function() Texto(f, "lblDuracao") = "00:01")
+        Assert.Equal(mp3, CStr(Modulo.GetField("_mp3FinalPath").GetValue(Nothing)))
+        f.Invoke(Sub() f.Close())
+        Assert.True(fechado.Wait(15000))
+    End Sub
+
+    ''' <summary>Module1.Main as started from a command line, in its own process.</summary>
+    Private Shared Function Executar(ParamArray args As String()) As Integer?
+        Dim exe = GetType(Gravador.Form1).Assembly.Location
+        Using p = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args)) With {.UseShellExecute = False, .RedirectStandardError = True})
+            If p.WaitForExit(20000) Then Return p.ExitCode
+            p.Kill()
+            Return Nothing
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub OpcoesDaLinhaDeComando()
+        ' /PLAY after the file: the player, which closes by itself when the file is not there.
+        Assert.Equal(0, Executar(Path.Combine(Pasta, "nao_existe.mp3"), "/PLAY"))
+        ' A colour that is no number stops the program before any window opens.
+        Assert.NotEqual(0, Executar(Path.Combine(Pasta, "x.mp3"), "/COR:azul"))
+        ' /EMBUTIR /REDUZIR /COR:255 as Main sets them: hidden exit button, 30 px narrower, red background.
+        Definir("janelaEmbutida", True)
+        Definir("janelaReduzida", True)
+        Definir("CorFundo", ColorTranslator.FromOle(255))
+        Dim fechado As ManualResetEventSlim = Nothing
+        Dim f = Abrir(Function() New Gravador.Form1(), fechado)
+        Esperar(Function() Na(f, Function() f.Visible))
+        Assert.False(Na(f, Function() Botao(f, "btlSair").Visible))
+        Assert.Equal(240 - 30, Na(f, Function() f.Width))
+        Assert.Equal(Color.Red.ToArgb(), Na(f, Function() f.BackColor.ToArgb()))
+        f.Invoke(Sub() f.Close())
+        Assert.True(fechado.Wait(15000))
     End Sub
 End Class
