@@ -59,8 +59,7 @@ static void *device_thread(void *arg)
     fn_pp attach = (fn_pp)dlsym(RTLD_DEFAULT, "mono_thread_attach");
     fn_pp detach = (fn_pp)dlsym(RTLD_DEFAULT, "mono_thread_detach");
     fn_invoke invoke = (fn_invoke)dlsym(RTLD_DEFAULT, "mono_runtime_invoke");
-    void *mt = (root && attach) ? attach(root()) : NULL;
-    void *setev = mt ? set_event_method() : NULL;
+    void *setev = NULL;
 
     pthread_mutex_lock(&d->mu);
     while (!d->quit) {
@@ -89,13 +88,15 @@ static void *device_thread(void *arg)
         d->head = h->next;
         h->next = NULL;
         h->flags = (h->flags | WHDR_DONE) & ~WHDR_INQUEUE;
-        if (setev && invoke && d->event) {
+        /* Attached to Mono only while it sets the event, so an open device never keeps the process alive. */
+        void *mt = (d->event && root && attach && detach && invoke) ? attach(root()) : NULL;
+        if (mt && (setev || (setev = set_event_method()))) {
             void *args[1] = { &d->event };
             invoke(setev, NULL, args, NULL);
         }
+        if (mt) detach(mt);
     }
     pthread_mutex_unlock(&d->mu);
-    if (mt && detach) detach(mt);
     return NULL;
 }
 
