@@ -664,6 +664,12 @@ Public Class Form1
             Dim resposta = MessageBox.Show("Deseja salvar o áudio capturado?", "Salvar", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If resposta = DialogResult.Yes Then
                 SalvarGravacao()
+                ' While the device is still stopping, the save is yet to come (RecordingStopped converts the take
+                ' and closes the form): this close waits for it instead of deleting the temporary WAV.
+                If _DeveSalvar Then
+                    e.Cancel = True
+                    Exit Sub
+                End If
             End If
         End If
         totalSegundos = 0

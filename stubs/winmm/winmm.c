@@ -42,6 +42,9 @@ typedef void *(*fn_pp)(void *);
 typedef void *(*fn_class)(void *, const char *, const char *);
 typedef void *(*fn_method)(void *, const char *, int);
 typedef void *(*fn_invoke)(void *, void *, void **, void **);
+typedef void (*fn_manage)(void *, int (*)(void *));
+typedef void *(*fn_safe_enter)(void **);
+typedef void (*fn_safe_exit)(void *, void **);
 
 static void *set_event_method(void)
 {
@@ -52,6 +55,8 @@ static void *set_event_method(void)
     return meth(cls(corlib(), "System.Threading", "NativeEventCalls"), "SetEvent_internal", 1);
 }
 
+static int no_wait(void *thread) { return 0; }
+
 static void *device_thread(void *arg)
 {
     Device *d = arg;
@@ -59,7 +64,18 @@ static void *device_thread(void *arg)
     fn_pp attach = (fn_pp)dlsym(RTLD_DEFAULT, "mono_thread_attach");
     fn_pp detach = (fn_pp)dlsym(RTLD_DEFAULT, "mono_thread_detach");
     fn_invoke invoke = (fn_invoke)dlsym(RTLD_DEFAULT, "mono_runtime_invoke");
-    void *setev = NULL;
+    fn_manage manage = (fn_manage)dlsym(RTLD_DEFAULT, "mono_thread_set_manage_callback");
+    fn_safe_enter safe_enter = (fn_safe_enter)dlsym(RTLD_DEFAULT, "mono_threads_enter_gc_safe_region");
+    fn_safe_exit safe_exit = (fn_safe_exit)dlsym(RTLD_DEFAULT, "mono_threads_exit_gc_safe_region");
+    void *mt = (root && attach && detach && invoke && manage && safe_enter && safe_exit) ? attach(root()) : NULL;
+    void *setev = mt ? set_event_method() : NULL, *stack, *safe = NULL;
+    if (mt) {
+        /* Mono does not wait for this thread at exit, as Windows does not for the driver's threads; and
+           outside the call that sets the event the thread counts as in native code, so the GC never
+           waits for it either. */
+        manage(mt, no_wait);
+        safe = safe_enter(&stack);
+    }
 
     pthread_mutex_lock(&d->mu);
     while (!d->quit) {
@@ -88,15 +104,18 @@ static void *device_thread(void *arg)
         d->head = h->next;
         h->next = NULL;
         h->flags = (h->flags | WHDR_DONE) & ~WHDR_INQUEUE;
-        /* Attached to Mono only while it sets the event, so an open device never keeps the process alive. */
-        void *mt = (d->event && root && attach && detach && invoke) ? attach(root()) : NULL;
-        if (mt && (setev || (setev = set_event_method()))) {
+        if (setev && d->event) {
             void *args[1] = { &d->event };
+            safe_exit(safe, &stack);
             invoke(setev, NULL, args, NULL);
+            safe = safe_enter(&stack);
         }
-        if (mt) detach(mt);
     }
     pthread_mutex_unlock(&d->mu);
+    if (mt) {
+        safe_exit(safe, &stack);
+        detach(mt);
+    }
     return NULL;
 }
 

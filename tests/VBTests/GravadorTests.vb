@@ -10,6 +10,7 @@ Imports Xunit
 ' runs them, over the stand-in sound device (stubs/winmm: a 440 Hz tone in, real-time output) and
 ' MP3 codec (stubs/NAudio.Lame, stubs/msacm32). Needs a display (xvfb-run).
 Public Class GravadorTests
+    Implements IDisposable
     Private Shared ReadOnly Modulo As Type = GetType(Gravador.Form1).Assembly.GetType("Gravador.Module1")
     Private ReadOnly Pasta As String = Path.Combine(Path.GetTempPath(), "gravador_" & Guid.NewGuid().ToString("N"))
 
@@ -19,6 +20,10 @@ Public Class GravadorTests
         Definir("janelaEmbutida", False)
         Definir("janelaReduzida", False)
         Definir("CorFundo", SystemColors.Control)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Pasta, True)
     End Sub
 
     Private Shared Sub Definir(nome As String, valor As Object)
@@ -184,9 +189,11 @@ Public Class GravadorTests
     End Sub
 
     <Theory>
-    <InlineData(True)>
-    <InlineData(False)>
-    Public Sub SairPerguntaSeSalva(salvar As Boolean)
+    <InlineData(True, True)>
+    <InlineData(False, True)>
+    <InlineData(True, False)>
+    <InlineData(False, False)>
+    Public Sub SairPerguntaSeSalva(salvar As Boolean, peloBotao As Boolean)
         Dim mp3 = Path.Combine(Pasta, "saida.mp3")
         Definir("_mp3FinalPath", mp3)
         Dim fechado As ManualResetEventSlim = Nothing
@@ -194,7 +201,8 @@ Public Class GravadorTests
         Clicar(f, "btnIniciar")
         Esperar(Function() Na(f, Function() CStr(Membro(f, "lbTempo").Text)) <> "00:00")
         Dim wav = CStr(Membro(f, "_tempWavPath"))
-        Clicar(f, "btlSair", False)
+        ' Sair, or the window's own close (FormClosing)
+        If peloBotao Then Clicar(f, "btlSair", False) Else f.BeginInvoke(New Action(AddressOf f.Close))
         Responder("MessageBoxForm", Sub(m) m.DialogResult = If(salvar, DialogResult.Yes, DialogResult.No))
         Assert.True(fechado.Wait(15000))
         Assert.False(File.Exists(wav))
