@@ -57,7 +57,7 @@ static int load_mpg123(void)
     mpg.close = dlsym(lib, "mpg123_close");
     mpg.destroy = dlsym(lib, "mpg123_delete");
     mpg.init();
-    mpg.decode = dlsym(lib, "mpg123_decode");
+    mpg.decode = dlsym(lib, "mpg123_decode"); /* set last: it marks the library as loaded */
     return 1;
 }
 

@@ -6,8 +6,8 @@ Imports System.Windows.Forms
 Imports NAudio.Wave
 Imports Xunit
 
-' 010_Gravador: the recorder (Form1) and the player (frmPlay) run on their own UI thread, as Module1.Main
-' runs them, over the stand-in sound device (stubs/winmm: a 440 Hz tone in, real-time output) and
+' 010_Gravador: the recorder (Form1) and the player (frmPlay) run on one UI thread, as under Module1.Main,
+' over the stand-in sound device (stubs/winmm: a 440 Hz tone in, real-time output) and
 ' MP3 codec (stubs/NAudio.Lame, stubs/msacm32). Needs a display (xvfb-run).
 Public Class GravadorTests
     Implements IDisposable
