@@ -24,6 +24,12 @@ Public Class DorreVexClinica
         ' by MONO_REGISTRY_PATH, here the test's own.
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", IO.Path.Combine(Pasta, "registry"))
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run").Close()
+        ' Mono posts the work of a WinForms synchronization context through one static control, made
+        ' on the process's first UI thread; in DorreVex's own process that is its main form's thread,
+        ' and so it is here (another test class may have pointed it at its own UI thread).
+        Dim Posto As New Windows.Forms.Control
+        Posto.CreateControl()
+        GetType(Windows.Forms.WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static Or BindingFlags.NonPublic)?.SetValue(Nothing, Posto)
         Dim Cfg As New DorreVex.ConfiguracaoDoctors
         DorreVex.Principal.DiretorioSistema = Pasta
         DorreVex.Principal.NS = NS
