@@ -16,6 +16,9 @@ Public Class GravadorTests
 
     Public Sub New()
         Directory.CreateDirectory(Pasta)
+        ' Mono's file dialogs fall back to the Desktop folder when the last folder used is gone (each
+        ' test's own folder is deleted): a user's home has one.
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Definir("_mp3FinalPath", "")
         Definir("janelaEmbutida", False)
         Definir("janelaReduzida", False)
