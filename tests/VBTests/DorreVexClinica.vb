@@ -24,12 +24,6 @@ Public Class DorreVexClinica
         ' by MONO_REGISTRY_PATH, here the test's own.
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", IO.Path.Combine(Pasta, "registry"))
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run").Close()
-        ' Mono posts the work of a WinForms synchronization context through one static control, made
-        ' on the process's first UI thread; in DorreVex's own process that is its main form's thread,
-        ' and so it is here (another test class may have pointed it at its own UI thread).
-        Dim Posto As New Windows.Forms.Control
-        Posto.CreateControl()
-        GetType(Windows.Forms.WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static Or BindingFlags.NonPublic)?.SetValue(Nothing, Posto)
         Dim Cfg As New DorreVex.ConfiguracaoDoctors
         DorreVex.Principal.DiretorioSistema = Pasta
         DorreVex.Principal.NS = NS
@@ -39,16 +33,21 @@ Public Class DorreVexClinica
         DorreVex.Globals.UrlWSCalrolia = "http://localhost:23785/servicos.asmx"
         DorreVex.Globals.SetaDatasDefault(1900, 1, 1)
         DorreVex.Globals.UpdateINIVariables()
-        Form = New DorreVex.frmUsuarioRemoteServer(NS, Pasta, Cfg, DorreVex.Globals.UrlWSCalrolia, False, False)
+        ' Made on the UI thread, in its culture, as the program's Main makes it
+        Form = Tela.Na(Function()
+                           Threading.Thread.CurrentThread.CurrentCulture = DorreVex.Globals.BrCultureInfo
+                           Threading.Thread.CurrentThread.CurrentUICulture = DorreVex.Globals.BrCultureInfo
+                           Return New DorreVex.frmUsuarioRemoteServer(NS, Pasta, Cfg, DorreVex.Globals.UrlWSCalrolia, False, False)
+                       End Function)
     End Sub
 
-    ''' <summary>Runs a task through the form's own dispatch (ExecutarComandos).</summary>
+    ''' <summary>Runs a task through the form's own dispatch (ExecutarComandos), on the form's thread as the task thread's completion does.</summary>
     Public Function Executar(ByVal TipoComando As String, ByVal Comando As String, Optional ByVal Parametros As String = "", Optional ByVal Usuario As String = "") As Byte()
         Threading.Thread.CurrentThread.CurrentCulture = DorreVex.Globals.BrCultureInfo
         Dim Tarefa As New DorreVex.ServicosDoctors.ClasseTarefa With {.TipoComando = TipoComando, .Comando = Comando, .Parametros = Parametros, .Usuario = Usuario}
         Dim Args() As Object = {Tarefa, 0, 0}
         Dim Metodo = GetType(DorreVex.frmUsuarioRemoteServer).GetMethod("ExecutarComandos", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Return CType(Metodo.Invoke(Form, Args), Byte())
+        Return Tela.Na(Function() CType(Metodo.Invoke(Form, Args), Byte()))
     End Function
 
     Public Function ExecutarTexto(ByVal TipoComando As String, ByVal Comando As String, Optional ByVal Parametros As String = "", Optional ByVal Usuario As String = "") As String
@@ -57,7 +56,7 @@ Public Class DorreVexClinica
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Form.Dispose()
+        Tela.Executar(AddressOf Form.Dispose)
         DorreVex.Principal.Cn.Close()
         Try
             IO.Directory.Delete(Pasta, True)

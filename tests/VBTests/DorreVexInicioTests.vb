@@ -76,8 +76,11 @@ Public Class NuvemLocal
     End Sub
 End Class
 
-''' <summary>DorreVex started as its users start it: its own process, its system folder from win.ini.</summary>
-<Collection("DorreVex")>
+''' <summary>
+''' DorreVex started as its users start it: its own process, its system folder from win.ini. Not in
+''' the DorreVex collection, whose form, live on the UI thread, would take this program's tasks from
+''' the same stand-in.
+''' </summary>
 Public Class DorreVexInicioTests
     Implements IClassFixture(Of NuvemLocal)
 
@@ -156,21 +159,27 @@ Public Class DorreVexServicoTests
     End Property
 
     Private Sub Clica(ByVal Botao As String)
-        CType(Membro(Botao), ToolStripItem).PerformClick()
+        Tela.Executar(AddressOf CType(Membro(Botao), ToolStripItem).PerformClick)
     End Sub
+
+    Private Function Visivel() As Boolean
+        Return Tela.Na(Function() Clinica.Form.Visible)
+    End Function
 
     ''' <summary>Clicks a button that opens a modal form, and closes that form once it shows.</summary>
     Private Sub ClicaEFecha(ByVal Botao As String, ByVal NomeForm As String)
         Dim Visto As Boolean = False
-        Using Relogio As New Timer With {.Interval = 100}
-            AddHandler Relogio.Tick, Sub()
-                                         For Each F As Form In Application.OpenForms.Cast(Of Form).ToList
-                                             If F.Name = NomeForm AndAlso F.Visible Then Visto = True : F.Close()
-                                         Next
-                                     End Sub
-            Relogio.Start()
-            Clica(Botao)
-        End Using
+        Tela.Executar(Sub()
+                          Using Relogio As New Timer With {.Interval = 100}
+                              AddHandler Relogio.Tick, Sub()
+                                                           For Each F As Form In Application.OpenForms.Cast(Of Form).ToList
+                                                               If F.Name = NomeForm AndAlso F.Visible Then Visto = True : F.Close()
+                                                           Next
+                                                       End Sub
+                              Relogio.Start()
+                              Clica(Botao)
+                          End Using
+                      End Sub)
         Assert.True(Visto, NomeForm & " não abriu")
     End Sub
 
@@ -242,14 +251,14 @@ Public Class DorreVexServicoTests
     ' back; Informações shows frmInformacoes.
     <Fact>
     Public Sub JanelaEBandeja_EscondemMostramEInformam()
-        Clinica.Form.Show()
+        Tela.Executar(AddressOf Clinica.Form.Show)
         Clica("btFechar")
-        Assert.False(Clinica.Form.Visible)
+        Assert.False(Visivel())
         Clica("itemAbrir")
-        Assert.True(Clinica.Form.Visible)
+        Assert.True(Visivel())
         Clica("btFechar")
-        GetType(DorreVex.frmUsuarioRemoteServer).GetMethod("NotifyIcon1_DoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Clinica.Form, {Nothing, EventArgs.Empty})
-        Assert.True(Clinica.Form.Visible)
+        Tela.Executar(Sub() GetType(DorreVex.frmUsuarioRemoteServer).GetMethod("NotifyIcon1_DoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Clinica.Form, {Nothing, EventArgs.Empty}))
+        Assert.True(Visivel())
         ClicaEFecha("ItemInformacoes", "frmInformacoes")
         Clica("btFechar")
     End Sub
@@ -264,11 +273,8 @@ Public Class DorreVexServicoTests
         Assert.True(CBool(Membro("Logado")))
         File.WriteAllText(Path.Combine(Nuvem.Pasta, "tarefas", "901.txt"), "TipoComando=GET_VERSAO" & vbLf)
         Clica("btProximatarefa")
-        Dim Res As String = Path.Combine(Nuvem.Pasta, "resultados", "901.res"), Limite As Date = Now.AddSeconds(30)
-        While Not File.Exists(Res) AndAlso Now < Limite
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        End While
+        Dim Res As String = Path.Combine(Nuvem.Pasta, "resultados", "901.res")
+        Tela.Esperar(Function() File.Exists(Res), 30000)
         Assert.Equal("4.10", File.ReadAllText(Res))
         For Each Arq As String In Directory.GetFiles(Path.Combine(Nuvem.Pasta, "agendas"))
             File.Delete(Arq)
@@ -281,7 +287,7 @@ Public Class DorreVexServicoTests
         Assert.Contains("Seu DorreVex está atualizado", Diario())
         Clica("btSQL")
         Dim Sql As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Name = "frmSQL")
-        Sql.Close()
+        Tela.Executar(AddressOf Sql.Close)
         ClicaEFecha("btDebug", "frmDebugger")
     End Sub
 End Class

@@ -14,12 +14,14 @@ Public Class DorreVexTextosTests
     ' frmTxConverter (007's wrapper over the control's stand-in): an RTF of its own as plain text, HTML and RTF.
     <Fact>
     Public Sub TxConverter_ConverteRtfEmTextoHtmlERtf()
-        Dim conversor As New DorreVex.frmTxConverter
-        conversor.SetValorRTF("{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Laudo \b normal\b0  do paciente\par}")
-        Assert.Contains("Laudo normal do paciente", UTF8.GetString(conversor.GetValorFromTX(DorreVex.frmTxConverter.EnumTipoTexto.eAnsiText)))
-        Assert.Contains("<b>normal", UTF8.GetString(conversor.GetValorFromTX(DorreVex.frmTxConverter.EnumTipoTexto.eHTML)))
-        Assert.StartsWith("{\rtf1", UTF8.GetString(conversor.GetValorFromTX(DorreVex.frmTxConverter.EnumTipoTexto.eRTF)))
-        conversor.Close()
+        Tela.Executar(Sub()
+                          Dim conversor As New DorreVex.frmTxConverter
+                          conversor.SetValorRTF("{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs20 Laudo \b normal\b0  do paciente\par}")
+                          Assert.Contains("Laudo normal do paciente", UTF8.GetString(conversor.GetValorFromTX(DorreVex.frmTxConverter.EnumTipoTexto.eAnsiText)))
+                          Assert.Contains("<b>normal", UTF8.GetString(conversor.GetValorFromTX(DorreVex.frmTxConverter.EnumTipoTexto.eHTML)))
+                          Assert.StartsWith("{\rtf1", UTF8.GetString(conversor.GetValorFromTX(DorreVex.frmTxConverter.EnumTipoTexto.eRTF)))
+                          conversor.Close()
+                      End Sub)
     End Sub
 
     ' OBSGERAL GET_OBSGERAL_BYID: the note 501 (RTF) comes back in JSON as text (2), or as RTF (1);

@@ -39,49 +39,17 @@ Public Class GravadorTests
         Return o.GetType().GetField(nome, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(o)
     End Function
 
-    Private Shared Sub Esperar(cond As Func(Of Boolean), Optional ms As Integer = 15000)
-        Dim fim = DateTime.Now.AddMilliseconds(ms)
-        While Not cond() AndAlso DateTime.Now < fim
-            Thread.Sleep(50)
-        End While
-        Assert.True(cond())
-    End Sub
-
-    ''' <summary>The one UI thread these tests share, as the program has one (Module1.Main).</summary>
-    Private Shared ReadOnly Ui As Control = CriarUi()
-
-    Private Shared Function CriarUi() As Control
-        Dim c As Control = Nothing
-        Dim pronto As New ManualResetEventSlim()
-        Dim t As New Thread(Sub()
-                                c = New Control()
-                                c.CreateControl()
-                                ' Mono's WindowsFormsSynchronizationContext posts (NAudio's RecordingStopped and
-                                ' PlaybackStopped) through one static control, made on the process's first UI
-                                ' thread; in a test process that is this thread, which lives as long as the tests.
-                                Dim campo = GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static Or BindingFlags.NonPublic)
-                                If campo IsNot Nothing Then campo.SetValue(Nothing, c)
-                                pronto.Set()
-                                Application.Run()
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        pronto.Wait()
-        Return c
-    End Function
-
     ''' <summary>Shows a new form on the UI thread, by default until its Load is over; fechado is set when it closes.</summary>
     Private Shared Function Abrir(criar As Func(Of Form), ByRef fechado As ManualResetEventSlim, Optional carregar As Boolean = True) As Form
         Dim f As Form = Nothing
         Dim fim As New ManualResetEventSlim()
         Dim carregado As New ManualResetEventSlim()
-        Ui.BeginInvoke(New Action(Sub()
-                                      f = criar()
-                                      AddHandler f.Load, Sub() carregado.Set()
-                                      AddHandler f.FormClosed, Sub() fim.Set()
-                                      f.Show()
-                                  End Sub))
+        Tela.Postar(Sub()
+                        f = criar()
+                        AddHandler f.Load, Sub() carregado.Set()
+                        AddHandler f.FormClosed, Sub() fim.Set()
+                        f.Show()
+                    End Sub)
         Esperar(Function() f IsNot Nothing AndAlso (carregado.IsSet OrElse Not carregar))
         fechado = fim
         Return f

@@ -170,12 +170,14 @@ Public Class PainelChamadasTests
 
     <Fact>
     Public Sub SobreMostraAVersaoDoPainelEDoNavegador()
-        Using frm As New frmAboutPC
-            frm.Show()
-            Dim t As Type = GetType(frmAboutPC)
-            Assert.Equal("0.4", CType(t.GetProperty("lbVersao", Todos).GetValue(frm), Label).Text)
-            Assert.Contains("CefSharp: ", CType(t.GetProperty("lbOutrasInfos", Todos).GetValue(frm), Label).Text)
-        End Using
+        Tela.Executar(Sub()
+                          Using frm As New frmAboutPC
+                              frm.Show()
+                              Dim t As Type = GetType(frmAboutPC)
+                              Assert.Equal("0.4", CType(t.GetProperty("lbVersao", Todos).GetValue(frm), Label).Text)
+                              Assert.Contains("CefSharp: ", CType(t.GetProperty("lbOutrasInfos", Todos).GetValue(frm), Label).Text)
+                          End Using
+                      End Sub)
     End Sub
 
     ''' <summary>The sample clinic with the panel P01 registered and the given messages for it (IDSEQ 10, 11, ...).</summary>
@@ -241,7 +243,8 @@ Public Class PainelChamadasTests
             For i As Integer = 0 To dados.Length - 1 Step 2
                 dominio.SetData(dados(i), dados(i + 1))
             Next
-            dominio.DoCallBack(acao)
+            ' On the UI thread, where the panel's Main makes its forms
+            Tela.Executar(Sub() dominio.DoCallBack(acao))
             Return CType(dominio.GetData("resultado"), String())
         Finally
             AppDomain.Unload(dominio)
