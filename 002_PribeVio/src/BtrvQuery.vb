@@ -2319,6 +2319,7 @@ Loop1:
         Dim Btrv As IBtrvTable = Tables(ListTables(0))
 
         If Btrv.IsOpen = False Then Btrv.Open()
+        Btrv.Clear()
 
         For I As Integer = 0 To NItensUpdate - 1
             If VetUpdate(I).ExpressaoConstante = True Then

@@ -182,6 +182,16 @@ Public Class PribeVioTests
   End Sub
 
   <Fact>
+  Public Sub InsertComListaDeCamposNaoLevaORegistroLido()
+    Using Cn As BtrvConnection = Conexao()
+      Assert.Equal("CARLOS,30.5", Sel(Cn, "SELECT NOME, VALOR FROM PACIENTE WHERE CODIGO = 3"))
+      Assert.Equal(1, New BtrvCommand("INSERT INTO PACIENTE (CODIGO, NOME) VALUES (6, 'FABIO')", Cn).ExecuteNonQuery())
+      ' The blank date reads as Date.MinValue.
+      Assert.Equal("6,FABIO,01/01/0001 00:00:00,0,0", Sel(Cn, "SELECT * FROM PACIENTE WHERE CODIGO = 6"))
+    End Using
+  End Sub
+
+  <Fact>
   Public Sub TabelaEmMemoriaDeTextoDelimitado()
     Dim Arquivo As String = IO.Path.Combine(Pasta, "CIDADES.TXT")
     IO.File.WriteAllLines(Arquivo, {"3;UBERLANDIA;MG", "1;CAMPINAS;SP", "", "2;SALVADOR;BA"})
