@@ -93,7 +93,7 @@ Public Class DataControl
 
 #Region "Metodos Publicos"
 
-    Private cn As BtrvConnection
+    Public cn As BtrvConnection
     Sub Open()
         If cn Is Nothing Then cn = New BtrvConnection(Me.mvarConnectionString)
         If cn.State = ConnectionState.Closed Then

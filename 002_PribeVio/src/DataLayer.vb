@@ -8,7 +8,7 @@ Public Class DataLayer
         Dim NomeCampos As New StringBuilder
         Dim ValoresCampos As New StringBuilder
         o.Modo = dbEntidade.Modos.Interno
-        Dim Props() As Reflection.PropertyInfo = o.GetType.GetProperties
+        Dim Props() As Reflection.PropertyInfo = o.GetType.GetProperties.Where(Function(p) Not p.IsDefined(GetType(dbRelation), False)).ToArray
         With NomeCampos
             For I As Integer = 0 To Props.Length - 1
                 .Append(Props(I).Name)
@@ -19,7 +19,7 @@ Public Class DataLayer
                 End If
             Next
         End With
-        Dim cm As IDbCommand = GenericDataAccess.GetCommand("INSERT INTO " & Tabela & "(" + NomeCampos.ToString + ") VALUES (" & ValoresCampos.ToString & ")", Connection)
+        Dim cm As IDbCommand = GenericDataAccess.GetCommand("INSERT INTO " & Tabela & " (" + NomeCampos.ToString + ") VALUES (" & ValoresCampos.ToString & ")", Connection)
         cm.ExecuteNonQuery()
         o.Modo = dbEntidade.Modos.Apresentação
     End Sub
@@ -28,7 +28,7 @@ Public Class DataLayer
         Dim sKey As String = ""
         Dim vKey As String = ""
         o.Modo = dbEntidade.Modos.Interno
-        Dim Props() As Reflection.PropertyInfo = o.GetType.GetProperties
+        Dim Props() As Reflection.PropertyInfo = o.GetType.GetProperties.Where(Function(p) Not p.IsDefined(GetType(dbRelation), False)).ToArray
         For I As Integer = 0 To Props.Length - 1
             Dim ats() As Object = Props(I).GetCustomAttributes(False)
             For Each att As Object In ats

@@ -33,12 +33,12 @@
         Next
         Return False
     End Function
-    Public Sub Save()
+    Public Sub Save(Optional ByVal Tabela As String = "")
         Select Case Me.SaveStatus
             Case SaveMode.Insert
-                PribeVio.DataLayer.Insert(Me)
+                PribeVio.DataLayer.Insert(Me, Tabela)
             Case SaveMode.Update
-                PribeVio.DataLayer.Update(Me)
+                PribeVio.DataLayer.Update(Me, Tabela)
         End Select
     End Sub
     Public Sub LoadByID(ByVal Value As Object)

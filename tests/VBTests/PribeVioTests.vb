@@ -191,6 +191,57 @@ Public Class PribeVioTests
     End Using
   End Sub
 
+  ' An entity of the caller's own for DataLayer: columns of PACIENTE and a relation to MEDICO.
+  Public Class PacienteEntidade
+    Inherits dbEntidade
+    <dbAttribute("Codigo", "Código", True)> Public Property Codigo As Integer
+    Public Property Nome As String
+    Public Property Medico As Short
+    <dbRelation("Medico", "CodMedico", "MEDICO")> Public Property DadosMedico As MedicoEntidade
+  End Class
+
+  Public Class MedicoEntidade
+    Inherits dbEntidade
+    Public Property CodMedico As Short
+    Public Property NomeMedico As String
+  End Class
+
+  <Fact>
+  Public Sub EntidadeComRelacaoPeloDataLayer()
+    Using Cn As BtrvConnection = Conexao()
+      DataLayer.Connection = Cn
+      Dim Novo As New PacienteEntidade With {.Codigo = 6, .Nome = "FABIO", .Medico = 1}
+      Novo.Save("PACIENTE")
+      Novo.Nome = "FABIO LIMA"
+      Novo.Medico = 2
+      DataLayer.Update(Novo, "PACIENTE")
+      Dim Lido As PacienteEntidade = DataLayer.ExecuteQuery("CODIGO = 6", "PACIENTE", GetType(PacienteEntidade))(0)
+      Assert.Equal("FABIO LIMA", Lido.Nome)
+      Assert.True(Lido.GetChieldObject("DadosMedico"))
+      Assert.Equal("DR DOIS", Lido.DadosMedico.NomeMedico)
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub DataControlPercorreOSelectNoFormulario()
+    Using Cn As BtrvConnection = Conexao()
+      Dim Nomes As List(Of String) = Tela.Na(Function()
+                                               Using F As New Windows.Forms.Form
+                                                 Dim Dc As New DataControl With {.SQL = "SELECT NOME FROM PACIENTE", .Form = F, .cn = Cn}
+                                                 Dc.Active = True
+                                                 Dim Atual = Function() CStr(Dc.Tables(0).Rows(F.BindingContext(Dc.Tables(0)).Position)("NOME"))
+                                                 Dim Lidos As New List(Of String) From {Atual()}
+                                                 Dc.MoveNext()
+                                                 Lidos.Add(Atual())
+                                                 Dc.MovePrev()
+                                                 Lidos.Add(Atual())
+                                                 Return Lidos
+                                               End Using
+                                             End Function)
+      Assert.Equal({"ANA", "BRUNO", "ANA"}, Nomes.ToArray())
+    End Using
+  End Sub
+
   <Fact>
   Public Sub TabelaEmMemoriaDeTextoDelimitado()
     Dim Arquivo As String = IO.Path.Combine(Pasta, "CIDADES.TXT")
