@@ -182,6 +182,67 @@ Public Class PribeVioTests
   End Sub
 
   <Fact>
+  Public Sub InsertComListaDeCamposNaoLevaORegistroLido()
+    Using Cn As BtrvConnection = Conexao()
+      Assert.Equal("CARLOS,30.5", Sel(Cn, "SELECT NOME, VALOR FROM PACIENTE WHERE CODIGO = 3"))
+      Assert.Equal(1, New BtrvCommand("INSERT INTO PACIENTE (CODIGO, NOME) VALUES (6, 'FABIO')", Cn).ExecuteNonQuery())
+      ' The blank date reads as Date.MinValue.
+      Assert.Equal("6,FABIO,01/01/0001 00:00:00,0,0", Sel(Cn, "SELECT * FROM PACIENTE WHERE CODIGO = 6"))
+    End Using
+  End Sub
+
+  ' An entity of the caller's own for DataLayer: columns of PACIENTE and a relation to MEDICO.
+  Public Class PacienteEntidade
+    Inherits dbEntidade
+    <dbAttribute("Codigo", "Código", True)> Public Property Codigo As Integer
+    Public Property Nome As String
+    Public Property Medico As Short
+    <dbRelation("Medico", "CodMedico", "MEDICO")> Public Property DadosMedico As MedicoEntidade
+  End Class
+
+  Public Class MedicoEntidade
+    Inherits dbEntidade
+    Public Property CodMedico As Short
+    Public Property NomeMedico As String
+  End Class
+
+  <Fact>
+  Public Sub EntidadeComRelacaoPeloDataLayer()
+    Using Cn As BtrvConnection = Conexao()
+      DataLayer.Connection = Cn
+      Dim Novo As New PacienteEntidade With {.Codigo = 6, .Nome = "FABIO", .Medico = 1}
+      Novo.Save("PACIENTE")
+      Novo.Nome = "FABIO LIMA"
+      Novo.Medico = 2
+      DataLayer.Update(Novo, "PACIENTE")
+      Dim Lido As PacienteEntidade = DataLayer.ExecuteQuery("CODIGO = 6", "PACIENTE", GetType(PacienteEntidade))(0)
+      Assert.Equal("FABIO LIMA", Lido.Nome)
+      Assert.True(Lido.GetChieldObject("DadosMedico"))
+      Assert.Equal("DR DOIS", Lido.DadosMedico.NomeMedico)
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub DataControlPercorreOSelectNoFormulario()
+    Using Cn As BtrvConnection = Conexao()
+      Dim Nomes As List(Of String) = Tela.Na(Function()
+                                               Using F As New Windows.Forms.Form
+                                                 Dim Dc As New DataControl With {.SQL = "SELECT NOME FROM PACIENTE", .Form = F, .cn = Cn}
+                                                 Dc.Active = True
+                                                 Dim Atual = Function() CStr(Dc.Tables(0).Rows(F.BindingContext(Dc.Tables(0)).Position)("NOME"))
+                                                 Dim Lidos As New List(Of String) From {Atual()}
+                                                 Dc.MoveNext()
+                                                 Lidos.Add(Atual())
+                                                 Dc.MovePrev()
+                                                 Lidos.Add(Atual())
+                                                 Return Lidos
+                                               End Using
+                                             End Function)
+      Assert.Equal({"ANA", "BRUNO", "ANA"}, Nomes.ToArray())
+    End Using
+  End Sub
+
+  <Fact>
   Public Sub TabelaEmMemoriaDeTextoDelimitado()
     Dim Arquivo As String = IO.Path.Combine(Pasta, "CIDADES.TXT")
     IO.File.WriteAllLines(Arquivo, {"3;UBERLANDIA;MG", "1;CAMPINAS;SP", "", "2;SALVADOR;BA"})
