@@ -409,8 +409,8 @@ Public Class CfgGlobal
             If ConfigurationManager.AppSettings.AllKeys.Contains(theKey) Then
                 configurationFile.AppSettings.Settings(theKey).Value = theValue
             End If
-            ' Modified writes back only the changed settings. RefreshSection discards the cached
-            ' section so the next GetConfigValue reads the new value.
+            ' Modified writes back only the changed settings. GetConfigValue reads them from the
+            ' file as saved (RefreshSection does not reload the section under Mono).
             configurationFile.Save(ConfigurationSaveMode.Modified)
             ConfigurationManager.RefreshSection("appSettings")
         Catch ex As Exception
@@ -421,7 +421,7 @@ Public Class CfgGlobal
     End Sub
 
     Private Shared Function GetConfigValue(ByVal theKey As String) As String
-        Return ConfigurationManager.AppSettings.Item(theKey)
+        Return ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None).AppSettings.Settings(theKey)?.Value
 
     End Function
 

@@ -246,7 +246,7 @@ Public Class frmConfigGeral
                         ' Only the file name after the last "\" is kept. For example,
                         ' "C:\T\assets\bgs\sub\a.png" gives "a.png", and this name is what gets
                         ' saved.
-                        Dim aux() As String = img.Split("\")
+                        Dim aux() As String = img.Split("\"c, Path.DirectorySeparatorChar)
                         arquivoBG = aux(UBound(aux))
                         cbxImagemFundo.Items.Add(arquivoBG)
                     Next

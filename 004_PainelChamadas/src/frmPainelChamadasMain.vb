@@ -151,6 +151,8 @@ SaltaAbertura:
 
     Private Sub AtualizaTextosHtmlGlobais()
         TextoHtmlOriginal = utilArquivos.getHtmlFromTemplate(CfgGlobal.ParamsOficial.TemplateAtual, CfgGlobal.ParamsOficial.DiretorioTemplates)
+        ' Without the news block its slots are left empty, as a call slot is cleared (FillPanelSlot).
+        If Not CfgGlobal.ParamsOficial.UtilizaBlocoDeNoticias Then TextoHtmlOriginal = System.Text.RegularExpressions.Regex.Replace(TextoHtmlOriginal, "\[@(LinkImage|Fonte|TituloNews|DescricaoNews)0\d\]", "")
         TextoHtmlComVariaveis = setHtmlHiddenParameters(TextoHtmlOriginal)
     End Sub
 

@@ -169,6 +169,29 @@ Public Class PainelChamadasTests
     End Sub
 
     <Fact>
+    Public Sub PrimeiraPartidaLeOsAjustesQueAConfiguracaoGrava()
+        Dim clinica As String = ClinicaComMensagens()
+        Dim programa As String = PastaDoPainel(clinica, "DiretorioDoctors=", "DiretorioTemplates=", "NomeEstacao=")
+
+        Dim validacoes As String() = NoDominioDoPainel(programa, AddressOf ValidaAntesEDepoisDeGravar, "clinica", clinica)
+
+        Assert.Equal({"False", "True"}, validacoes)
+        Directory.Delete(programa, True)
+        Directory.Delete(clinica, True)
+    End Sub
+
+    <Fact>
+    Public Sub ConfigGeralListaOsFundosPeloNomeDoArquivo()
+        Tela.Executar(Sub()
+                          Using frm As New frmConfigGeral
+                              Dim t As Type = GetType(frmConfigGeral)
+                              t.GetMethod("AjustaCombosDeTemplates", Todos).Invoke(frm, {Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Templates")})
+                              Assert.Equal({"fundo01.png"}, CType(t.GetProperty("cbxImagemFundo", Todos).GetValue(frm), ComboBox).Items.Cast(Of String))
+                          End Using
+                      End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SobreMostraAVersaoDoPainelEDoNavegador()
         Tela.Executar(Sub()
                           Using frm As New frmAboutPC
@@ -311,6 +334,17 @@ Public Class PainelChamadasTests
             t.GetMethod("btSalvar_Click", Todos).Invoke(frm, {Nothing, EventArgs.Empty})
         End Using
         dominio.SetData("resultado", resultado.ToArray)
+    End Sub
+
+    ''' <summary>As Main: its check of the settings, the settings saved as the configuration screen's Salvar saves them, its check again.</summary>
+    Private Shared Sub ValidaAntesEDepoisDeGravar()
+        Dim valida = Function() CStr(GetType(frmPainelChamadasMain).GetMethod("ValidaConfiguracoesMinimas", Todos).Invoke(Nothing, {""}))
+        CfgGlobal.AtualizaVariaveisGlobaisDeConfiguracao()
+        Dim antes As String = valida()
+        CfgGlobal.SetConfigValue(CfgGlobal.EnumConfigKeys.eDiretorioTemplates, Path.Combine(utilArquivos.getDiretorioAplicacao, "Templates"))
+        CfgGlobal.SetConfigValue(CfgGlobal.EnumConfigKeys.eNomeEstacao, "P01")
+        CfgGlobal.SetConfigValue(CfgGlobal.EnumConfigKeys.eDiretorioDoctors, CStr(AppDomain.CurrentDomain.GetData("clinica")))
+        AppDomain.CurrentDomain.SetData("resultado", {antes, valida()})
     End Sub
 
     ''' <summary>As the panel starts without internet: the error news, then the clinic's news, then one page per change.</summary>
