@@ -69,6 +69,8 @@ Public Class CfgGlobal
         eQtdeNoticias
         eIntervaloMinimoEntreChamadas
         eNewsCategoria
+        eEnderecoTesteInternet
+        eEnderecoServicoNoticias
     End Enum
 
 
@@ -154,6 +156,8 @@ Public Class CfgGlobal
     Const cQTDE_NOTICIAS As String = "QtdeBlocosDeNoticias"
     Const cINTERVALO_ENTRE_CHAMADAS As String = "IntervaloEntreChamadas"
     Const cNEWS_CATEGORIA As String = "NewsCategoria"
+    Const cENDERECO_TESTE_INTERNET As String = "EnderecoTesteInternet"
+    Const cENDERECO_SERVICO_NOTICIAS As String = "EnderecoServicoNoticias"
     Private Shared RecriarCSS As Boolean
 
 
@@ -334,6 +338,10 @@ Public Class CfgGlobal
                 Return cINTERVALO_ENTRE_CHAMADAS
             Case EnumConfigKeys.eNewsCategoria
                 Return cNEWS_CATEGORIA
+            Case EnumConfigKeys.eEnderecoTesteInternet
+                Return cENDERECO_TESTE_INTERNET
+            Case EnumConfigKeys.eEnderecoServicoNoticias
+                Return cENDERECO_SERVICO_NOTICIAS
         End Select
 
     End Function

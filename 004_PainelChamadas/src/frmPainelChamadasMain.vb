@@ -130,7 +130,7 @@ SaltaAbertura:
         If CfgGlobal.ParamsOficial.UtilizaBlocoDeNoticias Then
             ' Without internet, an error news entry is set instead. Clinic news from the INI file
             ' is loaded either way.
-            If utilGeral.ValidaInternet("https://www.google.com.br/") Then
+            If utilGeral.ValidaInternet(If(CfgGlobal.GetConfigValue(CfgGlobal.EnumConfigKeys.eEnderecoTesteInternet), "https://www.google.com.br/")) Then
                 utilNews.getLastNewsFromAPI()
             Else
                 utilNews.setNewsErrorConexao("", "")

@@ -140,7 +140,7 @@ Public Class utilNews
     End Sub
 
     Public Shared Function getLastNewsFromAPI() As Boolean
-        Dim Uri As String = "https://newsapi.org/v2/top-headlines?country=br&apiKey=YOUR_NEWSAPI_KEY"
+        Dim Uri As String = If(CfgGlobal.GetConfigValue(CfgGlobal.EnumConfigKeys.eEnderecoServicoNoticias), "https://newsapi.org") & "/v2/top-headlines?country=br&apiKey=YOUR_NEWSAPI_KEY"
 
         Try
 

@@ -63,22 +63,47 @@ Public Class PainelChamadasTests
     End Sub
 
     <Fact>
-    Public Sub NoticiasDaClinicaSeRevezam()
-        Dim pasta As String = NovaPasta()
-        Directory.CreateDirectory(Path.Combine(pasta, "DADOS"))
-        File.WriteAllText(Path.Combine(pasta, "DADOS", "PaineisNoticias.INI"),
+    Public Sub SemOServicoDeNoticiasMostraOErroEAsNoticiasDaClinica()
+        Dim clinica As String = ClinicaComMensagens()
+        File.WriteAllText(Path.Combine(clinica, "DADOS", "PaineisNoticias.INI"),
             "[N1]" & vbCrLf & "Paineis=P01,P02" & vbCrLf & "Titulo=Campanha de vacinas" & vbCrLf & "Ativada=true" & vbCrLf &
             "[N2]" & vbCrLf & "Paineis=P01" & vbCrLf & "Titulo=Novo horario" & vbCrLf & "Ativada=true" & vbCrLf &
             "[N3]" & vbCrLf & "Paineis=P02" & vbCrLf & "Titulo=So no outro painel" & vbCrLf & "Ativada=true" & vbCrLf)
-        ' utilNews takes its paths from the settings when first used.
-        CfgGlobal.ParamsOficial = New ParametrosConfig With {.DiretorioDoctors = pasta, .NomeEstacao = "P01", .DiretorioTemplates = pasta}
 
-        Dim paginas As List(Of String) = PaginasDeNoticias(3)
+        ' The news service's stand-in is not started: its address answers nothing, the internet check fails.
+        Dim paginas As String() = PaginasDoPainel(clinica, "troca", "troca").Select(AddressOf TitulosDasNoticias).ToArray
 
-        Assert.Equal("Campanha de vacinas|Novo horario", paginas(0))
-        Assert.Equal("Sem conexao com internet|Sem conexao com internet", paginas(1))
-        Assert.Equal(paginas(0), paginas(2))
-        Directory.Delete(pasta, True)
+        Assert.Equal({"Campanha de vacinas|Novo horario", "Sem conexao com internet|Sem conexao com internet", "Campanha de vacinas|Novo horario"}, paginas)
+        Directory.Delete(clinica, True)
+    End Sub
+
+    <Fact>
+    Public Sub NoticiasDoServicoSeRevezamSemAsQueOFiltroDeixaDeFora()
+        Dim artigos As String = NovaPasta()
+        For Each artigo As String() In {({"A1", "Agencia Um", "1"}), ({"A2", "Agencia Dois", "2"}), ({"A3", "Agencia Tres", "3"}),
+                                        ({"Sem imagem", "Agencia Um", ""}), ({"Da lista negra", "Brasil 247", "4"})}
+            File.WriteAllLines(Path.Combine(artigos, artigo(0) & ".txt"), {"title=" & artigo(0), "description=Resumo de " & artigo(0) & ".",
+                "source=" & artigo(1), If(artigo(2) = "", "", "urlToImage=http://localhost:23787/img/" & artigo(2) & ".jpg")})
+        Next
+        Dim clinica As String = ClinicaComMensagens()
+        Dim servico As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..",
+            "stubs", "NewsService", "bin", "Debug", "NewsService.exe") & """ """ & artigos & """") With {.UseShellExecute = False})
+        Dim paginas As String()
+        Try
+            Tela.Esperar(Function() utilGeral.ValidaInternet("http://localhost:23787/"))
+            paginas = PaginasDoPainel(clinica, "troca", "troca")
+        Finally
+            servico.Kill()
+            servico.WaitForExit()
+        End Try
+
+        ' The service gives them by title (no dates); the slots show the 2nd and 3rd, then go round the list.
+        Assert.Equal({"A2|A3", "A1|A2", "A3|A1"}, paginas.Select(AddressOf TitulosDasNoticias))
+        Assert.Contains("<img class=""NewsImage"" src=""http://localhost:23787/img/2.jpg"" alt="""" /><div class=""NewsSource"">Agencia Dois</div>", paginas(0))
+        Assert.DoesNotContain("Sem imagem", String.Concat(paginas))
+        Assert.DoesNotContain("lista negra", String.Concat(paginas))
+        Directory.Delete(artigos, True)
+        Directory.Delete(clinica, True)
     End Sub
 
     <Fact>
@@ -237,7 +262,7 @@ Public Class PainelChamadasTests
 
     ''' <summary>
     ''' The panel installed in a folder of its own (its files, Templates, logs), its exe's settings pointing at the clinic,
-    ''' its Templates and the station P01, then the given "key=value" settings.
+    ''' its Templates, the station P01 and the news service's stand-in (port 23787), then the given "key=value" settings.
     ''' </summary>
     Private Shared Function PastaDoPainel(clinica As String, ParamArray ajustes As String()) As String
         Dim programa As String = NovaPasta()
@@ -247,7 +272,8 @@ Public Class PainelChamadasTests
         My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Templates"), Path.Combine(programa, "Templates"))
         Directory.CreateDirectory(Path.Combine(programa, "logs"))
         Dim config As XDocument = XDocument.Load(Path.Combine(programa, "PainelChamadas.exe.config"))
-        For Each ajuste As String In {"DiretorioDoctors=" & clinica, "DiretorioTemplates=" & Path.Combine(programa, "Templates"), "NomeEstacao=P01"}.Concat(ajustes)
+        For Each ajuste As String In {"DiretorioDoctors=" & clinica, "DiretorioTemplates=" & Path.Combine(programa, "Templates"), "NomeEstacao=P01",
+                                   "EnderecoTesteInternet=http://localhost:23787/", "EnderecoServicoNoticias=http://localhost:23787"}.Concat(ajustes)
             config.Descendants("add").Single(Function(e) e.@key = ajuste.Split("="c)(0)).@value = ajuste.Substring(ajuste.IndexOf("="c) + 1)
         Next
         config.Save(Path.Combine(programa, "PainelChamadas.exe.config"))
@@ -276,7 +302,8 @@ Public Class PainelChamadasTests
 
     ''' <summary>
     ''' The panel started on the clinic with two news blocks, and its page after the start and after each step:
-    ''' "noticias" (the clinic publishes a news item for P01), "chamadas" (a poll of MENSAGEM) or "Refresh" (Opções > Refresh).
+    ''' "noticias" (the clinic publishes a news item for P01), "chamadas" (a poll of MENSAGEM), "troca" (the timer's tick
+    ''' when the news shown is due to change) or "Refresh" (Opções > Refresh).
     ''' </summary>
     Private Shared Function PaginasDoPainel(clinica As String, ParamArray passos As String()) As String()
         Dim programa As String = PastaDoPainel(clinica, "UtilizaBlocoDeNoticias=True", "QtdeBlocosDeNoticias=2")
@@ -289,8 +316,6 @@ Public Class PainelChamadasTests
 
     Private Shared Sub Paginas()
         Dim dominio As AppDomain = AppDomain.CurrentDomain
-        ' No internet here: the panel's check fails at a closed local port and it goes on without outside news.
-        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
         ' As Main starts it once the settings are valid.
         CfgGlobal.AtualizaVariaveisGlobaisDeConfiguracao()
         frmPainelChamadasMain.Splash = New SplashScreen1
@@ -304,6 +329,9 @@ Public Class PainelChamadasTests
                                        {"[N1]", "Paineis=P01", "Titulo=Vacinas amanha", "Ativada=true", "Fixar=true"})
                 ElseIf passo = "chamadas" Then
                     frm.ChecarPorNovasChamadas()
+                ElseIf passo = "troca" Then
+                    frmPainelChamadasMain.TempoRefrescarNoticiaMostrada = 100
+                    t.GetMethod("timerCheckChamadas_Tick", Todos).Invoke(frm, {Nothing, EventArgs.Empty})
                 Else
                     CType(t.GetProperty("RefreshToolStripMenuItem", Todos).GetValue(frm), ToolStripMenuItem).PerformClick()
                 End If
@@ -347,17 +375,8 @@ Public Class PainelChamadasTests
         AppDomain.CurrentDomain.SetData("resultado", {antes, valida()})
     End Sub
 
-    ''' <summary>As the panel starts without internet: the error news, then the clinic's news, then one page per change.</summary>
-    Private Shared Function PaginasDeNoticias(quantas As Integer) As List(Of String)
-        utilNews.setNewsErrorConexao("", "")
-        Assert.True(utilNews.getNewsClinicaFromINI())
-        Dim paginas As New List(Of String)
-        For i As Integer = 1 To quantas
-            Dim pagina As String = "[@TituloNews01]|[@TituloNews02]"
-            utilNews.setNoticiaReplaceHTMLEx(pagina, 2, True)
-            paginas.Add(pagina)
-        Next
-        Return paginas
+    Private Shared Function TitulosDasNoticias(pagina As String) As String
+        Return String.Join("|", Text.RegularExpressions.Regex.Matches(pagina, "<div class=""NewsTitulo"">(.*?)</div>").Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Groups(1).Value))
     End Function
 
 End Class
