@@ -69,6 +69,8 @@ Public Class CfgGlobal
         eQtdeNoticias
         eIntervaloMinimoEntreChamadas
         eNewsCategoria
+        eEnderecoTesteInternet
+        eEnderecoServicoNoticias
     End Enum
 
 
@@ -154,6 +156,8 @@ Public Class CfgGlobal
     Const cQTDE_NOTICIAS As String = "QtdeBlocosDeNoticias"
     Const cINTERVALO_ENTRE_CHAMADAS As String = "IntervaloEntreChamadas"
     Const cNEWS_CATEGORIA As String = "NewsCategoria"
+    Const cENDERECO_TESTE_INTERNET As String = "EnderecoTesteInternet"
+    Const cENDERECO_SERVICO_NOTICIAS As String = "EnderecoServicoNoticias"
     Private Shared RecriarCSS As Boolean
 
 
@@ -334,6 +338,10 @@ Public Class CfgGlobal
                 Return cINTERVALO_ENTRE_CHAMADAS
             Case EnumConfigKeys.eNewsCategoria
                 Return cNEWS_CATEGORIA
+            Case EnumConfigKeys.eEnderecoTesteInternet
+                Return cENDERECO_TESTE_INTERNET
+            Case EnumConfigKeys.eEnderecoServicoNoticias
+                Return cENDERECO_SERVICO_NOTICIAS
         End Select
 
     End Function
@@ -409,8 +417,8 @@ Public Class CfgGlobal
             If ConfigurationManager.AppSettings.AllKeys.Contains(theKey) Then
                 configurationFile.AppSettings.Settings(theKey).Value = theValue
             End If
-            ' Modified writes back only the changed settings. RefreshSection discards the cached
-            ' section so the next GetConfigValue reads the new value.
+            ' Modified writes back only the changed settings. GetConfigValue reads them from the
+            ' file as saved (RefreshSection does not reload the section under Mono).
             configurationFile.Save(ConfigurationSaveMode.Modified)
             ConfigurationManager.RefreshSection("appSettings")
         Catch ex As Exception
@@ -421,7 +429,7 @@ Public Class CfgGlobal
     End Sub
 
     Private Shared Function GetConfigValue(ByVal theKey As String) As String
-        Return ConfigurationManager.AppSettings.Item(theKey)
+        Return ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None).AppSettings.Settings(theKey)?.Value
 
     End Function
 

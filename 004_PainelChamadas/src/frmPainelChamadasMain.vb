@@ -130,7 +130,7 @@ SaltaAbertura:
         If CfgGlobal.ParamsOficial.UtilizaBlocoDeNoticias Then
             ' Without internet, an error news entry is set instead. Clinic news from the INI file
             ' is loaded either way.
-            If utilGeral.ValidaInternet("https://www.google.com.br/") Then
+            If utilGeral.ValidaInternet(If(CfgGlobal.GetConfigValue(CfgGlobal.EnumConfigKeys.eEnderecoTesteInternet), "https://www.google.com.br/")) Then
                 utilNews.getLastNewsFromAPI()
             Else
                 utilNews.setNewsErrorConexao("", "")
@@ -151,6 +151,8 @@ SaltaAbertura:
 
     Private Sub AtualizaTextosHtmlGlobais()
         TextoHtmlOriginal = utilArquivos.getHtmlFromTemplate(CfgGlobal.ParamsOficial.TemplateAtual, CfgGlobal.ParamsOficial.DiretorioTemplates)
+        ' Without the news block its slots are left empty, as a call slot is cleared (FillPanelSlot).
+        If Not CfgGlobal.ParamsOficial.UtilizaBlocoDeNoticias Then TextoHtmlOriginal = System.Text.RegularExpressions.Regex.Replace(TextoHtmlOriginal, "\[@(LinkImage|Fonte|TituloNews|DescricaoNews)0\d\]", "")
         TextoHtmlComVariaveis = setHtmlHiddenParameters(TextoHtmlOriginal)
     End Sub
 
