@@ -3,6 +3,7 @@ Imports DoctorsOffice.Util.Orms
 Imports System.Runtime.InteropServices
 Imports System.Text
 Imports System.IO
+Imports DorreVex.Globals
 
 Public Class cmdUpdateDoctors
 
@@ -17,6 +18,11 @@ Public Class cmdUpdateDoctors
     Public Shared LastEventDescription As String
     Public Shared LastEventHadError As Boolean
     Private Shared WithEvents dbAvisos As ClasseDataAccess
+
+    ''' <summary>The update server's address: the setting DORREVEX_URL_UPDATE_DOCTORS points it elsewhere (e.g. this machine).</summary>
+    Private Shared Function UrlUpdate(ByVal Url As String) As String
+        Return Url.Replace(cUrlDominioUpdateDoctors, If(Environment.GetEnvironmentVariable("DORREVEX_URL_UPDATE_DOCTORS"), cUrlDominioUpdateDoctors))
+    End Function
 
 #End Region
 
@@ -286,9 +292,10 @@ Public Class cmdUpdateDoctors
             Dim myWC As New System.Net.WebClient()
             myVersaoDoctors = VersaoDoctors.Split(".")
 
-            Dim myStream As New StreamReader(myWC.OpenRead(cUrlMajorUpdate), Text.Encoding.GetEncoding("iso-8859-1"))
+            Dim myStream As New StreamReader(myWC.OpenRead(UrlUpdate(cUrlMajorUpdate)), Text.Encoding.GetEncoding("iso-8859-1"))
 
             Dim strContent As String = myStream.ReadToEnd()
+            myStream.Close()
 
             If IsModoDebug Then RegistraDiarioUpdate("Texto obtido da checagem por MajorUpdate: [" & strContent.ToString & "]")
             If strContent.Length > 0 Then
@@ -348,8 +355,9 @@ Public Class cmdUpdateDoctors
         Try
             myWC = New System.Net.WebClient()
             If IsModoDebug Then RegistraDiarioUpdate("Iniciando leitura do arquivo [" & NomeArquivoLista & "]")
-            myStream = New StreamReader(myWC.OpenRead(cUrlMinorUpdate.Replace("@arquivo@", NomeArquivoLista)), Text.Encoding.GetEncoding("iso-8859-1"))
+            myStream = New StreamReader(myWC.OpenRead(UrlUpdate(cUrlMinorUpdate).Replace("@arquivo@", NomeArquivoLista)), Text.Encoding.GetEncoding("iso-8859-1"))
             strContent = myStream.ReadToEnd()
+            myStream.Close()
             leitorLinhas = New StringReader(strContent)
 
             Do
@@ -799,7 +807,7 @@ Public Class cmdUpdateDoctors
         sTemp = Space(160)
         GetUNCPath = ""
 
-        sBuffer = sFilePath.Substring(0, 3)
+        sBuffer = Path.GetPathRoot(sFilePath)
 
         For Each drive In drives
             If drive.Name.ToUpper = sBuffer.ToUpper Then
