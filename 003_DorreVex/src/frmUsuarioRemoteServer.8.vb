@@ -220,6 +220,11 @@ Partial Public Class frmUsuarioRemoteServer
         End Try
     End Sub
 
+    ''' <summary>The backup FTP server's address: the setting DORREVEX_URL_FTP_BACKUP points it elsewhere (e.g. this machine).</summary>
+    Private Shared Function UrlFtpBackup() As String
+        Return If(Environment.GetEnvironmentVariable("DORREVEX_URL_FTP_BACKUP"), "ftp://files.example/")
+    End Function
+
     Private Sub ChecaEnvioDeBackup()
         Dim request As System.Net.FtpWebRequest
         Dim response As System.Net.FtpWebResponse
@@ -239,7 +244,7 @@ Partial Public Class frmUsuarioRemoteServer
 L0:
                 Try
                     timerline = "DIA"
-                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString("ftp://files.example/" & Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString)), System.Net.FtpWebRequest)
+                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString)), System.Net.FtpWebRequest)
                     request.Method = "MKD"
                     request.Credentials = New System.Net.NetworkCredential("backup", cSenhaDorreVex)
                     response = DirectCast(request.GetResponse(), System.Net.FtpWebResponse)
@@ -253,7 +258,7 @@ L0:
 L1:
                 Try
                     timerline = "MES"
-                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString("ftp://files.example/" & Now.Year.ToString & "/" & Now.Month.ToString)), System.Net.FtpWebRequest)
+                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString)), System.Net.FtpWebRequest)
                     request.Method = "MKD"
                     request.Credentials = New System.Net.NetworkCredential("backup", cSenhaDorreVex)
                     response = DirectCast(request.GetResponse(), System.Net.FtpWebResponse)
@@ -267,7 +272,7 @@ L1:
 L2:
                 Try
                     timerline = "ANO"
-                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString("ftp://files.example/" & Now.Year.ToString)), System.Net.FtpWebRequest)
+                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString(UrlFtpBackup() & Now.Year.ToString)), System.Net.FtpWebRequest)
                     request.Method = "MKD"
                     request.Credentials = New System.Net.NetworkCredential("backup", cSenhaDorreVex)
                     response = DirectCast(request.GetResponse(), System.Net.FtpWebResponse)
@@ -281,7 +286,7 @@ L2:
 L5:
                 Try
                     timerline = "ANO"
-                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString("ftp://files.example/" & Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString)), System.Net.FtpWebRequest)
+                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString)), System.Net.FtpWebRequest)
                     request.Method = "NLST"
                     request.Credentials = New System.Net.NetworkCredential("backup", cSenhaDorreVex)
                     response = DirectCast(request.GetResponse(), System.Net.FtpWebResponse)
@@ -353,9 +358,9 @@ L4:
                 If sourceFile.Contains(Nome_arq) Then
 
                     cod_erro = "0502"
-                    BKP_nome_arquivo = sourceFile.Substring(InStrRev(sourceFile, "\")) : BKP_nome_arquivo = Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString & "/" & BKP_nome_arquivo
+                    BKP_nome_arquivo = Path.GetFileName(sourceFile) : BKP_nome_arquivo = Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString & "/" & BKP_nome_arquivo
 
-                    Source_ftpUrl = Convert.ToString("ftp://files.example/") : ftpUrl = Source_ftpUrl & BKP_nome_arquivo
+                    Source_ftpUrl = Convert.ToString(UrlFtpBackup()) : ftpUrl = Source_ftpUrl & BKP_nome_arquivo
 
 
                     Dim request As FtpWebRequest = DirectCast(WebRequest.Create(ftpUrl), FtpWebRequest)
