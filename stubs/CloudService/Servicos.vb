@@ -6,6 +6,7 @@
 '   resultados\<protocolo>.status and .res   the status and the (unzipped) result sent back
 '   atualizacoes\*               the files offered as updates
 '   agendas\<NS>.json            the online agendas received ("/" in the serial becomes "_")
+'   emails\<n>.txt               each support e-mail received: addressee, subject, serial, a blank line, the text
 '   cliente.txt                  optional Campo=valor lines the login answer takes (Assinante=True ...)
 Imports System.IO.Compression
 Imports System.Web.Services
@@ -119,6 +120,14 @@ Public Class Servicos
     Public Function ConsumidorAgendaAtualizaHorariosAgendaOnline(ByVal NS As String, ByVal PWD As String, ByVal VersaoDorreVex As String, ByVal cli As ClasseCliente, ByVal extraInfos As String) As ClasseResultado
         If cli Is Nothing Then Return New ClasseResultado With {.Status = 1, .Resultado = "Cliente não informado"}
         File.WriteAllText(Path.Combine(Pasta("agendas"), NS.Replace("/", "_") & ".json"), If(cli.ListaAgendasConfig, ""))
+        Return New ClasseResultado With {.Status = 0}
+    End Function
+
+    <WebMethod(), SoapDocumentMethod("http://www.calrolia.com.br/CalroliaApiEnviarDadosDebug", RequestNamespace:="http://www.calrolia.com.br/", ResponseNamespace:="http://www.calrolia.com.br/", Use:=SoapBindingUse.Literal, ParameterStyle:=SoapParameterStyle.Wrapped)>
+    Public Function CalroliaApiEnviarDadosDebug(ByVal key As String, ByVal NSCliente As String, ByVal Destino As String, ByVal Titulo As String, ByVal Corpo As String) As ClasseResultado
+        Dim Arq As String = Path.Combine(Pasta("emails"), (Directory.GetFiles(Pasta("emails"), "*.txt").Length + 1).ToString & ".txt")
+        File.WriteAllText(Arq & ".tmp", "Para: " & Destino & vbLf & "Assunto: " & Titulo & vbLf & "NS: " & NSCliente & vbLf & vbLf & Corpo)
+        File.Move(Arq & ".tmp", Arq)
         Return New ClasseResultado With {.Status = 0}
     End Function
 
