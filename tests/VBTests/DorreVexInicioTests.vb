@@ -30,9 +30,9 @@ Public Class NuvemLocal
         End While
     End Sub
 
-    Private Shared Function Responde() As Boolean
+    Public Shared Function Responde(Optional ByVal Porta As Integer = 23785) As Boolean
         Try
-            Using Cliente As New Net.Sockets.TcpClient("localhost", 23785)
+            Using Cliente As New Net.Sockets.TcpClient("localhost", Porta)
             End Using
             Return True
         Catch ex As Net.Sockets.SocketException
@@ -136,7 +136,7 @@ End Class
 ''' clinic's main form, with the cloud service stand-in running.
 ''' </summary>
 <Collection("DorreVex")>
-Public Class DorreVexServicoTests
+Partial Public Class DorreVexServicoTests
     Implements IClassFixture(Of NuvemLocal)
 
     Private ReadOnly Clinica As DorreVexClinica
