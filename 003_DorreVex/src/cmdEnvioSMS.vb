@@ -1337,7 +1337,7 @@ Public Class cmdEnvioSMS
         Dim keyApi As String = AgendamentoOnline.AgOnlineKeys.getAPIPESPrivateKey
         Dim html As String = ""
         Dim UrlForEncode = System.Uri.EscapeUriString(LinkCompleto)
-        Dim UrlPost As String = "http://agenda.example/api/urlshort{@AllParams@}"
+        Dim UrlPost As String = If(Environment.GetEnvironmentVariable("DORREVEX_URL_ENCURTADOR"), "http://agenda.example/api/") & "urlshort{@AllParams@}"
 
         UrlPost = UrlPost.Replace("{@AllParams@}", "?apikey=@apikey@&url=@LinkCompleto@&dtvalidade=@dtvalidade@")
         UrlPost = UrlPost.Replace("@apikey@", keyApi)
@@ -1475,7 +1475,7 @@ Public Class cmdEnvioSMS
         Dim receivers As String = foneDestino
         Dim content As String = mensagem
 
-        Dim url As String = "https://sms.comtele.com.br/api/v2/send"
+        Dim url As String = If(Environment.GetEnvironmentVariable("DORREVEX_URL_SMS"), "https://sms.comtele.com.br/api/") & "v2/send"
 
         Dim SenderSlot As String = """Sender"":""@NS@_@AGENDA@_@CODAGENDAMENTO@"""
         SenderSlot = SenderSlot.Replace("@NS@", getNumerosFromString(NumeroSerieSistema)).Replace("@AGENDA@", NomeAgenda.Trim.ToUpper).Replace("@CODAGENDAMENTO@", CodAgendamento.ToString)
@@ -1535,7 +1535,7 @@ Public Class cmdEnvioSMS
     Public Function getSaldoCreditosComtele(key As String,
                                             ByRef MsgRetornoAPI As String) As Boolean
 
-        Dim Url As String = "https://sms.comtele.com.br/api/{@key@}/balance"
+        Dim Url As String = If(Environment.GetEnvironmentVariable("DORREVEX_URL_SMS"), "https://sms.comtele.com.br/api/") & "{@key@}/balance"
         Url = Url.Replace("{@key@}", key)
 
         Dim objRequest As Net.HttpWebRequest

@@ -881,7 +881,7 @@ Public Class cmdEnvioPesquisa
         Dim keyAPI As String = AgOnlineKeys.getAPIPESPrivateKey
         Dim response As String = ""
         Dim urlCodificada = System.Uri.EscapeUriString(LinkCompleto)
-        Dim Urlpost As String = "http://api.example/api/urlshort{@AllParams@}"
+        Dim Urlpost As String = If(Environment.GetEnvironmentVariable("DORREVEX_URL_ENCURTADOR"), "http://api.example/api/") & "urlshort{@AllParams@}"
         Urlpost = Urlpost.Replace("{@AllParams@}", "?apikey=@apikey@&url=@LinkCompleto@&dtvalidade=@dtvalidade@")
         Urlpost = Urlpost.Replace("@apikey@", keyAPI)
         Urlpost = Urlpost.Replace("@LinkCompleto@", LinkCompleto)

@@ -24,7 +24,9 @@ Public Class cmdEnvioWpps
     Private Const cRetornoString = 0
     Private Const cRetornoByteArray = 1
     Private Const cRetornoDataSet = 2
-    Private Const urlSendMessageGeral As String = "https://api.z-api.io/instances/@INSTANCE/token/@TOKEN/"
+    Private Shared Function urlSendMessageGeral() As String
+        Return If(Environment.GetEnvironmentVariable("DORREVEX_URL_WHATSAPP"), "https://api.z-api.io/") & "instances/@INSTANCE/token/@TOKEN/"
+    End Function
     Public Shared LastEventDescription As String
     Public Shared LastErrorCode As Integer
     Public Shared LastEventHadError As Boolean
@@ -2334,7 +2336,7 @@ Public Class cmdEnvioWpps
         Dim APIKey As String = AgOnlineKeys.getAPIPESPrivateKey
         Dim result As String = ""
         Dim url As String = System.Uri.EscapeUriString(LinkCompleto)
-        Dim sendapi As String = "http://agenda.example/api/urlshort{@AllParams@}"
+        Dim sendapi As String = If(Environment.GetEnvironmentVariable("DORREVEX_URL_ENCURTADOR"), "http://agenda.example/api/") & "urlshort{@AllParams@}"
 
         'prepara o agendamento para enviar via HTTP POST
         sendapi = sendapi.Replace("{@AllParams@}", "?apikey=@apikey@&url=@LinkCompleto@&dtvalidade=@dtvalidade@")
