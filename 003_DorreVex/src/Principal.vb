@@ -219,7 +219,6 @@ Public Class Principal
                 Exit For
             End If
         Next
-        Globals.PesquisaDesativado = True
 
         For i As Integer = 0 To My.Application.CommandLineArgs.Count - 1
             If Not My.Application.CommandLineArgs(i).ToUpper.IndexOf("/NOAUTH") = -1 Then

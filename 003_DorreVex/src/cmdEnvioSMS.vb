@@ -763,7 +763,7 @@ Public Class cmdEnvioSMS
 
         If fone.Trim.Length >= 11 Then
             If Not SMSModoLog Then
-                MsgRetornoAPI = EnviaSMSComteleV2("", fone, Remetente.Trim.ToUpper, CodigoAgendamento.ToString, Mensagem.Trim)
+                MsgRetornoAPI = EnviaSMSComteleV2(ApiKey, fone, Remetente.Trim.ToUpper, CodigoAgendamento.ToString, Mensagem.Trim)
             Else
                 Try
                     Dim logs As String = ""

@@ -125,6 +125,17 @@ Partial Public Class frmUsuarioRemoteServer
                 End If
             End If
 
+            'Checando o envio de pesquisas (por SMS ou WhatsApp)
+            If Globals.TemContratoSMS OrElse Globals.TemAPIWPPS Then
+                ContadorPesquisaEnviarDaLista += 1
+                If ContadorPesquisaEnviarDaLista >= cTempoIntervaloChecarPesquisa Then ChecarEnviarPesquisas()
+                If ContadorPesquisaAgendamento >= cTempoIntervaloPesquisaAgendamentos Then
+                    If Now.CompareTo(Globals.ProximaDataHoraProcessarPesquisaAgendamentos) > 0 Then ProcessarPesquisaAgendamento()
+                    ContadorPesquisaAgendamento = 0
+                End If
+                ContadorPesquisaAgendamento += 1
+            End If
+
 
             'verifica se o backup do dia ja foi enviado, se nao checa o envio do BKP
             If Not BKP_JA_ENVIADO Then

@@ -631,7 +631,7 @@ Public Class cmdEnvioPesquisa
                                 strSTEP = "0560"
                                 parametros = "@NomePacienteSimples=" & NomePacienteSimples & "|@PrimeiroNomeMedico=" & _
                              getPrimeiroNomeMedico(NomeMedico) & "|@NomeCompletoPaciente=" & NamePaciente & "|@NomeMedico=" &
-                             utilGenerics.getStringNormalizada(NomeMedico) & "|@DataAg=" & DataAgen & "|@HoraAg=" & HoraAgen & "|@Protocolo=Protocolo:" & Protocolo & "@LinkPesquisa" & "=" & UrlCurta
+                             utilGenerics.getStringNormalizada(NomeMedico) & "|@DataAg=" & DataAgen & "|@HoraAg=" & HoraAgen & "|@Protocolo=Protocolo:" & Protocolo & "|@LinkPesquisa" & "=" & UrlCurta
                             Else
                                 Dim retO As String = "Falha ao tentar encontrar um Agendamento para pesquisa"
                                 Dim retiL As String = "Chamou cmdAgendaMedica.getObjByCodAgendament e não retornou o Agendamento. " & cmdAgendaMedica.LastEventDescription
@@ -837,7 +837,7 @@ Public Class cmdEnvioPesquisa
         End If
 
         Try
-            If dbPesquisa.GetByFilter(colecao, True, 50, "*", filtro, "") Then
+            If dbPesquisa.GetByFilter(colecao, True, 50, "*", "", filtro) Then
                 Return True
             Else
                 If dbPesquisa.LastError = 9 Then
