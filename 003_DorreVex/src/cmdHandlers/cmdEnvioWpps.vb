@@ -310,8 +310,9 @@ Public Class cmdEnvioWpps
                         fone = TratarTelefone(lstFones(i))
 
                         'se o telefone for invalido(vazio ou com WhatsApp) não pode enviar a mensagem
-                        If fone = "" OrElse fone.Contains("Erro") Then
+                        If fone = "" OrElse fone.ToUpper.Contains("ERRO") Then
                             MsgRetornoAPI = "Erro; Pelo menos um destinatario está vazio ou não possui whatsapp"
+                            Return False
                         End If
 
                         If msg = "" Then
@@ -2072,7 +2073,7 @@ Public Class cmdEnvioWpps
                             'Carrega as macros de agendamento - a mensagem é carregada na func enviar podendo conter 1 fone so, então a msg é personalizada. Já as macros de paciente só podem ser resolvidas após o envio
                             objMacros = New utilMacros(ObjWPP.Remetente.ToUpper, ObjWPP.CodPaciente)
                             ObjWPP.Mensagem = objMacros.SubstituiMacrosComuns(ObjWPP.Mensagem, 0, 0, 0)
-                            ObjWPP.Mensagem = objMacros.ResolverMacrosNovasAgendamento(ObjWPP.Mensagem, ObjWPP.Remetente, Nothing, row)
+                            ObjWPP.Mensagem = objMacros.ResolverMacrosNovasAgendamento(ObjWPP.Mensagem, ObjWPP.Remetente, cmdAgendaMedica.getObjByCodAgendamento(CodAgendamento, NomeAgenda, Me.cmd), row)
 
                             ' The appointment is marked only after the insert succeeds. If the
                             ' marking fails, WppJaEnviadoParaAgendamento still finds the queued
