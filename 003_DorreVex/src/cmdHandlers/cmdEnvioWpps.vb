@@ -24,7 +24,9 @@ Public Class cmdEnvioWpps
     Private Const cRetornoString = 0
     Private Const cRetornoByteArray = 1
     Private Const cRetornoDataSet = 2
-    Private Const urlSendMessageGeral As String = "https://api.z-api.io/instances/@INSTANCE/token/@TOKEN/"
+    Private Shared Function urlSendMessageGeral() As String
+        Return If(Environment.GetEnvironmentVariable("DORREVEX_URL_WHATSAPP"), "https://api.z-api.io/") & "instances/@INSTANCE/token/@TOKEN/"
+    End Function
     Public Shared LastEventDescription As String
     Public Shared LastErrorCode As Integer
     Public Shared LastEventHadError As Boolean
@@ -308,8 +310,9 @@ Public Class cmdEnvioWpps
                         fone = TratarTelefone(lstFones(i))
 
                         'se o telefone for invalido(vazio ou com WhatsApp) não pode enviar a mensagem
-                        If fone = "" OrElse fone.Contains("Erro") Then
+                        If fone = "" OrElse fone.ToUpper.Contains("ERRO") Then
                             MsgRetornoAPI = "Erro; Pelo menos um destinatario está vazio ou não possui whatsapp"
+                            Return False
                         End If
 
                         If msg = "" Then
@@ -2070,7 +2073,7 @@ Public Class cmdEnvioWpps
                             'Carrega as macros de agendamento - a mensagem é carregada na func enviar podendo conter 1 fone so, então a msg é personalizada. Já as macros de paciente só podem ser resolvidas após o envio
                             objMacros = New utilMacros(ObjWPP.Remetente.ToUpper, ObjWPP.CodPaciente)
                             ObjWPP.Mensagem = objMacros.SubstituiMacrosComuns(ObjWPP.Mensagem, 0, 0, 0)
-                            ObjWPP.Mensagem = objMacros.ResolverMacrosNovasAgendamento(ObjWPP.Mensagem, ObjWPP.Remetente, Nothing, row)
+                            ObjWPP.Mensagem = objMacros.ResolverMacrosNovasAgendamento(ObjWPP.Mensagem, ObjWPP.Remetente, cmdAgendaMedica.getObjByCodAgendamento(CodAgendamento, NomeAgenda, Me.cmd), row)
 
                             ' The appointment is marked only after the insert succeeds. If the
                             ' marking fails, WppJaEnviadoParaAgendamento still finds the queued
@@ -2334,7 +2337,7 @@ Public Class cmdEnvioWpps
         Dim APIKey As String = AgOnlineKeys.getAPIPESPrivateKey
         Dim result As String = ""
         Dim url As String = System.Uri.EscapeUriString(LinkCompleto)
-        Dim sendapi As String = "http://agenda.example/api/urlshort{@AllParams@}"
+        Dim sendapi As String = If(Environment.GetEnvironmentVariable("DORREVEX_URL_ENCURTADOR"), "http://agenda.example/api/") & "urlshort{@AllParams@}"
 
         'prepara o agendamento para enviar via HTTP POST
         sendapi = sendapi.Replace("{@AllParams@}", "?apikey=@apikey@&url=@LinkCompleto@&dtvalidade=@dtvalidade@")
