@@ -47,7 +47,26 @@ Public Class DorreVexClinica
         Dim Tarefa As New DorreVex.ServicosDoctors.ClasseTarefa With {.TipoComando = TipoComando, .Comando = Comando, .Parametros = Parametros, .Usuario = Usuario}
         Dim Args() As Object = {Tarefa, 0, 0}
         Dim Metodo = GetType(DorreVex.frmUsuarioRemoteServer).GetMethod("ExecutarComandos", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Return Tela.Na(Function() CType(Metodo.Invoke(Form, Args), Byte()))
+        Return NaVezDaTarefa(Function() CType(Metodo.Invoke(Form, Args), Byte()))
+    End Function
+
+    ''' <summary>
+    ''' Runs a step on the form's thread when its task thread (TheadObterTarefas) is idle, as the program runs a
+    ''' task in that thread's completion: the form's own timer, live on that thread, can then neither fetch nor
+    ''' change the current task or its error during the step.
+    ''' </summary>
+    Public Function NaVezDaTarefa(Of T)(ByVal Passo As Func(Of T)) As T
+        Dim Busca = CType(GetType(DorreVex.frmUsuarioRemoteServer).GetProperty("TheadObterTarefas", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form), ComponentModel.BackgroundWorker)
+        Do
+            Dim Feito As Boolean = False, Resultado As T = Nothing
+            Tela.Executar(Sub()
+                              If Busca.IsBusy Then Exit Sub
+                              Resultado = Passo()
+                              Feito = True
+                          End Sub)
+            If Feito Then Return Resultado
+            Threading.Thread.Sleep(50)
+        Loop
     End Function
 
     Public Function ExecutarTexto(ByVal TipoComando As String, ByVal Comando As String, Optional ByVal Parametros As String = "", Optional ByVal Usuario As String = "") As String

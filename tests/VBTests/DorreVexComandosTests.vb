@@ -23,13 +23,15 @@ Public Class DorreVexComandosTests
     ''' error cleared and the task made its current one. Erro gets the error message, if any.
     ''' </summary>
     Private Function Rodar(ByVal Tipo As String, ByVal Comando As String, Optional ByVal Parametros As String = "", Optional ByVal Usuario As String = "") As Byte()
-        Campo("HouveErro").SetValue(Clinica.Form, False)
-        Campo("MensagemErro").SetValue(Clinica.Form, "")
-        Campo("Tarefa").SetValue(Clinica.Form, New DorreVex.ServicosDoctors.ClasseTarefa With {.TipoComando = Tipo, .Comando = Comando, .Parametros = Parametros, .Usuario = Usuario})
-        Dim Bytes() As Byte = Clinica.Executar(Tipo, Comando, Parametros, Usuario)
-        Erro = If(CBool(Campo("HouveErro").GetValue(Clinica.Form)), CStr(Campo("MensagemErro").GetValue(Clinica.Form)), Nothing)
-        Campo("HouveErro").SetValue(Clinica.Form, False)
-        Return Bytes
+        Return Clinica.NaVezDaTarefa(Function()
+                                         Campo("HouveErro").SetValue(Clinica.Form, False)
+                                         Campo("MensagemErro").SetValue(Clinica.Form, "")
+                                         Campo("Tarefa").SetValue(Clinica.Form, New DorreVex.ServicosDoctors.ClasseTarefa With {.TipoComando = Tipo, .Comando = Comando, .Parametros = Parametros, .Usuario = Usuario})
+                                         Dim Bytes() As Byte = Clinica.Executar(Tipo, Comando, Parametros, Usuario)
+                                         Erro = If(CBool(Campo("HouveErro").GetValue(Clinica.Form)), CStr(Campo("MensagemErro").GetValue(Clinica.Form)), Nothing)
+                                         Campo("HouveErro").SetValue(Clinica.Form, False)
+                                         Return Bytes
+                                     End Function)
     End Function
 
     Private Function Texto(ByVal Tipo As String, ByVal Comando As String, Optional ByVal Parametros As String = "", Optional ByVal Usuario As String = "") As String

@@ -12,10 +12,18 @@ Public Module Tela
 
     Private Function CriarPosto() As Control
         Dim c As Control = Nothing
+        Dim erro As Exception = Nothing
         Dim pronto As New ManualResetEventSlim()
         Dim t As New Thread(Sub()
-                                c = New Control()
-                                c.CreateControl()
+                                Try
+                                    c = New Control()
+                                    c.CreateControl()
+                                Catch ex As Exception
+                                    ' No display, say: the tests that need this thread fail, none waits for it.
+                                    erro = ex
+                                    pronto.Set()
+                                    Return
+                                End Try
                                 pronto.Set()
                                 Application.Run()
                             End Sub)
@@ -23,6 +31,7 @@ Public Module Tela
         t.IsBackground = True
         t.Start()
         pronto.Wait()
+        If erro IsNot Nothing Then Throw erro
         Return c
     End Function
 
