@@ -38,6 +38,7 @@ typedef struct {
 } Device;
 
 typedef void *(*fn_p)(void);
+typedef int (*fn_bool)(void);
 typedef void *(*fn_pp)(void *);
 typedef void *(*fn_class)(void *, const char *, const char *);
 typedef void *(*fn_method)(void *, const char *, int);
@@ -67,27 +68,30 @@ static void *device_thread(void *arg)
     fn_manage manage = (fn_manage)dlsym(RTLD_DEFAULT, "mono_thread_set_manage_callback");
     fn_safe_enter safe_enter = (fn_safe_enter)dlsym(RTLD_DEFAULT, "mono_threads_enter_gc_safe_region");
     fn_safe_exit safe_exit = (fn_safe_exit)dlsym(RTLD_DEFAULT, "mono_threads_exit_gc_safe_region");
+    fn_bool down = (fn_bool)dlsym(RTLD_DEFAULT, "mono_runtime_is_shutting_down");
     void *mt = (root && attach && detach && invoke && manage && safe_enter && safe_exit) ? attach(root()) : NULL;
     void *setev = mt ? set_event_method() : NULL, *stack, *safe = NULL;
     if (mt) {
-        /* Mono does not wait for this thread at exit, as Windows does not for the driver's threads; and
-           outside the call that sets the event the thread counts as in native code, so the GC never
-           waits for it either. */
+        /* At exit Mono first waits for the threads that its manage callback wants waited for (not this
+           one), then aborts every thread and waits for it to end: this one ends by itself once Mono is
+           shutting down, as Windows ends the driver's threads with the process. Outside the call that
+           sets the event the thread counts as in native code, so the GC never waits for it. */
         manage(mt, no_wait);
         safe = safe_enter(&stack);
     }
 
     pthread_mutex_lock(&d->mu);
-    while (!d->quit) {
+    while (!d->quit && !(down && down())) {
         WAVEHDR *h = (d->running && !d->paused) ? d->head : NULL;
-        if (!h) { pthread_cond_wait(&d->cv, &d->mu); continue; }
-        /* The buffer takes as long as its bytes last at the format's rate. */
-        long ms = d->fmt.avg ? (long)((uint64_t)h->length * 1000 / d->fmt.avg) : 0;
+        /* The buffer takes as long as its bytes last at the format's rate; with none to fill, the
+           thread looks again after 100 ms whether Mono is shutting down. */
+        long ms = !h ? 100 : d->fmt.avg ? (long)((uint64_t)h->length * 1000 / d->fmt.avg) : 0;
         struct timespec until;
         clock_gettime(CLOCK_REALTIME, &until);
         until.tv_sec += ms / 1000;
         until.tv_nsec += (ms % 1000) * 1000000L;
         if (until.tv_nsec >= 1000000000L) { until.tv_sec++; until.tv_nsec -= 1000000000L; }
+        if (!h) { pthread_cond_timedwait(&d->cv, &d->mu, &until); continue; }
         while (!d->quit && d->head == h && d->running && !d->paused &&
                pthread_cond_timedwait(&d->cv, &d->mu, &until) == 0) { }
         if (d->quit || d->head != h || !d->running || d->paused) continue;
@@ -105,9 +109,9 @@ static void *device_thread(void *arg)
         h->next = NULL;
         h->flags = (h->flags | WHDR_DONE) & ~WHDR_INQUEUE;
         if (setev && d->event) {
-            void *args[1] = { &d->event };
+            void *args[1] = { &d->event }, *exc; /* the abort at exit comes back as exc */
             safe_exit(safe, &stack);
-            invoke(setev, NULL, args, NULL);
+            invoke(setev, NULL, args, &exc);
             safe = safe_enter(&stack);
         }
     }
