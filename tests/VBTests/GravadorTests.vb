@@ -240,22 +240,29 @@ Public Class GravadorTests
         Assert.True(fechado.Wait(15000))
     End Sub
 
-    ''' <summary>Module1.Main as started from a command line, in its own process.</summary>
-    Private Shared Function Executar(ParamArray args As String()) As Integer?
+    ''' <summary>Module1.Main as started from a command line, in its own process (its temporary folder the
+    ''' test's), used by usar while it runs.</summary>
+    Private Function Executar(usar As Action, ParamArray args As String()) As Integer?
         Dim exe = GetType(Gravador.Form1).Assembly.Location
-        Using p = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args)) With {.UseShellExecute = False, .RedirectStandardError = True})
-            If p.WaitForExit(20000) Then Return p.ExitCode
-            p.Kill()
-            Return Nothing
+        Dim inicio = New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args)) With {.UseShellExecute = False, .RedirectStandardError = True}
+        inicio.EnvironmentVariables("TMPDIR") = Pasta
+        Using p = Process.Start(inicio)
+            Try
+                usar?.Invoke()
+                If p.WaitForExit(20000) Then Return p.ExitCode
+                Return Nothing
+            Finally
+                If Not p.HasExited Then p.Kill()
+            End Try
         End Using
     End Function
 
     <Fact>
     Public Sub OpcoesDaLinhaDeComando()
         ' /PLAY after the file: the player, which closes by itself when the file is not there.
-        Assert.Equal(0, Executar(Path.Combine(Pasta, "nao_existe.mp3"), "/PLAY"))
+        Assert.Equal(0, Executar(Nothing, Path.Combine(Pasta, "nao_existe.mp3"), "/PLAY"))
         ' A colour that is no number stops the program before any window opens.
-        Assert.NotEqual(0, Executar(Path.Combine(Pasta, "x.mp3"), "/COR:azul"))
+        Assert.NotEqual(0, Executar(Nothing, Path.Combine(Pasta, "x.mp3"), "/COR:azul"))
         ' /EMBUTIR /REDUZIR /COR:255 as Main sets them: hidden exit button, 30 px narrower, red background.
         Definir("janelaEmbutida", True)
         Definir("janelaReduzida", True)
@@ -268,5 +275,43 @@ Public Class GravadorTests
         Assert.Equal(Color.Red.ToArgb(), Na(f, Function() f.BackColor.ToArgb()))
         f.Invoke(Sub() f.Close())
         Assert.True(fechado.Wait(15000))
+    End Sub
+
+    ''' <summary>Bytes in the temporary WAV files of the recorder running in its own process.</summary>
+    Private Function Gravado() As Long
+        Try
+            Return Directory.GetFiles(Pasta, "gravacao_temp_*.wav").Sum(Function(w) New FileInfo(w).Length)
+        Catch ex As FileNotFoundException ' deleted (Nova) while looked at
+            Return -1
+        End Try
+    End Function
+
+    ''' <summary>Clicks, with xdotool, the button at x px in the button row of the recorder's window.</summary>
+    Private Shared Sub ClicarNaJanela(x As Integer)
+        Process.Start("xdotool", "search --onlyvisible --name ""^Gravador de Voz$"" windowraise %1 mousemove --window %1 " & x & " 119 click 1").WaitForExit()
+    End Sub
+
+    ''' <summary>Clicks Iniciar until a take is being written (a click before the window takes input is lost).</summary>
+    Private Sub IniciarNaJanela()
+        Esperar(Function()
+                    If Gravado() = 0 Then ClicarNaJanela(16) : Thread.Sleep(300)
+                    Return Gravado() > 0
+                End Function)
+    End Sub
+
+    <Fact>
+    Public Sub NovaTomadaESalvarEncerramOPrograma()
+        ' Nova leaves its take's device open; Salvar of the next take still ends the program.
+        Dim mp3 = Path.Combine(Pasta, "nova.mp3")
+        Assert.Equal(0, Executar(Sub()
+                                     IniciarNaJanela()
+                                     Esperar(Function() Gravado() > 176400) ' 2 s
+                                     ClicarNaJanela(101) ' Nova
+                                     Esperar(Function() Gravado() = 0)
+                                     IniciarNaJanela()
+                                     Esperar(Function() Gravado() > 44100)
+                                     ClicarNaJanela(66) ' Salvar
+                                 End Sub, mp3))
+        Assert.InRange(Duracao(mp3), 0.4, 1.9)
     End Sub
 End Class
