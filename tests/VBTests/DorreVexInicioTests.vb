@@ -286,7 +286,7 @@ Partial Public Class DorreVexServicoTests
         Clica("btAtualizarDorreVex")
         Assert.Contains("Seu DorreVex está atualizado", Diario())
         Clica("btSQL")
-        Dim Sql As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Name = "frmSQL")
+        Dim Sql As Form = Tela.Na(Function() Application.OpenForms.Cast(Of Form).Single(Function(f) f.Name = "frmSQL"))
         Tela.Executar(AddressOf Sql.Close)
         ClicaEFecha("btDebug", "frmDebugger")
     End Sub

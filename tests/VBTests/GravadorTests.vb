@@ -72,7 +72,7 @@ Public Class GravadorTests
     Private Shared Sub Responder(tipo As String, resposta As Action(Of Form))
         Dim m As Form = Nothing
         Esperar(Function()
-                    m = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType().FullName.EndsWith(tipo) AndAlso x.Visible)
+                    m = Tela.Na(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType().FullName.EndsWith(tipo) AndAlso x.Visible))
                     Return m IsNot Nothing
                 End Function)
         m.Invoke(Sub() resposta(m))
