@@ -28,7 +28,7 @@ Public Class DorreVexAgendaTests
     ''' <summary>The row of DRSILVA's agenda on Dia3 at Hora, or Nothing.</summary>
     Private Function Linha(ByVal Hora As String) As DataRow
         Dim Dt As New DataTable
-        Call New PribeVio.BtrvDataAdapter("SELECT * FROM AGENDA_DRSILVA WHERE DATA='" & Dia3 & "' AND HORA='" & Hora & "'", DorreVex.Principal.Cn).Fill(Dt)
+        Clinica.NaVezDaTarefa(Function() New PribeVio.BtrvDataAdapter("SELECT * FROM AGENDA_DRSILVA WHERE DATA='" & Dia3 & "' AND HORA='" & Hora & "'", DorreVex.Principal.Cn).Fill(Dt))
         Return If(Dt.Rows.Count = 0, Nothing, Dt.Rows(0))
     End Function
 

@@ -14,10 +14,6 @@ Public Class DorreVexCadastrosTests
         Me.Clinica = Clinica
     End Sub
 
-    Private Shared Function Linhas(ByVal Sql As String) As DataTable
-        Return DorreVex.CALROLIA.DAL.dalGenerics.getDataTableFromSQL(Sql)
-    End Function
-
     Private Function NovoPaciente(ByVal CodMedico As Integer, ByVal Json As String) As Integer
         Dim Resposta = Clinica.ExecutarTexto("PACIENTE", "INSERT_UPDATE_PACIENTE", "DRSILVA;" & CodMedico & ";" & Json)
         Assert.StartsWith("sucesso;", Resposta)
@@ -41,7 +37,7 @@ Public Class DorreVexCadastrosTests
         Assert.StartsWith("Status=0;Locacao=True;DtValidade=" & Now.AddDays(30).ToString("dd/MM/yyyy") & ";", Resposta)
         Assert.Contains(";EProteqAtivo=True;", Resposta)
         Assert.Contains(";Hash=", Resposta)
-        Assert.NotEmpty(Linhas("select Historico from CLINICA where CodPaciente=1 and Atributo='Parametros Chamada'").Select("Historico='modulo=mgt'"))
+        Assert.NotEmpty(Clinica.Linhas("select Historico from CLINICA where CodPaciente=1 and Atributo='Parametros Chamada'").Select("Historico='modulo=mgt'"))
         Assert.Equal("Status=1;Erro=Busca no InfoPaciente retornou vazio ao buscar este Número de Série", Clinica.ExecutarTexto("DADOS_CALROLIA", "GET_EPROTEQ_AUTENTICA", "9999"))
     End Sub
 
@@ -56,8 +52,8 @@ Public Class DorreVexCadastrosTests
     <Fact>
     Public Sub Paciente_InsereAlteraEConsultaPorCPF()
         Dim Codigo = NovoPaciente(1, "{""Nome"":""DANIEL ROCHA"",""DtNascimento"":""05/03/1990"",""CPF"":""52998224725"",""CodConvenio"":""1"",""Observacoes"":""alergico""}")
-        Assert.Equal("DANIEL ROCHA|0305", String.Join("|", Linhas("select Nome, MesDiaNascimento from PACIENTE where CodPaciente=" & Codigo).Rows(0).ItemArray))
-        Assert.Equal("alergico", Linhas("select Observacao from OBSPACIENTE where CodPaciente=" & Codigo).Rows(0)(0))
+        Assert.Equal("DANIEL ROCHA|0305", String.Join("|", Clinica.Linhas("select Nome, MesDiaNascimento from PACIENTE where CodPaciente=" & Codigo).Rows(0).ItemArray))
+        Assert.Equal("alergico", Clinica.Linhas("select Observacao from OBSPACIENTE where CodPaciente=" & Codigo).Rows(0)(0))
         NovoPaciente(1, "{""CodPaciente"":" & Codigo & ",""Nome"":""DANIEL ROCHA"",""DtNascimento"":""05/03/1990"",""Email"":""daniel@exemplo.com"",""CodConvenio"":""1""}")
         Dim Resumo = Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("PACIENTE", "AgOnlineGet_ByCPF", "52998224725"))
         Assert.Equal(Codigo, CInt(Resumo("Codigo")))
@@ -105,7 +101,7 @@ Public Class DorreVexCadastrosTests
     Public Sub Sms_ColocaNaFila()
         Assert.Equal("Sucess", Clinica.ExecutarTexto("SMS", "ColocaSMSFilaPendentes", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11988880001"",""Mensagem"":""Consulta amanha""}"))
         Assert.Equal("Sucess", Clinica.ExecutarTexto("SMS", "ColocaSMSFilaPendentes", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11988880002"",""Mensagem"":""Exame pronto""}"))
-        Dim Fila = Linhas("select IDSeq, Tipo, Status, DataCriou from LISTAENVIOMENSAGENS where Destinatarios='11988880001' or Destinatarios='11988880002'")
+        Dim Fila = Clinica.Linhas("select IDSeq, Tipo, Status, DataCriou from LISTAENVIOMENSAGENS where Destinatarios='11988880001' or Destinatarios='11988880002'")
         Assert.Equal(2, Fila.Rows.Count)
         Assert.Equal("S|P|" & Now.ToString("yyyyMMdd"), String.Join("|", Fila.Rows(0).ItemArray.Skip(1)))
         Assert.NotEqual(0, CInt(Fila.Rows(0)(0)))
@@ -120,7 +116,7 @@ Public Class DorreVexCadastrosTests
     <Fact>
     Public Sub WhatsApp_ColocaNaFilaEApiCadastrada()
         Assert.Equal("Sucess", Clinica.ExecutarTexto("WHATSAPP", "SET_WPP_PENDENTE", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11988880003"",""Mensagem"":""Ola""}"))
-        Assert.Equal("W|P", String.Join("|", Linhas("select Tipo, Status from LISTAENVIOMENSAGENS where Destinatarios='11988880003'").Rows(0).ItemArray))
+        Assert.Equal("W|P", String.Join("|", Clinica.Linhas("select Tipo, Status from LISTAENVIOMENSAGENS where Destinatarios='11988880003'").Rows(0).ItemArray))
         Assert.Equal("False", Clinica.ExecutarTexto("WHATSAPP", "POSSUI_API_CADASTRADA"))
         Dim Ini = IO.Path.Combine(Clinica.Pasta, "DOCTORS.INI")
         Try
@@ -144,8 +140,8 @@ Public Class DorreVexCadastrosTests
         Assert.Equal("ANA PEREIRA", CStr(Modelo("NomePaciente")))
         Assert.Equal(2, Newtonsoft.Json.Linq.JArray.Parse(CStr(Modelo("LstItensModeloPesquisaJSON"))).Count)
         Assert.Equal("SUCESSO;OK", Clinica.ExecutarTexto("PESQUISA", "INSERT_PESQUISA_RESPOSTA", "1;[{""CodPesquisaItem"":1,""RespostaLonga"":""Bom""}];1"))
-        Assert.Equal("1|Bom", String.Join("|", Linhas("select CodPesquisaItem, Resposta from PESQUISARESPOSTA where CodPesquisa=1").Rows(0).ItemArray))
-        Assert.Equal("R", Linhas("select Status from PESQUISA where CodPesquisa=1").Rows(0)(0))
+        Assert.Equal("1|Bom", String.Join("|", Clinica.Linhas("select CodPesquisaItem, Resposta from PESQUISARESPOSTA where CodPesquisa=1").Rows(0).ItemArray))
+        Assert.Equal("R", Clinica.Linhas("select Status from PESQUISA where CodPesquisa=1").Rows(0)(0))
         Assert.Equal("Erro: Codigo de pesquisa invalido ou não informado", Clinica.ExecutarTexto("PESQUISA", "GET_PESQUISA", "0;"))
         Assert.Equal("ERRO: Erro não ação de busca de pesqusia", Clinica.ExecutarTexto("PESQUISA", "GET_PESQUISA", "0;99"))
         Assert.StartsWith("erro; Exception no comando GET_PESQUISA.", Clinica.ExecutarTexto("PESQUISA", "GET_PESQUISA", "1"))

@@ -69,6 +69,16 @@ Public Class DorreVexClinica
         Loop
     End Function
 
+    ''' <summary>Rows of a SELECT on the program's connection (Principal.Cn), read on the form's thread as the program reads them.</summary>
+    Public Function Linhas(ByVal Sql As String) As DataTable
+        Return NaVezDaTarefa(Function() DorreVex.CALROLIA.DAL.dalGenerics.getDataTableFromSQL(Sql))
+    End Function
+
+    ''' <summary>A statement on the program's connection, run on the form's thread.</summary>
+    Public Sub Comando(ByVal Sql As String)
+        NaVezDaTarefa(Function() New PribeVio.BtrvCommand(Sql, DorreVex.Principal.Cn).ExecuteNonQuery())
+    End Sub
+
     Public Function ExecutarTexto(ByVal TipoComando As String, ByVal Comando As String, Optional ByVal Parametros As String = "", Optional ByVal Usuario As String = "") As String
         Dim Bytes = Executar(TipoComando, Comando, Parametros, Usuario)
         Return If(Bytes Is Nothing, Nothing, Text.Encoding.UTF8.GetString(Bytes))

@@ -39,16 +39,6 @@ Public Class DorreVexComandosTests
         Return If(Bytes Is Nothing, Nothing, Text.Encoding.UTF8.GetString(Bytes))
     End Function
 
-    Private Shared Function Atende() As Boolean
-        Try
-            Using Cliente As New Net.Sockets.TcpClient("localhost", 23785)
-            End Using
-            Return True
-        Catch ex As Net.Sockets.SocketException
-            Return False
-        End Try
-    End Function
-
     Private Shared Function EhJpeg(ByVal Bytes() As Byte) As Boolean
         Return Bytes IsNot Nothing AndAlso Bytes.Length > 2 AndAlso Bytes(0) = &HFF AndAlso Bytes(1) = &HD8
     End Function
@@ -198,12 +188,12 @@ Public Class DorreVexComandosTests
         Dim Foto() As Byte = Rodar("IMAGEM", "LOGO.JPG")
         IO.File.WriteAllText(IO.Path.Combine(Estado, "tarefas", "901.buf"), "laudo")
         IO.File.WriteAllBytes(IO.Path.Combine(Estado, "tarefas", "902.buf"), Foto)
-        Assert.False(Atende(), "another program listens on port 23785")
+        Assert.False(NuvemLocal.Responde(), "another program listens on port 23785")
         Dim Raiz As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."))
         Dim Servico As Process = Process.Start(New ProcessStartInfo("mono", """" & IO.Path.Combine(Raiz, "stubs", "CloudService", "bin", "Debug", "CloudService.exe") & """ """ & Estado & """") With {.UseShellExecute = False})
         Try
             For i As Integer = 1 To 100
-                If Atende() Then Exit For
+                If NuvemLocal.Responde() Then Exit For
                 Threading.Thread.Sleep(200)
             Next
             Dim Arquivo As String = Texto("ENVIAR_ARQUIVO", "901", "C:\EXAMES\LAUDO.TXT", "drsilva")

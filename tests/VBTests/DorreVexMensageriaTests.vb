@@ -25,16 +25,10 @@ Public Class MensageriaLocal
         Dim Raiz As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", ".."))
         Servico = NuvemLocal.Mono(Path.Combine(Raiz, "stubs", "MessagingService", "bin", "Debug", "MessagingService.exe"), """" & Pasta & """")
         Dim Limite As Date = Now.AddSeconds(60)
-        Do
-            Try
-                Using Cliente As New Net.Sockets.TcpClient("localhost", 23786)
-                End Using
-                Exit Do
-            Catch ex As Net.Sockets.SocketException
-                If Servico.HasExited OrElse Now > Limite Then Throw New TimeoutException("MessagingService não respondeu na porta 23786")
-                Threading.Thread.Sleep(200)
-            End Try
-        Loop
+        While Not NuvemLocal.Responde(23786)
+            If Servico.HasExited OrElse Now > Limite Then Throw New TimeoutException("MessagingService não respondeu na porta 23786")
+            Threading.Thread.Sleep(200)
+        End While
         For Each S As String In {"SMS", "WHATSAPP", "ENCURTADOR"}
             Environment.SetEnvironmentVariable("DORREVEX_URL_" & S, "http://localhost:23786/" & S.ToLower & "/")
         Next
@@ -94,10 +88,6 @@ Public Class DorreVexMensageriaTests
         Return GetType(DorreVex.frmUsuarioRemoteServer).GetField(Nome, BindingFlags.NonPublic Or BindingFlags.Instance)
     End Function
 
-    Private Shared Function Linhas(ByVal Sql As String) As DataTable
-        Return DorreVex.CALROLIA.DAL.dalGenerics.getDataTableFromSQL(Sql)
-    End Function
-
     ''' <summary>The clinic's SMS key and WhatsApp account (none when empty), read as at the program's start.</summary>
     Private Sub Contratos(ByVal ChaveSms As String, Optional ByVal Whatsapp As Boolean = False)
         For Each Dao As String In {"daoSMS", "daoWPP", "daoPesquisa"}
@@ -137,8 +127,8 @@ Public Class DorreVexMensageriaTests
     ''' INSERT keeps the fields it is not given from the record read before, so the flags are given.
     ''' </summary>
     Private Sub Agendamento(ByVal Cod As Integer, ByVal Dia As Date, ByVal Nome As String, ByVal Fone As String, Optional ByVal EnviarPesquisa As String = "")
-        Call New PribeVio.BtrvCommand("insert into AGENDA_DRSILVA (Data,Hora,NomePaciente,CodPaciente,Tipo,Telefone,CodAgendamento,NomeAgenda,EnviarSMS,EnviarPesquisa) values ('" &
-            Dia.ToString("dd/MM/yyyy") & "','07:00','" & Nome & "',0,'CONSULTA','" & Fone & "'," & Cod & ",'DRSILVA','','" & EnviarPesquisa & "')", DorreVex.Principal.Cn).ExecuteNonQuery()
+        Clinica.Comando("insert into AGENDA_DRSILVA (Data,Hora,NomePaciente,CodPaciente,Tipo,Telefone,CodAgendamento,NomeAgenda,EnviarSMS,EnviarPesquisa) values ('" &
+            Dia.ToString("dd/MM/yyyy") & "','07:00','" & Nome & "',0,'CONSULTA','" & Fone & "'," & Cod & ",'DRSILVA','','" & EnviarPesquisa & "')")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -147,8 +137,8 @@ Public Class DorreVexMensageriaTests
             UIni.INIWrite(Agendas, "DRSILVA", Chave, "0")
         Next
         ' The sample's own bookings back as they were, this class's ones gone
-        Call New PribeVio.BtrvCommand("update AGENDA_DRSILVA set EnviarSMS='', EnviarPesquisa='' where CodAgendamento<7000", DorreVex.Principal.Cn).ExecuteNonQuery()
-        Call New PribeVio.BtrvCommand("delete from AGENDA_DRSILVA where CodAgendamento>=7000", DorreVex.Principal.Cn).ExecuteNonQuery()
+        Clinica.Comando("update AGENDA_DRSILVA set EnviarSMS='', EnviarPesquisa='' where CodAgendamento<7000")
+        Clinica.Comando("delete from AGENDA_DRSILVA where CodAgendamento>=7000")
     End Sub
 
     ' Tomorrow's bookings get an SMS each with the short link of their confirmation page (the
@@ -167,7 +157,7 @@ Public Class DorreVexMensageriaTests
         Dim Cod As String = "7001-" & DoctorsOffice.Util.Utils.utilDV.getDigVerificadorDuploMod11("7001")
         Assert.Equal("https://agenda.example/AgConfirma/" & New String(DorreVexClinica.NS.Where(AddressOf Char.IsDigit).ToArray) & "/DRSILVA/" & Cod & "/11977772001/exc=n",
                      Gateway.Longo(Texto.Substring(Prefixo.Length)))
-        Assert.Equal("E", Linhas("select * from AGENDA_DRSILVA where CodAgendamento=7001").Rows(0)("EnviarSMS").ToString)
+        Assert.Equal("E", Clinica.Linhas("select * from AGENDA_DRSILVA where CodAgendamento=7001").Rows(0)("EnviarSMS").ToString)
     End Sub
 
     ' The WhatsApp queue: a text, and a booking's message with the confirm/cancel buttons, each to a
@@ -186,7 +176,7 @@ Public Class DorreVexMensageriaTests
         Assert.Equal("FABIO, confirme as 07:00 ", CStr(Botoes("Texto")))
         Assert.Contains("""label"":""Cancelar""", CStr(Botoes("Detalhes")))
         Assert.Contains("&codagendamento=7002-", CStr(Botoes("Detalhes")))
-        Dim Falha As DataRow = Linhas("select * from LISTAENVIOMENSAGENS where Destinatarios='11977770003'").Rows(0)
+        Dim Falha As DataRow = Clinica.Linhas("select * from LISTAENVIOMENSAGENS where Destinatarios='11977770003'").Rows(0)
         Assert.Equal("F", Falha("Status").ToString)
         Assert.Equal("Erro; Pelo menos um destinatario está vazio ou não possui whatsapp", Falha("ObsStatus").ToString.Trim)
         Assert.DoesNotContain(Enviadas, Function(m) CStr(m("Texto")) = "Sem WhatsApp")
@@ -203,7 +193,7 @@ Public Class DorreVexMensageriaTests
         Tique("ContadorWPPEnviarDaLista")
         Dim Texto As String = CStr(Gateway.Mensagens("whatsapp").Single(Function(m) CStr(m("Texto")).StartsWith("GABRIELA, confirme: http://short.example/u/"))("Texto"))
         Assert.Contains("/DRSILVA/7003-", Gateway.Longo(Texto.Substring(Texto.LastIndexOf("/"c) + 1)))
-        Assert.Equal("E", Linhas("select * from AGENDA_DRSILVA where CodAgendamento=7003").Rows(0)("EnviarSMS").ToString)
+        Assert.Equal("E", Clinica.Linhas("select * from AGENDA_DRSILVA where CodAgendamento=7003").Rows(0)("EnviarSMS").ToString)
     End Sub
 
     ' Yesterday's consultation gets its satisfaction survey (type CONSULTA, one day after): a survey
@@ -215,7 +205,7 @@ Public Class DorreVexMensageriaTests
                                      ({"PESQUISAEnviarAtendimentosPermitidos", "1"}), ({"PESQUISAEnviarTextoMensagem", "@NomePacienteSimples, avalie a consulta: @LinkPesquisa"})}
             UIni.INIWrite(Agendas, "DRSILVA", Par(0), Par(1))
         Next
-        Call New PribeVio.BtrvCommand("insert into PESQUISATIPOATEND (CodTipoAtendimento,TipoAtendimento,DiasApos,ModeloEnviar,EnviarPesquisaSMS,EnviarPesquisaZAP,EnviarPesquisaEMAIL) values (1,'CONSULTA',1,1,'S','S','N')", DorreVex.Principal.Cn).ExecuteNonQuery()
+        Clinica.Comando("insert into PESQUISATIPOATEND (CodTipoAtendimento,TipoAtendimento,DiasApos,ModeloEnviar,EnviarPesquisaSMS,EnviarPesquisaZAP,EnviarPesquisaEMAIL) values (1,'CONSULTA',1,1,'S','S','N')")
         Agendamento(7004, Today.AddDays(-1), "HELENA MOURA", "11977770002", "S")
         Try
             Tique("ContadorPesquisaAgendamento")
@@ -224,9 +214,9 @@ Public Class DorreVexMensageriaTests
             Assert.StartsWith("HELENA, avalie a consulta: http://short.example/u/", Zap)
             Assert.StartsWith("https://survey.example/Pesquisa.aspx?NS=", Gateway.Longo(Zap.Substring(Zap.LastIndexOf("/"c) + 1)))
             Assert.Equal(Zap, CStr(Gateway.Mensagens("sms").Single(Function(m) CStr(m("Para")) = "11977770002")("Texto")))
-            Assert.Equal("E", Linhas("select * from PESQUISA where Codigoagendamento=7004").Rows(0)("Status").ToString)
+            Assert.Equal("E", Clinica.Linhas("select * from PESQUISA where Codigoagendamento=7004").Rows(0)("Status").ToString)
         Finally
-            Call New PribeVio.BtrvCommand("delete from PESQUISATIPOATEND where CodTipoAtendimento=1", DorreVex.Principal.Cn).ExecuteNonQuery()
+            Clinica.Comando("delete from PESQUISATIPOATEND where CodTipoAtendimento=1")
         End Try
     End Sub
 
@@ -265,7 +255,7 @@ Public Class DorreVexMensageriaTests
         Contratos(MensageriaLocal.Chave)
         UIni.INIWrite(Ini, "SMS", "UsaSMSAniversario", "1")
         UIni.INIWrite(Ini, "SMS", "TextoSMSAniversarioPadrao", "Feliz aniversario, @NomePacienteSimples! @NomeFantasia")
-        Call New PribeVio.BtrvCommand("insert into PACIENTE (CodPaciente,Nome,MesDiaNascimento,Fone) values (7101,'ELISA RAMOS','" & Now.ToString("MMdd") & "','11977773001')", DorreVex.Principal.Cn).ExecuteNonQuery()
+        Clinica.Comando("insert into PACIENTE (CodPaciente,Nome,MesDiaNascimento,Fone) values (7101,'ELISA RAMOS','" & Now.ToString("MMdd") & "','11977773001')")
         Try
             Tique("ContadorSMSAniversario")
             Tique("ContadorSMSAniversario", "ContadorSMSEnviarDaLista")
@@ -274,7 +264,7 @@ Public Class DorreVexMensageriaTests
             Assert.EndsWith("_ANIVERSARIO_7101", CStr(Enviada("Remetente")))
         Finally
             UIni.INIWrite(Ini, "SMS", "UsaSMSAniversario", "0")
-            Call New PribeVio.BtrvCommand("delete from PACIENTE where CodPaciente=7101", DorreVex.Principal.Cn).ExecuteNonQuery()
+            Clinica.Comando("delete from PACIENTE where CodPaciente=7101")
         End Try
     End Sub
 
@@ -286,7 +276,7 @@ Public Class DorreVexMensageriaTests
         Contratos("CHAVE-QUE-O-GATEWAY-NAO-CONHECE-000")
         Clinica.ExecutarTexto("SMS", "ColocaSMSFilaPendentes", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11977771001"",""Mensagem"":""Recusada""}")
         Tique("ContadorSMSEnviarDaLista")
-        Dim Recusada As DataRow = Linhas("select * from LISTAENVIOMENSAGENS where Destinatarios='11977771001'").Rows(0)
+        Dim Recusada As DataRow = Clinica.Linhas("select * from LISTAENVIOMENSAGENS where Destinatarios='11977771001'").Rows(0)
         Assert.Equal("F", Recusada("Status").ToString)
         Assert.Contains("(401) Unauthorized", Recusada("ObsStatus").ToString)
 
@@ -296,7 +286,7 @@ Public Class DorreVexMensageriaTests
         Clinica.ExecutarTexto("SMS", "ColocaSMSFilaPendentes", "{""Remetente"":""DRSILVA"",""Destinatarios"":""(11) 97777-1002"",""Mensagem"":""Exame pronto na @NomeFantasia""}")
         Clinica.ExecutarTexto("SMS", "ColocaSMSFilaPendentes", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11977771003"",""Mensagem"":""Retorno amanha""}")
         Tique("ContadorSMSEnviarDaLista")
-        Assert.Equal("E|E", String.Join("|", Linhas("select Status from LISTAENVIOMENSAGENS where Destinatarios='(11) 97777-1002' or Destinatarios='11977771003'").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString)))
+        Assert.Equal("E|E", String.Join("|", Clinica.Linhas("select Status from LISTAENVIOMENSAGENS where Destinatarios='(11) 97777-1002' or Destinatarios='11977771003'").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString)))
         Dim Enviada As JObject = Gateway.Mensagens("sms").Single(Function(m) CStr(m("Para")) = "11977771002")
         Assert.Equal("Exame pronto na Clinica Exemplo", CStr(Enviada("Texto")))
         Assert.Equal(New String(DorreVexClinica.NS.Where(AddressOf Char.IsDigit).ToArray) & "_DRSILVA_0", CStr(Enviada("Remetente")))

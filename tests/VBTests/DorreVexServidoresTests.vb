@@ -56,7 +56,7 @@ Partial Public Class DorreVexServicoTests
                 Recepcao(0)
                 Assert.Contains("Atualizacoes feitas com sucesso", VerificarUpdate())
                 Assert.Equal("notas da versão", File.ReadAllText(Leiame))
-                Dim Aviso As DataRow = DorreVex.CALROLIA.DAL.dalGenerics.getDataTableFromSQL("select DESTINO, ASSUNTO from AVISO").Rows(0)
+                Dim Aviso As DataRow = Clinica.Linhas("select DESTINO, ASSUNTO from AVISO").Rows(0)
                 Assert.Equal({"RECEPCAO", "Atualização do Sistema"}, Aviso.ItemArray.Select(Function(v) v.ToString.Trim))
 
                 File.Delete(Leiame)
