@@ -1475,7 +1475,7 @@ Public Class cmdEnvioSMS
         Dim receivers As String = foneDestino
         Dim content As String = mensagem
 
-        Dim url As String = If(Environment.GetEnvironmentVariable("DORREVEX_URL_SMS"), "https://sms.comtele.com.br/api/") & "v2/send"
+        Dim url As String = UrlApiSMS() & "v2/send"
 
         Dim SenderSlot As String = """Sender"":""@NS@_@AGENDA@_@CODAGENDAMENTO@"""
         SenderSlot = SenderSlot.Replace("@NS@", getNumerosFromString(NumeroSerieSistema)).Replace("@AGENDA@", NomeAgenda.Trim.ToUpper).Replace("@CODAGENDAMENTO@", CodAgendamento.ToString)
@@ -1532,10 +1532,15 @@ Public Class cmdEnvioSMS
     ''' Returns the raw reply text from the balance endpoint. AtualizaSaldoSMS only stores it when
     ''' it parses as an integer. Connection errors are logged and return False.
     ''' </summary>
+    ''' <summary>The SMS gateway's API address: the setting DORREVEX_URL_SMS points it elsewhere (e.g. this machine).</summary>
+    Public Shared Function UrlApiSMS() As String
+        Return If(Environment.GetEnvironmentVariable("DORREVEX_URL_SMS"), "https://sms.comtele.com.br/api/")
+    End Function
+
     Public Function getSaldoCreditosComtele(key As String,
                                             ByRef MsgRetornoAPI As String) As Boolean
 
-        Dim Url As String = If(Environment.GetEnvironmentVariable("DORREVEX_URL_SMS"), "https://sms.comtele.com.br/api/") & "{@key@}/balance"
+        Dim Url As String = UrlApiSMS() & "{@key@}/balance"
         Url = Url.Replace("{@key@}", key)
 
         Dim objRequest As Net.HttpWebRequest

@@ -119,7 +119,7 @@ Public Class frmDebugger
         End If
         Dim smsControl As New cmdEnvioSMS
 
-        Dim url As String = If(Environment.GetEnvironmentVariable("DORREVEX_URL_SMS"), "https://sms.comtele.com.br/api/") & "{@key@}/balance"
+        Dim url As String = cmdEnvioSMS.UrlApiSMS() & "{@key@}/balance"
 
         ' The displayed URL gets the placeholder replaced by the key.
         Dim myresp As String = "URL obter saldo: """ & url & """"
@@ -162,7 +162,7 @@ Public Class frmDebugger
 
             Dim filterDelivered As String = "all"
             Dim saida As String = ""
-            Dim blogURL As String = If(Environment.GetEnvironmentVariable("DORREVEX_URL_SMS"), "https://sms.comtele.com.br/api/") & "v2/detailedreporting?StartDate={@startdate@}&EndDate={@enddate@}&Delivered={@entregues@}"
+            Dim blogURL As String = cmdEnvioSMS.UrlApiSMS() & "v2/detailedreporting?StartDate={@startdate@}&EndDate={@enddate@}&Delivered={@entregues@}"
 
             Dim reportUrl As String = blogURL.Replace("{@key@}", mykey).Replace("{@startdate@}", startdate).Replace("{@enddate@}", enddate).Replace("{@entregues@}", filterDelivered)
 
