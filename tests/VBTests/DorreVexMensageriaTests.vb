@@ -258,7 +258,8 @@ Public Class DorreVexMensageriaTests
         Clinica.Comando("insert into PACIENTE (CodPaciente,Nome,MesDiaNascimento,Fone) values (7101,'ELISA RAMOS','" & Now.ToString("MMdd") & "','11977773001')")
         Try
             Tique("ContadorSMSAniversario")
-            Tique("ContadorSMSAniversario", "ContadorSMSEnviarDaLista")
+            Tique("ContadorSMSAniversario")
+            Tique("ContadorSMSEnviarDaLista")
             Dim Enviada As JObject = Gateway.Mensagens("sms").Single(Function(m) CStr(m("Para")) = "11977773001")
             Assert.Equal("Feliz aniversario, ELISA! Clinica Exemplo", CStr(Enviada("Texto")))
             Assert.EndsWith("_ANIVERSARIO_7101", CStr(Enviada("Remetente")))
