@@ -338,9 +338,9 @@ static int16_t call(uint16_t op, unsigned char *pb, unsigned char *data, uint16_
     if (!kb) return ST_BADKEY;
     memset(key, 0, n); memcpy(key, kb, m);
     i = -1;
-    if (op == 5 || op == 9 || op == 11) { i = seek(f, s0, key, 1, 0, 0, 1, 1); if (i >= 0 && cmpkey(f, s0, key, 1, f->rec[i].d)) i = op == 9 ? i : -1; }
+    if (op == 5 || op == 9) { i = seek(f, s0, key, 1, 0, 0, 1, 1); if (i >= 0 && cmpkey(f, s0, key, 1, f->rec[i].d)) i = op == 9 ? i : -1; }
     if (i < 0 && op == 8) i = seek(f, s0, key, 1, 0, 0, 1, 0);
-    if (i < 0 && (op == 10 || op == 11)) i = seek(f, s0, key, 1, 0, 0, -1, 0);
+    if (i < 0 && (op == 10 || op == 11)) i = seek(f, s0, key, 1, 0, 0, -1, op == 11);
     return i < 0 ? (op == 5 ? ST_NOTFOUND : ST_EOF) : give(h, i, keynum, data, dl, kb, kl); }
   }
 }

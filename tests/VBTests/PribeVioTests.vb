@@ -166,6 +166,17 @@ Public Class PribeVioTests
   End Sub
 
   <Fact>
+  Public Sub SelectDescNaChaveComValoresIguais()
+    ' DESC walks the key range backward from its last record: all three equal names come, last first.
+    Using Cn As BtrvConnection = Conexao()
+      For Codigo As Integer = 5 To 7
+        Assert.Equal(1, New BtrvCommand("INSERT INTO PACIENTE (CODIGO, NOME) VALUES (" & Codigo & ", 'EDUARDO')", Cn).ExecuteNonQuery())
+      Next
+      Assert.Equal("7;6;5", Sel(Cn, "SELECT CODIGO FROM PACIENTE WHERE NOME = 'EDUARDO' ORDER BY NOME DESC"))
+    End Using
+  End Sub
+
+  <Fact>
   Public Sub InsertUpdateDeletePeloCommand()
     Using Cn As BtrvConnection = Conexao()
       Dim Cmd As New BtrvCommand("INSERT INTO PACIENTE (CODIGO, NOME, VALOR) VALUES (5, 'EDUARDO', 50)", Cn)
