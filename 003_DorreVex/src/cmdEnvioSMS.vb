@@ -1528,15 +1528,15 @@ Public Class cmdEnvioSMS
 
     End Function
 
-    ''' <summary>
-    ''' Returns the raw reply text from the balance endpoint. AtualizaSaldoSMS only stores it when
-    ''' it parses as an integer. Connection errors are logged and return False.
-    ''' </summary>
     ''' <summary>The SMS gateway's API address: the setting DORREVEX_URL_SMS points it elsewhere (e.g. this machine).</summary>
     Public Shared Function UrlApiSMS() As String
         Return If(Environment.GetEnvironmentVariable("DORREVEX_URL_SMS"), "https://sms.comtele.com.br/api/")
     End Function
 
+    ''' <summary>
+    ''' Returns the raw reply text from the balance endpoint. AtualizaSaldoSMS only stores it when
+    ''' it parses as an integer. Connection errors are logged and return False.
+    ''' </summary>
     Public Function getSaldoCreditosComtele(key As String,
                                             ByRef MsgRetornoAPI As String) As Boolean
 
