@@ -180,7 +180,10 @@ Public Module Programa
         If Partes.Length <> 2 OrElse Partes(1) <> "urlshort" Then Throw New Recusa(404, """erro:recurso não encontrado""")
         Dim Chave As String = Pedido.QueryString("apikey")
         If String.IsNullOrEmpty(Chave) OrElse Not AgOnlineKeys.ValidateKey(Chave) Then Throw New Recusa(401, """erro:apikey inválida""")
-        Dim Longo As String = Pedido.QueryString("url")
+        ' The program sends the long address unescaped (with its own query's '&'): all between url= and &dtvalidade=
+        Dim Consulta As String = "&" & Pedido.RawUrl.Substring(Pedido.RawUrl.IndexOf("?"c) + 1)
+        Dim Inicio As Integer = Consulta.IndexOf("&url=") + 5, Fim As Integer = Consulta.LastIndexOf("&dtvalidade=")
+        Dim Longo As String = If(Inicio >= 5 AndAlso Fim >= Inicio, Uri.UnescapeDataString(Consulta.Substring(Inicio, Fim - Inicio)), Nothing)
         If String.IsNullOrEmpty(Longo) Then Throw New Recusa(400, """erro:url não informada""")
         Dim Existentes As New HashSet(Of String)(Linhas("encurtador", "links.txt").Select(Function(l) l.Split(vbTab(0))(0)))
         Dim Letras As String = "ABCDEFGHJKLMNPQRSTUVWXYZabcdefghijkmnopqrstuvwxyz23456789", Curta As String
