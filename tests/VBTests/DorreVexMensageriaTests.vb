@@ -212,9 +212,12 @@ Public Class DorreVexMensageriaTests
             Tique("ContadorPesquisaEnviarDaLista")
             Dim Zap As String = CStr(Gateway.Mensagens("whatsapp").Single(Function(m) CStr(m("Para")) = "5511977770002" AndAlso CStr(m("Texto")).StartsWith("HELENA"))("Texto"))
             Assert.StartsWith("HELENA, avalie a consulta: http://short.example/u/", Zap)
-            Assert.StartsWith("https://survey.example/Pesquisa.aspx?NS=", Gateway.Longo(Zap.Substring(Zap.LastIndexOf("/"c) + 1)))
             Assert.Equal(Zap, CStr(Gateway.Mensagens("sms").Single(Function(m) CStr(m("Para")) = "11977770002")("Texto")))
-            Assert.Equal("E", Clinica.Linhas("select * from PESQUISA where Codigoagendamento=7004").Rows(0)("Status").ToString)
+            Dim Pesquisa As DataRow = Clinica.Linhas("select * from PESQUISA where Codigoagendamento=7004").Rows(0)
+            Assert.Equal("E", Pesquisa("Status").ToString)
+            ' The shortener keeps the whole address, which names the survey by its code
+            Assert.Equal("https://survey.example/Pesquisa.aspx?NS=" & New String(DorreVexClinica.NS.Where(AddressOf Char.IsDigit).ToArray) & "&CDP=" & Pesquisa("CodPesquisa").ToString.Trim,
+                         Gateway.Longo(Zap.Substring(Zap.LastIndexOf("/"c) + 1)))
         Finally
             Clinica.Comando("delete from PESQUISATIPOATEND where CodTipoAtendimento=1")
         End Try

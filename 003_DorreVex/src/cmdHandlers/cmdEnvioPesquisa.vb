@@ -28,7 +28,7 @@ Public Class cmdEnvioPesquisa
     Public Shared WithEvents dbModeloPesquisaItem As ClasseDataAccess
     Public Shared WithEvents dbPesquisaResposta As ClasseDataAccess
     Private dbAgendaMedica As dalAgendaMedica
-    Private UrlPesquisaAgendamentoPadrao As String = "https://survey.example/Pesquisa.aspx?NS={NS}&AG={AGENDA}&CODAG={CODAGENDAMENTO}&CODMOD={CODMOD}"
+    Private UrlPesquisaAgendamentoPadrao As String = "https://survey.example/Pesquisa.aspx?NS={NS}&CDP={CDP}"
     Shared DiretorioSistema As String = DorreVex.Principal.DiretorioSistema
     Shared DiretorioDadosPublico As String = DiretorioSistema & "\DADOS"
     Shared cmd As New BtrvCommand("", DorreVex.Principal.Cn)
