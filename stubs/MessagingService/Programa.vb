@@ -181,9 +181,8 @@ Public Module Programa
         Dim Chave As String = Pedido.QueryString("apikey")
         If String.IsNullOrEmpty(Chave) OrElse Not AgOnlineKeys.ValidateKey(Chave) Then Throw New Recusa(401, """erro:apikey inválida""")
         ' The program sends the long address unescaped (with its own query's '&'): all between url= and &dtvalidade=
-        Dim Consulta As String = "&" & Pedido.RawUrl.Substring(Pedido.RawUrl.IndexOf("?"c) + 1)
-        Dim Inicio As Integer = Consulta.IndexOf("&url=") + 5, Fim As Integer = Consulta.LastIndexOf("&dtvalidade=")
-        Dim Longo As String = If(Inicio >= 5 AndAlso Fim >= Inicio, Uri.UnescapeDataString(Consulta.Substring(Inicio, Fim - Inicio)), Nothing)
+        Dim Url As RegularExpressions.Match = RegularExpressions.Regex.Match(Pedido.RawUrl, "[?&]url=(.*)&dtvalidade=")
+        Dim Longo As String = If(Url.Success, Uri.UnescapeDataString(Url.Groups(1).Value), Nothing)
         If String.IsNullOrEmpty(Longo) Then Throw New Recusa(400, """erro:url não informada""")
         Dim Existentes As New HashSet(Of String)(Linhas("encurtador", "links.txt").Select(Function(l) l.Split(vbTab(0))(0)))
         Dim Letras As String = "ABCDEFGHJKLMNPQRSTUVWXYZabcdefghijkmnopqrstuvwxyz23456789", Curta As String
