@@ -74,6 +74,8 @@ Public Class DorreVexMensageriaTests
     Private ReadOnly Clinica As DorreVexClinica
     Private ReadOnly Gateway As MensageriaLocal
     Private ReadOnly Ini, Agendas As String
+    ''' <summary>The sample's serial as the links and senders carry it: its digits only.</summary>
+    Private Shared ReadOnly NSDigitos As String = New String(DorreVexClinica.NS.Where(AddressOf Char.IsDigit).ToArray)
     Private Shared ReadOnly Contadores() As String = {"ContadorSMSEnviarDaLista", "ContadorSMSConfirmacaoAgendamento", "ContadorSMSAniversario",
         "ContadorWPPEnviarDaLista", "ContadorWPPConfirmacaoAgendamento", "ContadorPesquisaEnviarDaLista", "ContadorPesquisaAgendamento"}
 
@@ -155,7 +157,7 @@ Public Class DorreVexMensageriaTests
         Dim Prefixo As String = "DANIEL, confirme sua consulta de " & Today.AddDays(1).ToString("dd/MM/yyyy") & " as 07:00: http://short.example/u/"
         Assert.StartsWith(Prefixo, Texto)
         Dim Cod As String = "7001-" & DoctorsOffice.Util.Utils.utilDV.getDigVerificadorDuploMod11("7001")
-        Assert.Equal("https://agenda.example/AgConfirma/" & New String(DorreVexClinica.NS.Where(AddressOf Char.IsDigit).ToArray) & "/DRSILVA/" & Cod & "/11977772001/exc=n",
+        Assert.Equal("https://agenda.example/AgConfirma/" & NSDigitos & "/DRSILVA/" & Cod & "/11977772001/exc=n",
                      Gateway.Longo(Texto.Substring(Prefixo.Length)))
         Assert.Equal("E", Clinica.Linhas("select * from AGENDA_DRSILVA where CodAgendamento=7001").Rows(0)("EnviarSMS").ToString)
     End Sub
@@ -216,7 +218,7 @@ Public Class DorreVexMensageriaTests
             Dim Pesquisa As DataRow = Clinica.Linhas("select * from PESQUISA where Codigoagendamento=7004").Rows(0)
             Assert.Equal("E", Pesquisa("Status").ToString)
             ' The shortener keeps the whole address, which names the survey by its code
-            Assert.Equal("https://survey.example/Pesquisa.aspx?NS=" & New String(DorreVexClinica.NS.Where(AddressOf Char.IsDigit).ToArray) & "&CDP=" & Pesquisa("CodPesquisa").ToString.Trim,
+            Assert.Equal("https://survey.example/Pesquisa.aspx?NS=" & NSDigitos & "&CDP=" & Pesquisa("CodPesquisa").ToString.Trim,
                          Gateway.Longo(Zap.Substring(Zap.LastIndexOf("/"c) + 1)))
         Finally
             Clinica.Comando("delete from PESQUISATIPOATEND where CodTipoAtendimento=1")
@@ -293,7 +295,7 @@ Public Class DorreVexMensageriaTests
         Assert.Equal("E|E", String.Join("|", Clinica.Linhas("select Status from LISTAENVIOMENSAGENS where Destinatarios='(11) 97777-1002' or Destinatarios='11977771003'").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString)))
         Dim Enviada As JObject = Gateway.Mensagens("sms").Single(Function(m) CStr(m("Para")) = "11977771002")
         Assert.Equal("Exame pronto na Clinica Exemplo", CStr(Enviada("Texto")))
-        Assert.Equal(New String(DorreVexClinica.NS.Where(AddressOf Char.IsDigit).ToArray) & "_DRSILVA_0", CStr(Enviada("Remetente")))
+        Assert.Equal(NSDigitos & "_DRSILVA_0", CStr(Enviada("Remetente")))
         Assert.True(Gateway.Saldo() <= Saldo - 2)
         Assert.DoesNotContain(Gateway.Mensagens("sms"), Function(m) CStr(m("Para")) = "11977771001")
     End Sub
