@@ -263,8 +263,8 @@ namespace DoctorsUtil_46
                 try
                 {
                     // A reason written as "text|secret" uses the part after the first '|' as the
-                    // PDF open password, UTF-8 encoded. The full string, separator included, is
-                    // still written as the visible reason.
+                    // PDF open password, UTF-8 encoded. Only the text before the '|' is written
+                    // as the visible reason.
                     if (SigReason != null && SigReason != "" && SigReason.Contains("|"))
                     {
                         Parte = SigReason.Split(new char[] { '|' })[1];
@@ -297,7 +297,7 @@ namespace DoctorsUtil_46
                     stamper.XmpMetadata = getStreamedMetaDados(dict);
 
                     PdfSignatureAppearance appearance = stamper.SignatureAppearance;
-                    appearance.Reason = SigReason;
+                    appearance.Reason = Parte != "" ? SigReason.Split(new char[] { '|' })[0] : SigReason;
                     appearance.Contact = SigContact;
                     appearance.Location = SigLocation;
                     // The visible box is 150 by 50 points at the bottom-left corner of the last
@@ -493,6 +493,10 @@ namespace DoctorsUtil_46
             byte[] key;
 
             key = AssinarPDFANS_46.Sign(message);
+            if (key == null || key.Length == 0)
+            {
+                throw new CryptographicException("Signature could not be produced with the selected certificate.");
+            }
             return key;
         }
     }

@@ -178,7 +178,7 @@ namespace CSTests
             var reader = new PdfReader(com.outputPDF, Encoding.UTF8.GetBytes("dono"));
             PdfPkcs7 pkcs7 = reader.AcroFields.VerifySignature(Assert.Single(reader.AcroFields.GetSignatureNames()));
             Assert.True(pkcs7.Verify());
-            Assert.Equal("Laudo|dono", pkcs7.Reason);
+            Assert.Equal("Laudo", pkcs7.Reason);
             reader.Close();
         }
 
