@@ -120,7 +120,7 @@ namespace TissWS.TISS
 
             try
             {
-                byte[] Buffer = System.Text.Encoding.UTF8.GetBytes(XMLSoap);
+                byte[] Buffer = System.Text.Encoding.GetEncoding("ISO-8859-1").GetBytes(XMLSoap);
 
                 WebRequest Req = WebRequest.Create(Url);
                 Req.Headers.Add("SOAPAction", Url);
@@ -145,7 +145,7 @@ namespace TissWS.TISS
             }
             catch (Exception ex)
             {
-                return ex.Message;
+                return "";
             }
         }
 

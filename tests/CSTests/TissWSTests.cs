@@ -43,8 +43,8 @@ public class TissWSTests
         var recebido = Atender("<ok/>", porta => retorno = new WebServices().WebServiceTISS("http://127.0.0.1:" + porta + "/ws", "<pedido>1</pedido>"));
         Assert.Equal("<ok/>", retorno);
         Assert.Contains("<soapenv:Body><pedido>1</pedido></soapenv:Body>", recebido);
-        // An address that answers nothing gives the error text instead of a reply.
-        Assert.False(string.IsNullOrEmpty(new WebServices().WebServiceTISS("http://127.0.0.1:1/ws", "<x/>")));
+        // An address that answers nothing gives an empty reply.
+        Assert.Equal("", new WebServices().WebServiceTISS("http://127.0.0.1:1/ws", "<x/>"));
     }
 
     [Fact]
