@@ -197,9 +197,8 @@ namespace DoctorsUtil
                         }
                     }
                 }
-                // Reached when no certificate matched or signing failed, so this returns whatever
-                // the previous successful call left in the static field, or null.
-                return key;
+                // Reached when no certificate matched or signing failed, so this returns null.
+                return null;
             }
             else return null;
         }
@@ -247,10 +246,13 @@ namespace DoctorsUtil
                 {
                     string SigPassword = "";
                     // SigReason may carry a PDF owner password after a '|', e.g. "Reason|secret"
-                    // gives "secret". The whole string, password included, is still written as the
-                    // visible reason.
+                    // gives "secret". Only the part before the '|' is written as the visible
+                    // reason.
                     if (SigReason != null && string.Compare(SigReason, "", false) != 0 && SigReason.Contains("|"))
+                    {
                         SigPassword = SigReason.Split('|')[1];
+                        SigReason = SigReason.Split('|')[0];
+                    }
                      
                     PdfReader reader;
                     //le a senha se existir e não for nula!
