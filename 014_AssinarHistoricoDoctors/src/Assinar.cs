@@ -37,6 +37,7 @@ namespace AssinarHistoricoDoctors
         public string AssinarTexto(string certName, string Texto)
         {
             Arquivo = UnicodeEncoding.Unicode.GetBytes(Texto);
+            key = null;
             string retornar;
             X509Store store = new X509Store(StoreName.My, StoreLocation.CurrentUser);
             store.Open(OpenFlags.OpenExistingOnly);
@@ -82,6 +83,7 @@ namespace AssinarHistoricoDoctors
                         param = publicKey.ExportParameters(false);
                         exponent = param.Exponent;
                         modules = param.Modulus;
+                        if (key == null) return "";
                         retornar = Convert.ToBase64String(key);
                         retornar = retornar + "@@@" + Convert.ToBase64String(exponent) + "@@@" + Convert.ToBase64String(modules);
                         return retornar;
@@ -162,7 +164,7 @@ private bool VerificaAssinatura(string Texto, string Hash)
                                     param = rsaCng.ExportParameters(false);
                                     exponent = param.Exponent;
                                     modules = param.Modulus;
-                                    retornar = VerificaAssinatura(Texto, Hash);
+                                    retornar = VerificaAssinatura(Texto, Strings.Split(Hash, "@@@")[0]);
                                     return retornar;
 
                                 }
@@ -182,7 +184,7 @@ private bool VerificaAssinatura(string Texto, string Hash)
                                     param = publicKey.ExportParameters(false);
                                     exponent = param.Exponent;
                                     modules = param.Modulus;
-                                    retornar= VerificaAssinatura(Texto, Hash);
+                                    retornar= VerificaAssinatura(Texto, Strings.Split(Hash, "@@@")[0]);
                                     return retornar;
                                 }
                             }
