@@ -94,6 +94,16 @@ namespace CSTests
             monoTrust.GetType().GetMethod("Remove", new[] { monoCert.GetType() }).Invoke(monoTrust, new[] { monoCert });
             Directory.Delete(Folder, true);
         }
+
+        // Runs the action while the certificate is out of the store, then puts it back.
+        public void ForaDoArmazem(Action acao)
+        {
+            var my = new X509Store(StoreName.My, StoreLocation.CurrentUser);
+            my.Open(OpenFlags.ReadWrite);
+            my.Remove(cert);
+            try { acao(); }
+            finally { my.Add(cert); my.Close(); }
+        }
     }
 
     public class PdfSigningTests : IClassFixture<PdfSigningCertificate>
@@ -151,6 +161,12 @@ namespace CSTests
             Assert.Throws<NotImplementedException>(() => new RSACng());
             Assert.IsType<RSACryptoServiceProvider>(rsaProvider.GetValue(null));
             reader.Close();
+
+            // A certificate that leaves the store between the choice and the signature signs nothing.
+            com.outputPDF = Path.Combine(cert.Folder, "atestado-sem-certificado.pdf");
+            com.ReloadCerts(cert.Name);
+            cert.ForaDoArmazem(() => Assert.False(com.Assinar("Atestado medico", "", "", false, "123456", "SP", "", IAssinarPDFANS_46.TipoImpresso.Atestado_medico)));
+            Assert.False(File.Exists(com.outputPDF));
         }
 
         [Fact]
@@ -180,6 +196,15 @@ namespace CSTests
             Assert.True(pkcs7.Verify());
             Assert.Equal("Laudo", pkcs7.Reason);
             reader.Close();
+
+            DoctorsUtil.IAssinarPDF_ANS com013 = new DoctorsUtil.AssinarPDF_ANS();
+            com013.inputPDF = com.inputPDF;
+            com013.outputPDF = Path.Combine(cert.Folder, "laudo-assinado-013.pdf");
+            com013.ReloadCerts(cert.Name);
+            Assert.True(com013.Assinar("Laudo|dono", "", "Campinas", false, "123456", "SP", "", DoctorsUtil.IAssinarPDF_ANS.TipoImpresso.Laudo_laboratorial));
+            reader = new PdfReader(com013.outputPDF, Encoding.UTF8.GetBytes("dono"));
+            Assert.Equal("Laudo", reader.AcroFields.VerifySignature(Assert.Single(reader.AcroFields.GetSignatureNames())).Reason);
+            reader.Close();
         }
 
         [Fact]
@@ -198,6 +223,12 @@ namespace CSTests
             Assert.Equal("SHA256", pkcs7.GetHashAlgorithm().Replace("-", ""));
             Assert.Equal("2.16.76.1.12.1.3", reader.Info["2.16.76.1.12.1"]);
             reader.Close();
+
+            // Without the certificate, the signature of the document before is not used again.
+            com.outputPDF = Path.Combine(cert.Folder, "solicitacao-sem-certificado.pdf");
+            com.ReloadCerts(cert.Name);
+            cert.ForaDoArmazem(() => Assert.False(com.Assinar("Solicitacao", "", "Santos", false, "654321", "SP", "", DoctorsUtil.IAssinarPDF_ANS.TipoImpresso.Solicitacao_exame)));
+            Assert.False(File.Exists(com.outputPDF));
         }
     }
 }

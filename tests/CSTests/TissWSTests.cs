@@ -23,7 +23,7 @@ public class TissWSTests
         var t = new Thread(() =>
         {
             var ctx = listener.GetContext();
-            recebido = new StreamReader(ctx.Request.InputStream).ReadToEnd();
+            recebido = new StreamReader(ctx.Request.InputStream, Encoding.GetEncoding("ISO-8859-1")).ReadToEnd();
             var b = Encoding.UTF8.GetBytes(resposta);
             ctx.Response.OutputStream.Write(b, 0, b.Length);
             ctx.Response.Close();
@@ -51,7 +51,7 @@ public class TissWSTests
     public void VerificaMatricula_SFillsTheNameAndNFillsTheError()
     {
         var ws = new WebServices();
-        string nome = "", erro = "";
+        string nome = "JOSÉ", erro = "";
         bool ok = false;
         var recebido = Atender(Resposta("<ans:respostaSolicitacao>S</ans:respostaSolicitacao><ans:nomeBeneficiario>MARIA DA SILVA</ans:nomeBeneficiario>"), porta =>
         {
@@ -61,6 +61,8 @@ public class TissWSTests
         Assert.True(ok);
         Assert.Equal("MARIA DA SILVA", nome);
         Assert.Contains("<numeroCarteira>123456</numeroCarteira>", recebido);
+        // The envelope says ISO-8859-1, and its bytes are that.
+        Assert.Contains("<nomeBeneficiario>JOSÉ</nomeBeneficiario>", recebido);
 
         nome = "";
         Atender(Resposta("<ans:respostaSolicitacao>N</ans:respostaSolicitacao><ans:descricaoGlosa>Carteira invalida</ans:descricaoGlosa>"), porta =>
