@@ -85,14 +85,14 @@ Public Class ClasseChamada
     End If
   End Sub
   Private Sub DesmontaMensagem(ByVal Mensagem As String)
-    Dim A As String = Mensagem.Trim
-    Dim B() As String = A.Split(New Char() {";"c})
+    Dim texto As String = Mensagem.Trim
+    Dim pares() As String = texto.Split(New Char() {";"c})
     Dim item As String
-    Dim bAux() As String
-    For Each item In B
+    Dim par() As String
+    For Each item In pares
       ' Pairs with no "=" or with more than one "=" are dropped by PreencheParametro.
-      bAux = item.Split(New Char() {"="c})
-      PreencheParametro(bAux)
+      par = item.Split(New Char() {"="c})
+      PreencheParametro(par)
     Next
   End Sub
   Private Sub PreencheParametro(ByVal parametro() As String)

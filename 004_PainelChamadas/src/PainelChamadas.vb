@@ -229,9 +229,9 @@ Public Class utilArquivos
   ''' </summary>
   Shared Sub setLogLastPacientCalls(ByVal TipoPainel As CfgGlobal.EnumTipoPainel,
                                             ByVal lista As List(Of ClasseChamada))
-    Dim cNomeArquivoJson As String = IIf(TipoPainel = CfgGlobal.EnumTipoPainel.ePainelSenhas,
+    Dim cNomeArquivoLog As String = IIf(TipoPainel = CfgGlobal.EnumTipoPainel.ePainelSenhas,
                                          "lastserialcalls.inf", "lastpacientcalls.inf")
-    Dim path As String = getDiretorioAplicacao() & "\logs\" & cNomeArquivoJson
+    Dim path As String = getDiretorioAplicacao() & "\logs\" & cNomeArquivoLog
     If lista IsNot Nothing AndAlso lista.Count > 0 Then
       Dim sb As New Text.StringBuilder
       For index As Integer = lista.Count - 1 To 0 Step -1

@@ -196,16 +196,16 @@ Public Class cmdChamadas
                     'UMA MENSAGEM DE NOTICIA CLINICA TRAZ NO TEXTO A PROPRIEDADE salvarconfiguração para true (se tiver), 
                     'para que o painel se atualize sem precisar de reinicialização 
                     'ATENÇÃO, pois se tratando de uma Noticia Rotativa, isso foi uma solução.
-                    Dim a = msg.Split(";")
-                    Dim i As String() = a(1).Split("=")
+                    Dim campos = msg.Split(";")
+                    Dim parSalvar As String() = campos(1).Split("=")
                     ' A value counts as true whenever it contains "true" in any case. For example,
                     ' " TRUE " gives True.
-                    SalvarChamadaConfig = IIf(i(1).Trim.ToLower.Contains("true"), True, False)
+                    SalvarChamadaConfig = IIf(parSalvar(1).Trim.ToLower.Contains("true"), True, False)
 
-                    Dim k As String() = a(1).Split("=")
-                    AnimarPainelUltimaChamada = IIf(k(1).Trim.ToLower.Contains("true"), True, False)
-                    Dim h As String() = a(2).Split("=")
-                    EmitirSomUltimaChamada = IIf(h(1).Trim.ToLower.Contains("true"), True, False)
+                    Dim parAnimar As String() = campos(1).Split("=")
+                    AnimarPainelUltimaChamada = IIf(parAnimar(1).Trim.ToLower.Contains("true"), True, False)
+                    Dim parSom As String() = campos(2).Split("=")
+                    EmitirSomUltimaChamada = IIf(parSom(1).Trim.ToLower.Contains("true"), True, False)
 
                     Return True
 
@@ -222,18 +222,18 @@ Public Class cmdChamadas
                     'UMA MENSAGEM DE NOTICIA CLINICA TRAZ NO TEXTO A PROPRIEDADE salvarconfiguração para true (se tiver), 
                     'para que o painel se atualize sem precisar de reinicialização 
                     'ATENÇÃO, pois se tratando de uma Noticia Rotativa, isso foi uma solução.
-                    Dim a = msg.Split(";")
-                    Dim i As String() = a(1).Split("=")
-                    SalvarChamadaConfig = IIf(i(1).Trim.ToLower.Contains("true"), True, False)
+                    Dim campos = msg.Split(";")
+                    Dim parSalvar As String() = campos(1).Split("=")
+                    SalvarChamadaConfig = IIf(parSalvar(1).Trim.ToLower.Contains("true"), True, False)
 
-                    Dim k As String() = a(1).Split("=")
-                    AnimarPainelUltimaChamada = IIf(k(1).Trim.ToLower.Contains("true"), True, False)
-                    Dim h As String() = a(2).Split("=")
-                    EmitirSomUltimaChamada = IIf(h(1).Trim.ToLower.Contains("true"), True, False)
+                    Dim parAnimar As String() = campos(1).Split("=")
+                    AnimarPainelUltimaChamada = IIf(parAnimar(1).Trim.ToLower.Contains("true"), True, False)
+                    Dim parSom As String() = campos(2).Split("=")
+                    EmitirSomUltimaChamada = IIf(parSom(1).Trim.ToLower.Contains("true"), True, False)
 
-                    ' a(4) holds the comma-separated visual settings. The result of
+                    ' campos(4) holds the comma-separated visual settings. The result of
                     ' SetConfigPreview becomes the return value.
-                    Dim ConfigData As String() = a(4).Split(",")
+                    Dim ConfigData As String() = campos(4).Split(",")
                     If CfgGlobal.SetConfigPreview(ConfigData, SalvarChamadaConfig, AnimarPainelUltimaChamada, EmitirSomUltimaChamada) Then
                         Return True
                     Else

@@ -522,15 +522,15 @@ SaltaAbertura:
                 ' directory.
                 Dim NomeArquivo As String = CfgGlobal.ParamsOficial.DiretorioDoctors.Trim & "\dados\paineis.ini"
 
-                Dim CtlFolder = ZenleTro.UIni.INIRead(NomeArquivo).Trim
+                Dim SecoesPaineis = ZenleTro.UIni.INIRead(NomeArquivo).Trim
 
                 ' An empty result leaves the name unregistered.
-                Dim ContainsVirgule As Boolean = CtlFolder.Length > 0
+                Dim TemPaineis As Boolean = SecoesPaineis.Length > 0
 
-                If ContainsVirgule Then
+                If TemPaineis Then
 
                     ' Entries are split on the null character.
-                    Dim ArrayPaineis() As String = CtlFolder.Split("" & vbNullChar)
+                    Dim ArrayPaineis() As String = SecoesPaineis.Split("" & vbNullChar)
 
                     For Each painel In ArrayPaineis
                         ' A name counts as registered when any entry contains it as a substring.

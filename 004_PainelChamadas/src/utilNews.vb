@@ -391,13 +391,13 @@ Public Class utilNews
         Dim sAtivo As String = Trim(ZenleTro.UIni.INIRead(PathPaineisNewsINI, id, "Ativada"))
         Dim bAtivo As Boolean = If(sAtivo.ToLower = "false", False, True)
         Dim sDataLimite As String = Trim(ZenleTro.UIni.INIRead(PathPaineisNewsINI, id, "DtEncerrar"))
-        Dim bDataLimite As Date
+        Dim dtDataLimite As Date
 
         If sDataLimite = "" Then
             sDataLimite = Now.AddYears(1).ToString("yyyyMMdd")
         Else
-            If utilGeral.getDateTimeParseFromString(sDataLimite & " 23:59", bDataLimite) Then
-                If Now > bDataLimite Then
+            If utilGeral.getDateTimeParseFromString(sDataLimite & " 23:59", dtDataLimite) Then
+                If Now > dtDataLimite Then
                     bAtivo = False
                 End If
             End If
@@ -409,7 +409,7 @@ Public Class utilNews
             .IsFromClinica = True
             .IDNoticia = id
             .Ativada = bAtivo
-            .DtEncerrar = bDataLimite
+            .DtEncerrar = dtDataLimite
             .Fonte = "Clínica"
             .Titulo = Trim(ZenleTro.UIni.INIRead(PathPaineisNewsINI, id, "Titulo")) '$
             .Texto = Trim(ZenleTro.UIni.INIRead(PathPaineisNewsINI, id, "Texto")) '$
@@ -440,10 +440,10 @@ Public Class utilNews
         Dim sDataFinal As String = utilGeral.getDataStringFromInvertida(sData)
         sDataFinal &= " 23:59"
 
-        Dim bData As Date
+        Dim dtData As Date
 
-        If utilGeral.getDateTimeParseFromString(sDataFinal, bData) Then
-            If Now <= bData Then
+        If utilGeral.getDateTimeParseFromString(sDataFinal, dtData) Then
+            If Now <= dtData Then
                 Return True
             End If
         End If
