@@ -572,15 +572,15 @@ Public Class Form1
                 End If
                 Dim height As Integer = CInt(normalized * (pnlHistorico.Height / 2))
                 ' verde → amarelo → vermelho
-                Dim buttonColor As Color
+                Dim barColor As Color
                 ' The colour follows normalized, not the raw level. Green means a smoothed level
                 ' below 0.033.
                 If normalized < 0.33F Then
-                    buttonColor = Color.Lime
+                    barColor = Color.Lime
                 ElseIf normalized < 0.66F Then
-                    buttonColor = Color.Yellow
+                    barColor = Color.Yellow
                 Else
-                    buttonColor = Color.Red
+                    barColor = Color.Red
                 End If
 
                 ' Escurece barras antigas (fade)
@@ -591,7 +591,7 @@ Public Class Form1
                 If alpha < 20 Then
                     alpha = 20
                 End If
-                buttonColor = Color.FromArgb(alpha, buttonColor)
+                barColor = Color.FromArgb(alpha, barColor)
 
                 ' Sombra suave
                 Using shadow As New SolidBrush(Color.FromArgb(alpha \ 3, 0, 0, 0))
@@ -601,7 +601,7 @@ Public Class Form1
                 End Using
 
                 ' Barras superior e inferior
-                Using brush As New SolidBrush(buttonColor)
+                Using brush As New SolidBrush(barColor)
                     ' The upper half grows up from centerY and the lower half grows down, so a bar
                     ' spans 2 × height around the centre line.
                     g.FillRectangle(brush, nx, centerY - height, BAR_WIDTH, height) ' Superior
