@@ -12,9 +12,7 @@ Public Class frmAboutPC
                 }
 
         ' Joined into four lines; the label's AutoSize lets it grow to fit them.
-        Dim cefsharpinfo As String = String.Join(Environment.NewLine, text)
-
-        lbOutrasInfos.Text = cefsharpinfo
+        lbOutrasInfos.Text = String.Join(Environment.NewLine, text)
 
         lbVersao.Text = ClasseVersao.getVersaoPainelChamadas()
     End Sub

@@ -49,8 +49,6 @@ Public Class dalGenerics
 
     Shared Function UpdateFromSQL(sql As String) As Integer
 
-        Dim rows As Integer
-
         ' Blank SQL returns 0 without touching the connection.
         If Len(sql.Trim) = 0 Then Return 0
 
@@ -67,8 +65,7 @@ Public Class dalGenerics
             cmd = New BtrvCommand(sql, conexao)
             Dim i As Integer = 0
             ' 0 means no row matched the WHERE clause, for example a message already marked read.
-            rows = cmd.ExecuteNonQuery
-            Return rows
+            Return cmd.ExecuteNonQuery
 
         Catch ex As Exception
             Throw New Exception(ex.ToString)
