@@ -143,7 +143,6 @@ Public Class frmPlay
                 ' from age 72 on it stays at 40.
                 Dim alpha As Integer = Math.Max(40, 255 - age * 3)
                 If alpha < 20 Then alpha = 20
-                Dim col2 = col
 
                 ' Sombra
                 Using shadow As New SolidBrush(Color.FromArgb(alpha \ 3, 0, 0, 0))
@@ -151,7 +150,7 @@ Public Class frmPlay
                 End Using
 
                 ' Barra dupla (topo e base)
-                Using brush As New SolidBrush(col2)
+                Using brush As New SolidBrush(col)
                     g.FillRectangle(brush, x, midY - barH, BAR_WIDTH, barH)
                     g.FillRectangle(brush, x, midY, BAR_WIDTH, barH)
                 End Using
