@@ -480,7 +480,7 @@ namespace AxTx4oleLib {
                 // Combine with a null backing delegate yields the new handler alone, so the first
                 // subscription needs no special case. Adding the same handler twice makes it run
                 // twice per notification.
-                this.a = ((_DTX4OLEEvents_ObjectRightClickedEventHandler)(System.Delegate.Combine(this.a, value)));
+                this.objectRightClickedHandler = ((_DTX4OLEEvents_ObjectRightClickedEventHandler)(System.Delegate.Combine(this.objectRightClickedHandler, value)));
             }
             // Remove takes the same instance lock as add, so a read-modify-write on the backing
             // delegate cannot interleave and lose a subscription.
@@ -489,7 +489,7 @@ namespace AxTx4oleLib {
                 // Removing a handler that was never added leaves the list unchanged. Removing the
                 // last handler sets the backing field to null, which any raising code must allow
                 // for.
-                this.a = ((_DTX4OLEEvents_ObjectRightClickedEventHandler)(System.Delegate.Remove(this.a, value)));
+                this.objectRightClickedHandler = ((_DTX4OLEEvents_ObjectRightClickedEventHandler)(System.Delegate.Remove(this.objectRightClickedHandler, value)));
             }
         }
         
@@ -501,11 +501,11 @@ namespace AxTx4oleLib {
             add {
                 // Each event keeps its own backing field. Reusing one field for two events would
                 // mix their subscriber lists.
-                this.b = ((_DTX4OLEEvents_TextFrameActivatedEventHandler)(System.Delegate.Combine(this.b, value)));
+                this.textFrameActivatedHandler = ((_DTX4OLEEvents_TextFrameActivatedEventHandler)(System.Delegate.Combine(this.textFrameActivatedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.b = ((_DTX4OLEEvents_TextFrameActivatedEventHandler)(System.Delegate.Remove(this.b, value)));
+                this.textFrameActivatedHandler = ((_DTX4OLEEvents_TextFrameActivatedEventHandler)(System.Delegate.Remove(this.textFrameActivatedHandler, value)));
             }
         }
         
@@ -517,11 +517,11 @@ namespace AxTx4oleLib {
             add {
                 // The same pattern applies: Combine appends, and duplicates are kept in order of
                 // subscription.
-                this.c = ((_DTX4OLEEvents_TextFrameDeactivatedEventHandler)(System.Delegate.Combine(this.c, value)));
+                this.textFrameDeactivatedHandler = ((_DTX4OLEEvents_TextFrameDeactivatedEventHandler)(System.Delegate.Combine(this.textFrameDeactivatedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.c = ((_DTX4OLEEvents_TextFrameDeactivatedEventHandler)(System.Delegate.Remove(this.c, value)));
+                this.textFrameDeactivatedHandler = ((_DTX4OLEEvents_TextFrameDeactivatedEventHandler)(System.Delegate.Remove(this.textFrameDeactivatedHandler, value)));
             }
         }
         
@@ -533,13 +533,13 @@ namespace AxTx4oleLib {
             add {
                 // A plain EventHandler is used where the component's notification carries no
                 // arguments of its own.
-                this.d = ((System.EventHandler)(System.Delegate.Combine(this.d, value)));
+                this.pageChangedHandler = ((System.EventHandler)(System.Delegate.Combine(this.pageChangedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
                 // Remove drops only the last matching occurrence when a handler was added more
                 // than once.
-                this.d = ((System.EventHandler)(System.Delegate.Remove(this.d, value)));
+                this.pageChangedHandler = ((System.EventHandler)(System.Delegate.Remove(this.pageChangedHandler, value)));
             }
         }
         
@@ -549,11 +549,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler SectionChanged {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.f = ((System.EventHandler)(System.Delegate.Combine(this.f, value)));
+                this.sectionChangedHandler = ((System.EventHandler)(System.Delegate.Combine(this.sectionChangedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.f = ((System.EventHandler)(System.Delegate.Remove(this.f, value)));
+                this.sectionChangedHandler = ((System.EventHandler)(System.Delegate.Remove(this.sectionChangedHandler, value)));
             }
         }
         
@@ -566,11 +566,11 @@ namespace AxTx4oleLib {
                 // The cast back to the specific delegate type is needed because Delegate.Combine
                 // returns the base Delegate type. Mixing in a handler of another delegate type
                 // throws at Combine.
-                this.g = ((_DTX4OLEEvents_SpellCheckTextEventHandler)(System.Delegate.Combine(this.g, value)));
+                this.spellCheckTextHandler = ((_DTX4OLEEvents_SpellCheckTextEventHandler)(System.Delegate.Combine(this.spellCheckTextHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.g = ((_DTX4OLEEvents_SpellCheckTextEventHandler)(System.Delegate.Remove(this.g, value)));
+                this.spellCheckTextHandler = ((_DTX4OLEEvents_SpellCheckTextEventHandler)(System.Delegate.Remove(this.spellCheckTextHandler, value)));
             }
         }
 
@@ -582,11 +582,11 @@ namespace AxTx4oleLib {
             add {
                 // Subscribing only stores the handler. Whether the component raises the
                 // notification at all depends on the event sink wired to these fields.
-                this.h = ((_DTX4OLEEvents_ContextMenuOpeningEventHandler)(System.Delegate.Combine(this.h, value)));
+                this.contextMenuOpeningHandler = ((_DTX4OLEEvents_ContextMenuOpeningEventHandler)(System.Delegate.Combine(this.contextMenuOpeningHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.h = ((_DTX4OLEEvents_ContextMenuOpeningEventHandler)(System.Delegate.Remove(this.h, value)));
+                this.contextMenuOpeningHandler = ((_DTX4OLEEvents_ContextMenuOpeningEventHandler)(System.Delegate.Remove(this.contextMenuOpeningHandler, value)));
             }
         }
         
@@ -596,11 +596,11 @@ namespace AxTx4oleLib {
         public event _DTX4OLEEvents_ObjectSetDataEventHandler ObjectSetData {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.i = ((_DTX4OLEEvents_ObjectSetDataEventHandler)(System.Delegate.Combine(this.i, value)));
+                this.objectSetDataHandler = ((_DTX4OLEEvents_ObjectSetDataEventHandler)(System.Delegate.Combine(this.objectSetDataHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.i = ((_DTX4OLEEvents_ObjectSetDataEventHandler)(System.Delegate.Remove(this.i, value)));
+                this.objectSetDataHandler = ((_DTX4OLEEvents_ObjectSetDataEventHandler)(System.Delegate.Remove(this.objectSetDataHandler, value)));
             }
         }
         
@@ -613,11 +613,11 @@ namespace AxTx4oleLib {
                 // This follows the same synchronized Combine pattern as the other events. The lock
                 // is taken on the control instance, so holding that lock elsewhere blocks
                 // subscription.
-                this.j = ((_DTX4OLEEvents_ObjectGethWndEventHandler)(System.Delegate.Combine(this.j, value)));
+                this.objectGethWndHandler = ((_DTX4OLEEvents_ObjectGethWndEventHandler)(System.Delegate.Combine(this.objectGethWndHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.j = ((_DTX4OLEEvents_ObjectGethWndEventHandler)(System.Delegate.Remove(this.j, value)));
+                this.objectGethWndHandler = ((_DTX4OLEEvents_ObjectGethWndEventHandler)(System.Delegate.Remove(this.objectGethWndHandler, value)));
             }
         }
         
@@ -627,11 +627,11 @@ namespace AxTx4oleLib {
         public event _DTX4OLEEvents_ObjectScrollOutEventHandler ObjectScrollOut {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.k = ((_DTX4OLEEvents_ObjectScrollOutEventHandler)(System.Delegate.Combine(this.k, value)));
+                this.objectScrollOutHandler = ((_DTX4OLEEvents_ObjectScrollOutEventHandler)(System.Delegate.Combine(this.objectScrollOutHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.k = ((_DTX4OLEEvents_ObjectScrollOutEventHandler)(System.Delegate.Remove(this.k, value)));
+                this.objectScrollOutHandler = ((_DTX4OLEEvents_ObjectScrollOutEventHandler)(System.Delegate.Remove(this.objectScrollOutHandler, value)));
             }
         }
         
@@ -641,11 +641,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler AutoLink {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.l = ((System.EventHandler)(System.Delegate.Combine(this.l, value)));
+                this.autoLinkHandler = ((System.EventHandler)(System.Delegate.Combine(this.autoLinkHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.l = ((System.EventHandler)(System.Delegate.Remove(this.l, value)));
+                this.autoLinkHandler = ((System.EventHandler)(System.Delegate.Remove(this.autoLinkHandler, value)));
             }
         }
         
@@ -657,11 +657,11 @@ namespace AxTx4oleLib {
             add {
                 // Combine never changes a delegate in place. A raiser that copied the old value
                 // keeps invoking the previous handler list.
-                this.m = ((_DTX4OLEEvents_FieldEnteredEventHandler)(System.Delegate.Combine(this.m, value)));
+                this.fieldEnteredHandler = ((_DTX4OLEEvents_FieldEnteredEventHandler)(System.Delegate.Combine(this.fieldEnteredHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.m = ((_DTX4OLEEvents_FieldEnteredEventHandler)(System.Delegate.Remove(this.m, value)));
+                this.fieldEnteredHandler = ((_DTX4OLEEvents_FieldEnteredEventHandler)(System.Delegate.Remove(this.fieldEnteredHandler, value)));
             }
         }
         
@@ -673,11 +673,11 @@ namespace AxTx4oleLib {
             add {
                 // Removing from a null backing field returns null, so unsubscribing before any
                 // subscription is harmless.
-                this.n = ((_DTX4OLEEvents_FieldLeftEventHandler)(System.Delegate.Combine(this.n, value)));
+                this.fieldLeftHandler = ((_DTX4OLEEvents_FieldLeftEventHandler)(System.Delegate.Combine(this.fieldLeftHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.n = ((_DTX4OLEEvents_FieldLeftEventHandler)(System.Delegate.Remove(this.n, value)));
+                this.fieldLeftHandler = ((_DTX4OLEEvents_FieldLeftEventHandler)(System.Delegate.Remove(this.fieldLeftHandler, value)));
             }
         }
         
@@ -687,11 +687,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler HExpand {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.o = ((System.EventHandler)(System.Delegate.Combine(this.o, value)));
+                this.hExpandHandler = ((System.EventHandler)(System.Delegate.Combine(this.hExpandHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.o = ((System.EventHandler)(System.Delegate.Remove(this.o, value)));
+                this.hExpandHandler = ((System.EventHandler)(System.Delegate.Remove(this.hExpandHandler, value)));
             }
         }
         
@@ -701,11 +701,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler VExpand {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.p = ((System.EventHandler)(System.Delegate.Combine(this.p, value)));
+                this.vExpandHandler = ((System.EventHandler)(System.Delegate.Combine(this.vExpandHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.p = ((System.EventHandler)(System.Delegate.Remove(this.p, value)));
+                this.vExpandHandler = ((System.EventHandler)(System.Delegate.Remove(this.vExpandHandler, value)));
             }
         }
         
@@ -715,11 +715,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler Zoomed {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.q = ((System.EventHandler)(System.Delegate.Combine(this.q, value)));
+                this.zoomedHandler = ((System.EventHandler)(System.Delegate.Combine(this.zoomedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.q = ((System.EventHandler)(System.Delegate.Remove(this.q, value)));
+                this.zoomedHandler = ((System.EventHandler)(System.Delegate.Remove(this.zoomedHandler, value)));
             }
         }
         
@@ -729,11 +729,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler CharFormatChange {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.r = ((System.EventHandler)(System.Delegate.Combine(this.r, value)));
+                this.charFormatChangeHandler = ((System.EventHandler)(System.Delegate.Combine(this.charFormatChangeHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.r = ((System.EventHandler)(System.Delegate.Remove(this.r, value)));
+                this.charFormatChangeHandler = ((System.EventHandler)(System.Delegate.Remove(this.charFormatChangeHandler, value)));
             }
         }
         
@@ -743,11 +743,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler PageFormatChange {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.s = ((System.EventHandler)(System.Delegate.Combine(this.s, value)));
+                this.pageFormatChangeHandler = ((System.EventHandler)(System.Delegate.Combine(this.pageFormatChangeHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.s = ((System.EventHandler)(System.Delegate.Remove(this.s, value)));
+                this.pageFormatChangeHandler = ((System.EventHandler)(System.Delegate.Remove(this.pageFormatChangeHandler, value)));
             }
         }
         
@@ -757,11 +757,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler ParagraphChange {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.t = ((System.EventHandler)(System.Delegate.Combine(this.t, value)));
+                this.paragraphChangeHandler = ((System.EventHandler)(System.Delegate.Combine(this.paragraphChangeHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.t = ((System.EventHandler)(System.Delegate.Remove(this.t, value)));
+                this.paragraphChangeHandler = ((System.EventHandler)(System.Delegate.Remove(this.paragraphChangeHandler, value)));
             }
         }
         
@@ -771,11 +771,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler ParagraphFormatChange {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.u = ((System.EventHandler)(System.Delegate.Combine(this.u, value)));
+                this.paragraphFormatChangeHandler = ((System.EventHandler)(System.Delegate.Combine(this.paragraphFormatChangeHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.u = ((System.EventHandler)(System.Delegate.Remove(this.u, value)));
+                this.paragraphFormatChangeHandler = ((System.EventHandler)(System.Delegate.Remove(this.paragraphFormatChangeHandler, value)));
             }
         }
         
@@ -787,11 +787,11 @@ namespace AxTx4oleLib {
             add {
                 // The caret notifications each use a separate field. Subscribing to one of them
                 // does not subscribe to any of the others.
-                this.v = ((System.EventHandler)(System.Delegate.Combine(this.v, value)));
+                this.caretOutHandler = ((System.EventHandler)(System.Delegate.Combine(this.caretOutHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.v = ((System.EventHandler)(System.Delegate.Remove(this.v, value)));
+                this.caretOutHandler = ((System.EventHandler)(System.Delegate.Remove(this.caretOutHandler, value)));
             }
         }
         
@@ -801,11 +801,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler CaretOutLeft {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.w = ((System.EventHandler)(System.Delegate.Combine(this.w, value)));
+                this.caretOutLeftHandler = ((System.EventHandler)(System.Delegate.Combine(this.caretOutLeftHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.w = ((System.EventHandler)(System.Delegate.Remove(this.w, value)));
+                this.caretOutLeftHandler = ((System.EventHandler)(System.Delegate.Remove(this.caretOutLeftHandler, value)));
             }
         }
         
@@ -817,11 +817,11 @@ namespace AxTx4oleLib {
             add {
                 // The field name skips some letters in the sequence. Event to field pairing goes
                 // by the code shown, not by alphabetical order.
-                this.z = ((System.EventHandler)(System.Delegate.Combine(this.z, value)));
+                this.caretOutTopHandler = ((System.EventHandler)(System.Delegate.Combine(this.caretOutTopHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.z = ((System.EventHandler)(System.Delegate.Remove(this.z, value)));
+                this.caretOutTopHandler = ((System.EventHandler)(System.Delegate.Remove(this.caretOutTopHandler, value)));
             }
         }
         
@@ -833,11 +833,11 @@ namespace AxTx4oleLib {
             add {
                 // Field names continue with two letters after the single letters run out. Each
                 // event still maps to exactly one field.
-                this.aa = ((System.EventHandler)(System.Delegate.Combine(this.aa, value)));
+                this.caretOutRightHandler = ((System.EventHandler)(System.Delegate.Combine(this.caretOutRightHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.aa = ((System.EventHandler)(System.Delegate.Remove(this.aa, value)));
+                this.caretOutRightHandler = ((System.EventHandler)(System.Delegate.Remove(this.caretOutRightHandler, value)));
             }
         }
         
@@ -847,11 +847,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler CaretOutBottom {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.ab = ((System.EventHandler)(System.Delegate.Combine(this.ab, value)));
+                this.caretOutBottomHandler = ((System.EventHandler)(System.Delegate.Combine(this.caretOutBottomHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.ab = ((System.EventHandler)(System.Delegate.Remove(this.ab, value)));
+                this.caretOutBottomHandler = ((System.EventHandler)(System.Delegate.Remove(this.caretOutBottomHandler, value)));
             }
         }
         
@@ -861,11 +861,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler AutoScroll {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.ac = ((System.EventHandler)(System.Delegate.Combine(this.ac, value)));
+                this.autoScrollHandler = ((System.EventHandler)(System.Delegate.Combine(this.autoScrollHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.ac = ((System.EventHandler)(System.Delegate.Remove(this.ac, value)));
+                this.autoScrollHandler = ((System.EventHandler)(System.Delegate.Remove(this.autoScrollHandler, value)));
             }
         }
         
@@ -875,11 +875,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler KeyStateChange {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.ad = ((System.EventHandler)(System.Delegate.Combine(this.ad, value)));
+                this.keyStateChangeHandler = ((System.EventHandler)(System.Delegate.Combine(this.keyStateChangeHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.ad = ((System.EventHandler)(System.Delegate.Remove(this.ad, value)));
+                this.keyStateChangeHandler = ((System.EventHandler)(System.Delegate.Remove(this.keyStateChangeHandler, value)));
             }
         }
         
@@ -891,11 +891,11 @@ namespace AxTx4oleLib {
             add {
                 // Handlers run in the order they were added, because Combine appends to the
                 // invocation list.
-                this.ae = ((_DTX4OLEEvents_ViewClickedEventHandler)(System.Delegate.Combine(this.ae, value)));
+                this.viewClickedHandler = ((_DTX4OLEEvents_ViewClickedEventHandler)(System.Delegate.Combine(this.viewClickedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.ae = ((_DTX4OLEEvents_ViewClickedEventHandler)(System.Delegate.Remove(this.ae, value)));
+                this.viewClickedHandler = ((_DTX4OLEEvents_ViewClickedEventHandler)(System.Delegate.Remove(this.viewClickedHandler, value)));
             }
         }
         
@@ -905,11 +905,11 @@ namespace AxTx4oleLib {
         public event _DTX4OLEEvents_ViewWordDblClickedEventHandler ViewWordDblClicked {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.af = ((_DTX4OLEEvents_ViewWordDblClickedEventHandler)(System.Delegate.Combine(this.af, value)));
+                this.viewWordDblClickedHandler = ((_DTX4OLEEvents_ViewWordDblClickedEventHandler)(System.Delegate.Combine(this.viewWordDblClickedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.af = ((_DTX4OLEEvents_ViewWordDblClickedEventHandler)(System.Delegate.Remove(this.af, value)));
+                this.viewWordDblClickedHandler = ((_DTX4OLEEvents_ViewWordDblClickedEventHandler)(System.Delegate.Remove(this.viewWordDblClickedHandler, value)));
             }
         }
         
@@ -919,11 +919,11 @@ namespace AxTx4oleLib {
         public event _DTX4OLEEvents_TableCreatedEventHandler TableCreated {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.ag = ((_DTX4OLEEvents_TableCreatedEventHandler)(System.Delegate.Combine(this.ag, value)));
+                this.tableCreatedHandler = ((_DTX4OLEEvents_TableCreatedEventHandler)(System.Delegate.Combine(this.tableCreatedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.ag = ((_DTX4OLEEvents_TableCreatedEventHandler)(System.Delegate.Remove(this.ag, value)));
+                this.tableCreatedHandler = ((_DTX4OLEEvents_TableCreatedEventHandler)(System.Delegate.Remove(this.tableCreatedHandler, value)));
             }
         }
         
@@ -933,11 +933,11 @@ namespace AxTx4oleLib {
         public event _DTX4OLEEvents_TableDeletedEventHandler TableDeleted {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.ah = ((_DTX4OLEEvents_TableDeletedEventHandler)(System.Delegate.Combine(this.ah, value)));
+                this.tableDeletedHandler = ((_DTX4OLEEvents_TableDeletedEventHandler)(System.Delegate.Combine(this.tableDeletedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.ah = ((_DTX4OLEEvents_TableDeletedEventHandler)(System.Delegate.Remove(this.ah, value)));
+                this.tableDeletedHandler = ((_DTX4OLEEvents_TableDeletedEventHandler)(System.Delegate.Remove(this.tableDeletedHandler, value)));
             }
         }
         
@@ -947,11 +947,11 @@ namespace AxTx4oleLib {
         public event _DTX4OLEEvents_HeaderFooterActivatedEventHandler HeaderFooterActivated {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.ai = ((_DTX4OLEEvents_HeaderFooterActivatedEventHandler)(System.Delegate.Combine(this.ai, value)));
+                this.headerFooterActivatedHandler = ((_DTX4OLEEvents_HeaderFooterActivatedEventHandler)(System.Delegate.Combine(this.headerFooterActivatedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.ai = ((_DTX4OLEEvents_HeaderFooterActivatedEventHandler)(System.Delegate.Remove(this.ai, value)));
+                this.headerFooterActivatedHandler = ((_DTX4OLEEvents_HeaderFooterActivatedEventHandler)(System.Delegate.Remove(this.headerFooterActivatedHandler, value)));
             }
         }
         
@@ -961,11 +961,11 @@ namespace AxTx4oleLib {
         public event _DTX4OLEEvents_HeaderFooterDeactivatedEventHandler HeaderFooterDeactivated {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.aj = ((_DTX4OLEEvents_HeaderFooterDeactivatedEventHandler)(System.Delegate.Combine(this.aj, value)));
+                this.headerFooterDeactivatedHandler = ((_DTX4OLEEvents_HeaderFooterDeactivatedEventHandler)(System.Delegate.Combine(this.headerFooterDeactivatedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.aj = ((_DTX4OLEEvents_HeaderFooterDeactivatedEventHandler)(System.Delegate.Remove(this.aj, value)));
+                this.headerFooterDeactivatedHandler = ((_DTX4OLEEvents_HeaderFooterDeactivatedEventHandler)(System.Delegate.Remove(this.headerFooterDeactivatedHandler, value)));
             }
         }
         
@@ -975,11 +975,11 @@ namespace AxTx4oleLib {
         public event _DTX4OLEEvents_FieldLinkClickedEventHandler FieldLinkClicked {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.ak = ((_DTX4OLEEvents_FieldLinkClickedEventHandler)(System.Delegate.Combine(this.ak, value)));
+                this.fieldLinkClickedHandler = ((_DTX4OLEEvents_FieldLinkClickedEventHandler)(System.Delegate.Combine(this.fieldLinkClickedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.ak = ((_DTX4OLEEvents_FieldLinkClickedEventHandler)(System.Delegate.Remove(this.ak, value)));
+                this.fieldLinkClickedHandler = ((_DTX4OLEEvents_FieldLinkClickedEventHandler)(System.Delegate.Remove(this.fieldLinkClickedHandler, value)));
             }
         }
         
@@ -989,11 +989,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler StyleListChanged {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.al = ((System.EventHandler)(System.Delegate.Combine(this.al, value)));
+                this.styleListChangedHandler = ((System.EventHandler)(System.Delegate.Combine(this.styleListChangedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.al = ((System.EventHandler)(System.Delegate.Remove(this.al, value)));
+                this.styleListChangedHandler = ((System.EventHandler)(System.Delegate.Remove(this.styleListChangedHandler, value)));
             }
         }
         
@@ -1003,11 +1003,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler StyleChangedEvent {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.am = ((System.EventHandler)(System.Delegate.Combine(this.am, value)));
+                this.styleChangedEventHandler = ((System.EventHandler)(System.Delegate.Combine(this.styleChangedEventHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.am = ((System.EventHandler)(System.Delegate.Remove(this.am, value)));
+                this.styleChangedEventHandler = ((System.EventHandler)(System.Delegate.Remove(this.styleChangedEventHandler, value)));
             }
         }
         
@@ -1017,11 +1017,11 @@ namespace AxTx4oleLib {
         public event System.EventHandler TableFormatChanged {
             [MethodImpl(MethodImplOptions.Synchronized)]
             add {
-                this.an = ((System.EventHandler)(System.Delegate.Combine(this.an, value)));
+                this.tableFormatChangedHandler = ((System.EventHandler)(System.Delegate.Combine(this.tableFormatChangedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.an = ((System.EventHandler)(System.Delegate.Remove(this.an, value)));
+                this.tableFormatChangedHandler = ((System.EventHandler)(System.Delegate.Remove(this.tableFormatChangedHandler, value)));
             }
         }
         
@@ -1033,11 +1033,11 @@ namespace AxTx4oleLib {
             add {
                 // Like every proxy here, a failing handler is not caught by these accessors.
                 // Exception handling while raising is the raiser's concern.
-                this.ao = ((_DTX4OLEEvents_XMLNotWellFormedEventHandler)(System.Delegate.Combine(this.ao, value)));
+                this.xmlNotWellFormedHandler = ((_DTX4OLEEvents_XMLNotWellFormedEventHandler)(System.Delegate.Combine(this.xmlNotWellFormedHandler, value)));
             }
             [MethodImpl(MethodImplOptions.Synchronized)]
             remove {
-                this.ao = ((_DTX4OLEEvents_XMLNotWellFormedEventHandler)(System.Delegate.Remove(this.ao, value)));
+                this.xmlNotWellFormedHandler = ((_DTX4OLEEvents_XMLNotWellFormedEventHandler)(System.Delegate.Remove(this.xmlNotWellFormedHandler, value)));
             }
         }
         #endregion

@@ -15,81 +15,81 @@ namespace AxTx4oleLib {
         
         private System.Windows.Forms.AxHost.ConnectionPointCookie cookie;
         
-        private _DTX4OLEEvents_ObjectRightClickedEventHandler a;
+        private _DTX4OLEEvents_ObjectRightClickedEventHandler objectRightClickedHandler;
         
-        private _DTX4OLEEvents_TextFrameActivatedEventHandler b;
+        private _DTX4OLEEvents_TextFrameActivatedEventHandler textFrameActivatedHandler;
         
-        private _DTX4OLEEvents_TextFrameDeactivatedEventHandler c;
+        private _DTX4OLEEvents_TextFrameDeactivatedEventHandler textFrameDeactivatedHandler;
         
-        private System.EventHandler d;
+        private System.EventHandler pageChangedHandler;
         
-        private System.EventHandler f;
+        private System.EventHandler sectionChangedHandler;
         
-        private _DTX4OLEEvents_SpellCheckTextEventHandler g;
+        private _DTX4OLEEvents_SpellCheckTextEventHandler spellCheckTextHandler;
         
-        private _DTX4OLEEvents_ContextMenuOpeningEventHandler h;
+        private _DTX4OLEEvents_ContextMenuOpeningEventHandler contextMenuOpeningHandler;
         
-        private _DTX4OLEEvents_ObjectSetDataEventHandler i;
+        private _DTX4OLEEvents_ObjectSetDataEventHandler objectSetDataHandler;
         
-        private _DTX4OLEEvents_ObjectGethWndEventHandler j;
+        private _DTX4OLEEvents_ObjectGethWndEventHandler objectGethWndHandler;
         
-        private _DTX4OLEEvents_ObjectScrollOutEventHandler k;
+        private _DTX4OLEEvents_ObjectScrollOutEventHandler objectScrollOutHandler;
         
-        private System.EventHandler l;
+        private System.EventHandler autoLinkHandler;
         
-        private _DTX4OLEEvents_FieldEnteredEventHandler m;
+        private _DTX4OLEEvents_FieldEnteredEventHandler fieldEnteredHandler;
         
-        private _DTX4OLEEvents_FieldLeftEventHandler n;
+        private _DTX4OLEEvents_FieldLeftEventHandler fieldLeftHandler;
         
-        private System.EventHandler o;
+        private System.EventHandler hExpandHandler;
         
-        private System.EventHandler p;
+        private System.EventHandler vExpandHandler;
         
-        private System.EventHandler q;
+        private System.EventHandler zoomedHandler;
         
-        private System.EventHandler r;
+        private System.EventHandler charFormatChangeHandler;
         
-        private System.EventHandler s;
+        private System.EventHandler pageFormatChangeHandler;
         
-        private System.EventHandler t;
+        private System.EventHandler paragraphChangeHandler;
         
-        private System.EventHandler u;
+        private System.EventHandler paragraphFormatChangeHandler;
         
-        private System.EventHandler v;
+        private System.EventHandler caretOutHandler;
         
-        private System.EventHandler w;
+        private System.EventHandler caretOutLeftHandler;
         
-        private System.EventHandler z;
+        private System.EventHandler caretOutTopHandler;
         
-        private System.EventHandler aa;
+        private System.EventHandler caretOutRightHandler;
         
-        private System.EventHandler ab;
+        private System.EventHandler caretOutBottomHandler;
         
-        private System.EventHandler ac;
+        private System.EventHandler autoScrollHandler;
         
-        private System.EventHandler ad;
+        private System.EventHandler keyStateChangeHandler;
         
-        private _DTX4OLEEvents_ViewClickedEventHandler ae;
+        private _DTX4OLEEvents_ViewClickedEventHandler viewClickedHandler;
         
-        private _DTX4OLEEvents_ViewWordDblClickedEventHandler af;
+        private _DTX4OLEEvents_ViewWordDblClickedEventHandler viewWordDblClickedHandler;
         
-        private _DTX4OLEEvents_TableCreatedEventHandler ag;
+        private _DTX4OLEEvents_TableCreatedEventHandler tableCreatedHandler;
         
-        private _DTX4OLEEvents_TableDeletedEventHandler ah;
+        private _DTX4OLEEvents_TableDeletedEventHandler tableDeletedHandler;
         
-        private _DTX4OLEEvents_HeaderFooterActivatedEventHandler ai;
+        private _DTX4OLEEvents_HeaderFooterActivatedEventHandler headerFooterActivatedHandler;
         
-        private _DTX4OLEEvents_HeaderFooterDeactivatedEventHandler aj;
+        private _DTX4OLEEvents_HeaderFooterDeactivatedEventHandler headerFooterDeactivatedHandler;
         
-        private _DTX4OLEEvents_FieldLinkClickedEventHandler ak;
+        private _DTX4OLEEvents_FieldLinkClickedEventHandler fieldLinkClickedHandler;
         
-        private System.EventHandler al;
+        private System.EventHandler styleListChangedHandler;
         
-        private System.EventHandler am;
+        private System.EventHandler styleChangedEventHandler;
         
-        private System.EventHandler an;
+        private System.EventHandler tableFormatChangedHandler;
         
-        private _DTX4OLEEvents_XMLNotWellFormedEventHandler ao;
+        private _DTX4OLEEvents_XMLNotWellFormedEventHandler xmlNotWellFormedHandler;
         
         /// <summary>
         /// The class id is made here: the control's registered one is not in this repository.
@@ -439,230 +439,230 @@ namespace AxTx4oleLib {
         }
         
         internal void RaiseOnObjectRightClicked(object sender, _DTX4OLEEvents_ObjectRightClickedEvent e) {
-            if ((this.a != null)) {
-                this.a(sender, e);
+            if ((this.objectRightClickedHandler != null)) {
+                this.objectRightClickedHandler(sender, e);
             }
         }
         
         internal void RaiseOnTextFrameActivated(object sender, _DTX4OLEEvents_TextFrameActivatedEvent e) {
-            if ((this.b != null)) {
-                this.b(sender, e);
+            if ((this.textFrameActivatedHandler != null)) {
+                this.textFrameActivatedHandler(sender, e);
             }
         }
         
         internal void RaiseOnTextFrameDeactivated(object sender, _DTX4OLEEvents_TextFrameDeactivatedEvent e) {
-            if ((this.c != null)) {
-                this.c(sender, e);
+            if ((this.textFrameDeactivatedHandler != null)) {
+                this.textFrameDeactivatedHandler(sender, e);
             }
         }
         
         internal void RaiseOnPageChanged(object sender, System.EventArgs e) {
-            if ((this.d != null)) {
-                this.d(sender, e);
+            if ((this.pageChangedHandler != null)) {
+                this.pageChangedHandler(sender, e);
             }
         }
         
         internal void RaiseOnSectionChanged(object sender, System.EventArgs e) {
-            if ((this.f != null)) {
-                this.f(sender, e);
+            if ((this.sectionChangedHandler != null)) {
+                this.sectionChangedHandler(sender, e);
             }
         }
         
         internal void RaiseOnSpellCheckText(object sender, _DTX4OLEEvents_SpellCheckTextEvent e) {
-            if ((this.g != null)) {
-                this.g(sender, e);
+            if ((this.spellCheckTextHandler != null)) {
+                this.spellCheckTextHandler(sender, e);
             }
         }
         
         internal void RaiseOnContextMenuOpening(object sender, _DTX4OLEEvents_ContextMenuOpeningEvent e) {
-            if ((this.h != null)) {
-                this.h(sender, e);
+            if ((this.contextMenuOpeningHandler != null)) {
+                this.contextMenuOpeningHandler(sender, e);
             }
         }
         
         internal void RaiseOnObjectSetData(object sender, _DTX4OLEEvents_ObjectSetDataEvent e) {
-            if ((this.i != null)) {
-                this.i(sender, e);
+            if ((this.objectSetDataHandler != null)) {
+                this.objectSetDataHandler(sender, e);
             }
         }
         
         internal void RaiseOnObjectGethWnd(object sender, _DTX4OLEEvents_ObjectGethWndEvent e) {
-            if ((this.j != null)) {
-                this.j(sender, e);
+            if ((this.objectGethWndHandler != null)) {
+                this.objectGethWndHandler(sender, e);
             }
         }
         
         internal void RaiseOnObjectScrollOut(object sender, _DTX4OLEEvents_ObjectScrollOutEvent e) {
-            if ((this.k != null)) {
-                this.k(sender, e);
+            if ((this.objectScrollOutHandler != null)) {
+                this.objectScrollOutHandler(sender, e);
             }
         }
         
         internal void RaiseOnAutoLink(object sender, System.EventArgs e) {
-            if ((this.l != null)) {
-                this.l(sender, e);
+            if ((this.autoLinkHandler != null)) {
+                this.autoLinkHandler(sender, e);
             }
         }
         
         internal void RaiseOnFieldEntered(object sender, _DTX4OLEEvents_FieldEnteredEvent e) {
-            if ((this.m != null)) {
-                this.m(sender, e);
+            if ((this.fieldEnteredHandler != null)) {
+                this.fieldEnteredHandler(sender, e);
             }
         }
         
         internal void RaiseOnFieldLeft(object sender, _DTX4OLEEvents_FieldLeftEvent e) {
-            if ((this.n != null)) {
-                this.n(sender, e);
+            if ((this.fieldLeftHandler != null)) {
+                this.fieldLeftHandler(sender, e);
             }
         }
         
         internal void RaiseOnHExpand(object sender, System.EventArgs e) {
-            if ((this.o != null)) {
-                this.o(sender, e);
+            if ((this.hExpandHandler != null)) {
+                this.hExpandHandler(sender, e);
             }
         }
         
         internal void RaiseOnVExpand(object sender, System.EventArgs e) {
-            if ((this.p != null)) {
-                this.p(sender, e);
+            if ((this.vExpandHandler != null)) {
+                this.vExpandHandler(sender, e);
             }
         }
         
         internal void RaiseOnZoomed(object sender, System.EventArgs e) {
-            if ((this.q != null)) {
-                this.q(sender, e);
+            if ((this.zoomedHandler != null)) {
+                this.zoomedHandler(sender, e);
             }
         }
         
         internal void RaiseOnCharFormatChange(object sender, System.EventArgs e) {
-            if ((this.r != null)) {
-                this.r(sender, e);
+            if ((this.charFormatChangeHandler != null)) {
+                this.charFormatChangeHandler(sender, e);
             }
         }
         
         internal void RaiseOnPageFormatChange(object sender, System.EventArgs e) {
-            if ((this.s != null)) {
-                this.s(sender, e);
+            if ((this.pageFormatChangeHandler != null)) {
+                this.pageFormatChangeHandler(sender, e);
             }
         }
         
         internal void RaiseOnParagraphChange(object sender, System.EventArgs e) {
-            if ((this.t != null)) {
-                this.t(sender, e);
+            if ((this.paragraphChangeHandler != null)) {
+                this.paragraphChangeHandler(sender, e);
             }
         }
         
         internal void RaiseOnParagraphFormatChange(object sender, System.EventArgs e) {
-            if ((this.u != null)) {
-                this.u(sender, e);
+            if ((this.paragraphFormatChangeHandler != null)) {
+                this.paragraphFormatChangeHandler(sender, e);
             }
         }
         
         internal void RaiseOnCaretOut(object sender, System.EventArgs e) {
-            if ((this.v != null)) {
-                this.v(sender, e);
+            if ((this.caretOutHandler != null)) {
+                this.caretOutHandler(sender, e);
             }
         }
         
         internal void RaiseOnCaretOutLeft(object sender, System.EventArgs e) {
-            if ((this.w != null)) {
-                this.w(sender, e);
+            if ((this.caretOutLeftHandler != null)) {
+                this.caretOutLeftHandler(sender, e);
             }
         }
         
         internal void RaiseOnCaretOutTop(object sender, System.EventArgs e) {
-            if ((this.z != null)) {
-                this.z(sender, e);
+            if ((this.caretOutTopHandler != null)) {
+                this.caretOutTopHandler(sender, e);
             }
         }
         
         internal void RaiseOnCaretOutRight(object sender, System.EventArgs e) {
-            if ((this.aa != null)) {
-                this.aa(sender, e);
+            if ((this.caretOutRightHandler != null)) {
+                this.caretOutRightHandler(sender, e);
             }
         }
         
         internal void RaiseOnCaretOutBottom(object sender, System.EventArgs e) {
-            if ((this.ab != null)) {
-                this.ab(sender, e);
+            if ((this.caretOutBottomHandler != null)) {
+                this.caretOutBottomHandler(sender, e);
             }
         }
         
         internal void RaiseOnAutoScroll(object sender, System.EventArgs e) {
-            if ((this.ac != null)) {
-                this.ac(sender, e);
+            if ((this.autoScrollHandler != null)) {
+                this.autoScrollHandler(sender, e);
             }
         }
         
         internal void RaiseOnKeyStateChange(object sender, System.EventArgs e) {
-            if ((this.ad != null)) {
-                this.ad(sender, e);
+            if ((this.keyStateChangeHandler != null)) {
+                this.keyStateChangeHandler(sender, e);
             }
         }
         
         internal void RaiseOnViewClicked(object sender, _DTX4OLEEvents_ViewClickedEvent e) {
-            if ((this.ae != null)) {
-                this.ae(sender, e);
+            if ((this.viewClickedHandler != null)) {
+                this.viewClickedHandler(sender, e);
             }
         }
         
         internal void RaiseOnViewWordDblClicked(object sender, _DTX4OLEEvents_ViewWordDblClickedEvent e) {
-            if ((this.af != null)) {
-                this.af(sender, e);
+            if ((this.viewWordDblClickedHandler != null)) {
+                this.viewWordDblClickedHandler(sender, e);
             }
         }
         
         internal void RaiseOnTableCreated(object sender, _DTX4OLEEvents_TableCreatedEvent e) {
-            if ((this.ag != null)) {
-                this.ag(sender, e);
+            if ((this.tableCreatedHandler != null)) {
+                this.tableCreatedHandler(sender, e);
             }
         }
         
         internal void RaiseOnTableDeleted(object sender, _DTX4OLEEvents_TableDeletedEvent e) {
-            if ((this.ah != null)) {
-                this.ah(sender, e);
+            if ((this.tableDeletedHandler != null)) {
+                this.tableDeletedHandler(sender, e);
             }
         }
         
         internal void RaiseOnHeaderFooterActivated(object sender, _DTX4OLEEvents_HeaderFooterActivatedEvent e) {
-            if ((this.ai != null)) {
-                this.ai(sender, e);
+            if ((this.headerFooterActivatedHandler != null)) {
+                this.headerFooterActivatedHandler(sender, e);
             }
         }
         
         internal void RaiseOnHeaderFooterDeactivated(object sender, _DTX4OLEEvents_HeaderFooterDeactivatedEvent e) {
-            if ((this.aj != null)) {
-                this.aj(sender, e);
+            if ((this.headerFooterDeactivatedHandler != null)) {
+                this.headerFooterDeactivatedHandler(sender, e);
             }
         }
         
         internal void RaiseOnFieldLinkClicked(object sender, _DTX4OLEEvents_FieldLinkClickedEvent e) {
-            if ((this.ak != null)) {
-                this.ak(sender, e);
+            if ((this.fieldLinkClickedHandler != null)) {
+                this.fieldLinkClickedHandler(sender, e);
             }
         }
         
         internal void RaiseOnStyleListChanged(object sender, System.EventArgs e) {
-            if ((this.al != null)) {
-                this.al(sender, e);
+            if ((this.styleListChangedHandler != null)) {
+                this.styleListChangedHandler(sender, e);
             }
         }
         
         internal void RaiseOnStyleChangedEvent(object sender, System.EventArgs e) {
-            if ((this.am != null)) {
-                this.am(sender, e);
+            if ((this.styleChangedEventHandler != null)) {
+                this.styleChangedEventHandler(sender, e);
             }
         }
         
         internal void RaiseOnTableFormatChanged(object sender, System.EventArgs e) {
-            if ((this.an != null)) {
-                this.an(sender, e);
+            if ((this.tableFormatChangedHandler != null)) {
+                this.tableFormatChangedHandler(sender, e);
             }
         }
         
         internal void RaiseOnXMLNotWellFormed(object sender, _DTX4OLEEvents_XMLNotWellFormedEvent e) {
-            if ((this.ao != null)) {
-                this.ao(sender, e);
+            if ((this.xmlNotWellFormedHandler != null)) {
+                this.xmlNotWellFormedHandler(sender, e);
             }
         }
         
