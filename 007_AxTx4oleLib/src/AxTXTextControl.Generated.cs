@@ -158,7 +158,7 @@ namespace AxTx4oleLib {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("get_LoadSaveAttribute", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            object returnValue = ((object)(this.ocx.get_LoadSaveAttribute(attribute)));
+            object returnValue = this.ocx.get_LoadSaveAttribute(attribute);
             return returnValue;
         }
         
@@ -177,7 +177,7 @@ namespace AxTx4oleLib {
             System.Type type = typeof(Tx4oleLib._DTX4OLE);
             System.Reflection.MethodInfo method = type.GetMethod("Save");
             args = new object[] {
-                    ((object)(fileName)),
+                    fileName,
                     offset,
                     format,
                     System.Reflection.Missing.Value};
@@ -195,7 +195,7 @@ namespace AxTx4oleLib {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SaveToMemory", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            object returnValue = ((object)(this.ocx.SaveToMemory(format, option)));
+            object returnValue = this.ocx.SaveToMemory(format, option);
             return returnValue;
         }
         

@@ -50,14 +50,14 @@ namespace AxTx4oleLib
 			// NullReferenceException.
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("SectionSelect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.SectionSelect(number);
+			bool ret = ocx.SectionSelect(number);
 			return ret;
 		}
 		public virtual bool Paste(System.Int16 format)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("Paste", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.Paste(format);
+			bool ret = ocx.Paste(format);
 			return ret;
 		}
 		public virtual int Append(string fileName)
@@ -72,7 +72,7 @@ namespace AxTx4oleLib
 			System.Reflection.MethodInfo method = type.GetMethod("Append");
 			// The array holds exactly four entries, one per parameter of _DTX4OLE.Append: the file
 			// name and then offset, format and append settings left missing.
-			args = new object[] { (object)fileName, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value };
+			args = new object[] { fileName, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value };
 			// MethodInfo.Invoke wraps any error raised by the control in a
 			// TargetInvocationException, so callers of this overload see a different exception
 			// type than callers of the four-argument overload.
@@ -86,7 +86,7 @@ namespace AxTx4oleLib
 			// This overload passes offset, format and appendSettings through unchanged, so a
 			// caller that wants the control's default for one of them has to pass Missing.Value
 			// itself.
-			int ret = (int)ocx.Append(fileName, offset, format, appendSettings);
+			int ret = ocx.Append(fileName, offset, format, appendSettings);
 			return ret;
 		}
 		public virtual bool AppendFromMemory(object dataBuffer)
@@ -100,7 +100,7 @@ namespace AxTx4oleLib
 			System.Reflection.MethodInfo method = type.GetMethod("AppendFromMemory");
 			// Three entries, matching the buffer, format and append-settings parameters of
 			// AppendFromMemory.
-			args = new object[] { (object)dataBuffer, System.Reflection.Missing.Value, System.Reflection.Missing.Value };
+			args = new object[] { dataBuffer, System.Reflection.Missing.Value, System.Reflection.Missing.Value };
 			bool ret = (bool)method.Invoke(ocx, args);
 			return ret;
 		}
@@ -108,7 +108,7 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("AppendFromMemory", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.AppendFromMemory(dataBuffer, format, appendSettings);
+			bool ret = ocx.AppendFromMemory(dataBuffer, format, appendSettings);
 			return ret;
 		}
 		public virtual object GetCharRect(int @char)
@@ -118,21 +118,21 @@ namespace AxTx4oleLib
 			// The rectangle is returned as an untyped object exactly as the control supplies it,
 			// and the caller has to unpack it; GetCaretRect, GetLineRect and GetTextExtent behave
 			// the same way.
-			object ret = (object)ocx.GetCharRect(@char);
+			object ret = ocx.GetCharRect(@char);
 			return ret;
 		}
 		public virtual object GetCaretRect()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("GetCaretRect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			object ret = (object)ocx.GetCaretRect();
+			object ret = ocx.GetCaretRect();
 			return ret;
 		}
 		public virtual bool ParagraphSelect(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("ParagraphSelect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.ParagraphSelect(number);
+			bool ret = ocx.ParagraphSelect(number);
 			return ret;
 		}
 		public virtual void InsertSymbolDialog()
@@ -153,7 +153,7 @@ namespace AxTx4oleLib
 				throw new AxHost.InvalidActiveXStateException("ObjectGetFromUserId", AxHost.ActiveXInvokeKind.MethodInvoke);
 			// The user identifier is an int but the object identifier returned is an Int16, so the
 			// two id spaces have different ranges.
-			System.Int16 ret = (System.Int16)ocx.ObjectGetFromUserId(objectUserId);
+			System.Int16 ret = ocx.ObjectGetFromUserId(objectUserId);
 			return ret;
 		}
 		public virtual System.Drawing.Color get_DisplayColor(Tx4oleLib.TextControlColor index)
@@ -163,10 +163,10 @@ namespace AxTx4oleLib
 			// The control returns the color as an unsigned OLE color value; it is reinterpreted as
 			// int because ColorTranslator.FromOle takes an int, and values above Int32.MaxValue
 			// wrap to negative numbers without loss of bits.
-			System.UInt32 ret = (System.UInt32)ocx.get_DisplayColor(index);
+			System.UInt32 ret = ocx.get_DisplayColor(index);
 			// FromOle maps the OLE value to a Color and also resolves values that name system
 			// colors.
-			return (System.Drawing.Color)System.Drawing.ColorTranslator.FromOle((int)ret);
+			return System.Drawing.ColorTranslator.FromOle((int)ret);
 		}
 		public virtual void set_DisplayColor(Tx4oleLib.TextControlColor index, System.UInt32 param0)
 		{
@@ -181,28 +181,28 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("GrowFont", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.GrowFont();
+			bool ret = ocx.GrowFont();
 			return ret;
 		}
 		public virtual bool ShrinkFont()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("ShrinkFont", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.ShrinkFont();
+			bool ret = ocx.ShrinkFont();
 			return ret;
 		}
 		public virtual bool IncreaseIndent()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("IncreaseIndent", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.IncreaseIndent();
+			bool ret = ocx.IncreaseIndent();
 			return ret;
 		}
 		public virtual bool DecreaseIndent()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("DecreaseIndent", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.DecreaseIndent();
+			bool ret = ocx.DecreaseIndent();
 			return ret;
 		}
 		/// <summary>
@@ -213,14 +213,14 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_MisspelledWordStart", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = (int)ocx.get_MisspelledWordStart(number);
+			int ret = ocx.get_MisspelledWordStart(number);
 			return ret;
 		}
 		public virtual int get_MisspelledWordLength(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_MisspelledWordLength", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = (int)ocx.get_MisspelledWordLength(number);
+			int ret = ocx.get_MisspelledWordLength(number);
 			return ret;
 		}
 		public virtual bool MisspelledWordDelete(int number, string correctedText)
@@ -228,28 +228,28 @@ namespace AxTx4oleLib
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("MisspelledWordDelete", AxHost.ActiveXInvokeKind.MethodInvoke);
 			// The correctedText argument is passed on to the control as given.
-			bool ret = (bool)ocx.MisspelledWordDelete(number, correctedText);
+			bool ret = ocx.MisspelledWordDelete(number, correctedText);
 			return ret;
 		}
 		public virtual object get_PageImage(int number, Tx4oleLib.PictureContentConstants content)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_PageImage", AxHost.ActiveXInvokeKind.MethodInvoke);
-			object ret = (object)ocx.get_PageImage(number, content);
+			object ret = ocx.get_PageImage(number, content);
 			return ret;
 		}
 		public virtual bool TableMergeCells()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableMergeCells", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.TableMergeCells();
+			bool ret = ocx.TableMergeCells();
 			return ret;
 		}
 		public virtual bool TableSplitCells()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableSplitCells", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.TableSplitCells();
+			bool ret = ocx.TableSplitCells();
 			return ret;
 		}
 		/// <summary>
@@ -260,7 +260,7 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_TableCellData", AxHost.ActiveXInvokeKind.MethodInvoke);
-			string ret = (string)ocx.get_TableCellData(tableId, row, column);
+			string ret = ocx.get_TableCellData(tableId, row, column);
 			return ret;
 		}
 		public virtual void set_TableCellData(System.Int16 tableId, System.Int16 row, System.Int16 column, string param0)
@@ -273,7 +273,7 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_PageBorderAttribute", AxHost.ActiveXInvokeKind.MethodInvoke);
-			object ret = (object)ocx.get_PageBorderAttribute(attribute);
+			object ret = ocx.get_PageBorderAttribute(attribute);
 			return ret;
 		}
 		public virtual void set_PageBorderAttribute(Tx4oleLib.PageBorderAttributeConstants attribute, object param0)
@@ -286,7 +286,7 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("ObjectChangeZOrder", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.ObjectChangeZOrder(zOrder);
+			bool ret = ocx.ObjectChangeZOrder(zOrder);
 			return ret;
 		}
 		public virtual System.Int16 TableInsertDialog()
@@ -308,14 +308,14 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableInsertDialog", AxHost.ActiveXInvokeKind.MethodInvoke);
-			System.Int16 ret = (System.Int16)ocx.TableInsertDialog(tableId);
+			System.Int16 ret = ocx.TableInsertDialog(tableId);
 			return ret;
 		}
 		public virtual bool PageNumberDialog(System.Int16 fieldId)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("PageNumberDialog", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.PageNumberDialog(fieldId);
+			bool ret = ocx.PageNumberDialog(fieldId);
 			return ret;
 		}
 		public virtual void PrintDialog(string docName)
@@ -328,7 +328,7 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableCellSelect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.TableCellSelect(tableId, row, column);
+			bool ret = ocx.TableCellSelect(tableId, row, column);
 			return ret;
 		}
 		public virtual System.Int16 TableFromSelection(ref int row, ref int column)
@@ -337,91 +337,91 @@ namespace AxTx4oleLib
 				throw new AxHost.InvalidActiveXStateException("TableFromSelection", AxHost.ActiveXInvokeKind.MethodInvoke);
 			// row and column are passed by reference and come back filled in by the control, so
 			// their values on entry should not be relied on after the call.
-			System.Int16 ret = (System.Int16)ocx.TableFromSelection(ref row, ref column);
+			System.Int16 ret = ocx.TableFromSelection(ref row, ref column);
 			return ret;
 		}
 		public virtual bool TableDelete(System.Int16 tableId)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableDelete", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.TableDelete(tableId);
+			bool ret = ocx.TableDelete(tableId);
 			return ret;
 		}
 		public virtual bool LocaleDialog()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("LocaleDialog", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.LocaleDialog();
+			bool ret = ocx.LocaleDialog();
 			return ret;
 		}
 		public virtual bool ChangeTextDirection(Tx4oleLib.TextDirectionConstants textDirection)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("ChangeTextDirection", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.ChangeTextDirection(textDirection);
+			bool ret = ocx.ChangeTextDirection(textDirection);
 			return ret;
 		}
 		public virtual bool TableSelectCells(System.Int16 tableId, int startRow, int startColumn, int endRow, int endColumn)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableSelectCells", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.TableSelectCells(tableId, startRow, startColumn, endRow, endColumn);
+			bool ret = ocx.TableSelectCells(tableId, startRow, startColumn, endRow, endColumn);
 			return ret;
 		}
 		public virtual int get_PageStart(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_PageStart", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = (int)ocx.get_PageStart(number);
+			int ret = ocx.get_PageStart(number);
 			return ret;
 		}
 		public virtual int get_PageLength(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_PageLength", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = (int)ocx.get_PageLength(number);
+			int ret = ocx.get_PageLength(number);
 			return ret;
 		}
 		public virtual bool PageSelect(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("PageSelect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = (bool)ocx.PageSelect(number);
+			bool ret = ocx.PageSelect(number);
 			return ret;
 		}
 		public virtual int get_SectionStart(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_SectionStart", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = (int)ocx.get_SectionStart(number);
+			int ret = ocx.get_SectionStart(number);
 			return ret;
 		}
 		public virtual int get_SectionLength(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_SectionLength", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = (int)ocx.get_SectionLength(number);
+			int ret = ocx.get_SectionLength(number);
 			return ret;
 		}
 		public virtual object GetLineRect(int line)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("GetLineRect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			object ret = (object)ocx.GetLineRect(line);
+			object ret = ocx.GetLineRect(line);
 			return ret;
 		}
 		public virtual object GetTextExtent()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("GetTextExtent", AxHost.ActiveXInvokeKind.MethodInvoke);
-			object ret = (object)ocx.GetTextExtent();
+			object ret = ocx.GetTextExtent();
 			return ret;
 		}
 		public virtual System.Int16 get_CaretWidth(System.Int16 caret)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_CaretWidth", AxHost.ActiveXInvokeKind.MethodInvoke);
-			System.Int16 ret = (System.Int16)ocx.get_CaretWidth(caret);
+			System.Int16 ret = ocx.get_CaretWidth(caret);
 			return ret;
 		}
 		public virtual void set_CaretWidth(System.Int16 caret, System.Int16 param0)
