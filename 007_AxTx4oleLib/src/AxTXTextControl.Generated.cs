@@ -158,8 +158,7 @@ namespace AxTx4oleLib {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("get_LoadSaveAttribute", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            object returnValue = this.ocx.get_LoadSaveAttribute(attribute);
-            return returnValue;
+            return this.ocx.get_LoadSaveAttribute(attribute);
         }
         
         public virtual void set_LoadSaveAttribute(Tx4oleLib.LoadSaveAttributeConstants attribute, object param0) {
@@ -195,8 +194,7 @@ namespace AxTx4oleLib {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SaveToMemory", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            object returnValue = this.ocx.SaveToMemory(format, option);
-            return returnValue;
+            return this.ocx.SaveToMemory(format, option);
         }
         
         protected override void CreateSink() {

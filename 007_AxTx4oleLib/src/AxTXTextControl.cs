@@ -50,15 +50,13 @@ namespace AxTx4oleLib
 			// NullReferenceException.
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("SectionSelect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.SectionSelect(number);
-			return ret;
+			return ocx.SectionSelect(number);
 		}
 		public virtual bool Paste(System.Int16 format)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("Paste", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.Paste(format);
-			return ret;
+			return ocx.Paste(format);
 		}
 		public virtual int Append(string fileName)
 		{
@@ -76,8 +74,7 @@ namespace AxTx4oleLib
 			// MethodInfo.Invoke wraps any error raised by the control in a
 			// TargetInvocationException, so callers of this overload see a different exception
 			// type than callers of the four-argument overload.
-			int ret = (int)method.Invoke(ocx, args);
-			return ret;
+			return (int)method.Invoke(ocx, args);
 		}
 		public virtual int Append(string fileName, object offset, object format, object appendSettings)
 		{
@@ -86,8 +83,7 @@ namespace AxTx4oleLib
 			// This overload passes offset, format and appendSettings through unchanged, so a
 			// caller that wants the control's default for one of them has to pass Missing.Value
 			// itself.
-			int ret = ocx.Append(fileName, offset, format, appendSettings);
-			return ret;
+			return ocx.Append(fileName, offset, format, appendSettings);
 		}
 		public virtual bool AppendFromMemory(object dataBuffer)
 		{
@@ -101,15 +97,13 @@ namespace AxTx4oleLib
 			// Three entries, matching the buffer, format and append-settings parameters of
 			// AppendFromMemory.
 			args = new object[] { dataBuffer, System.Reflection.Missing.Value, System.Reflection.Missing.Value };
-			bool ret = (bool)method.Invoke(ocx, args);
-			return ret;
+			return (bool)method.Invoke(ocx, args);
 		}
 		public virtual bool AppendFromMemory(object dataBuffer, object format, object appendSettings)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("AppendFromMemory", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.AppendFromMemory(dataBuffer, format, appendSettings);
-			return ret;
+			return ocx.AppendFromMemory(dataBuffer, format, appendSettings);
 		}
 		public virtual object GetCharRect(int @char)
 		{
@@ -118,22 +112,19 @@ namespace AxTx4oleLib
 			// The rectangle is returned as an untyped object exactly as the control supplies it,
 			// and the caller has to unpack it; GetCaretRect, GetLineRect and GetTextExtent behave
 			// the same way.
-			object ret = ocx.GetCharRect(@char);
-			return ret;
+			return ocx.GetCharRect(@char);
 		}
 		public virtual object GetCaretRect()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("GetCaretRect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			object ret = ocx.GetCaretRect();
-			return ret;
+			return ocx.GetCaretRect();
 		}
 		public virtual bool ParagraphSelect(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("ParagraphSelect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.ParagraphSelect(number);
-			return ret;
+			return ocx.ParagraphSelect(number);
 		}
 		public virtual void InsertSymbolDialog()
 		{
@@ -153,8 +144,7 @@ namespace AxTx4oleLib
 				throw new AxHost.InvalidActiveXStateException("ObjectGetFromUserId", AxHost.ActiveXInvokeKind.MethodInvoke);
 			// The user identifier is an int but the object identifier returned is an Int16, so the
 			// two id spaces have different ranges.
-			System.Int16 ret = ocx.ObjectGetFromUserId(objectUserId);
-			return ret;
+			return ocx.ObjectGetFromUserId(objectUserId);
 		}
 		public virtual System.Drawing.Color get_DisplayColor(Tx4oleLib.TextControlColor index)
 		{
@@ -181,29 +171,25 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("GrowFont", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.GrowFont();
-			return ret;
+			return ocx.GrowFont();
 		}
 		public virtual bool ShrinkFont()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("ShrinkFont", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.ShrinkFont();
-			return ret;
+			return ocx.ShrinkFont();
 		}
 		public virtual bool IncreaseIndent()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("IncreaseIndent", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.IncreaseIndent();
-			return ret;
+			return ocx.IncreaseIndent();
 		}
 		public virtual bool DecreaseIndent()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("DecreaseIndent", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.DecreaseIndent();
-			return ret;
+			return ocx.DecreaseIndent();
 		}
 		/// <summary>
 		/// get_MisspelledWordStart and get_MisspelledWordLength are indexed by the same number, so
@@ -213,44 +199,38 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_MisspelledWordStart", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = ocx.get_MisspelledWordStart(number);
-			return ret;
+			return ocx.get_MisspelledWordStart(number);
 		}
 		public virtual int get_MisspelledWordLength(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_MisspelledWordLength", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = ocx.get_MisspelledWordLength(number);
-			return ret;
+			return ocx.get_MisspelledWordLength(number);
 		}
 		public virtual bool MisspelledWordDelete(int number, string correctedText)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("MisspelledWordDelete", AxHost.ActiveXInvokeKind.MethodInvoke);
 			// The correctedText argument is passed on to the control as given.
-			bool ret = ocx.MisspelledWordDelete(number, correctedText);
-			return ret;
+			return ocx.MisspelledWordDelete(number, correctedText);
 		}
 		public virtual object get_PageImage(int number, Tx4oleLib.PictureContentConstants content)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_PageImage", AxHost.ActiveXInvokeKind.MethodInvoke);
-			object ret = ocx.get_PageImage(number, content);
-			return ret;
+			return ocx.get_PageImage(number, content);
 		}
 		public virtual bool TableMergeCells()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableMergeCells", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.TableMergeCells();
-			return ret;
+			return ocx.TableMergeCells();
 		}
 		public virtual bool TableSplitCells()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableSplitCells", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.TableSplitCells();
-			return ret;
+			return ocx.TableSplitCells();
 		}
 		/// <summary>
 		/// Table, row and column are Int16 here, while TableCellSelect and TableSelectCells take
@@ -260,8 +240,7 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_TableCellData", AxHost.ActiveXInvokeKind.MethodInvoke);
-			string ret = ocx.get_TableCellData(tableId, row, column);
-			return ret;
+			return ocx.get_TableCellData(tableId, row, column);
 		}
 		public virtual void set_TableCellData(System.Int16 tableId, System.Int16 row, System.Int16 column, string param0)
 		{
@@ -273,8 +252,7 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_PageBorderAttribute", AxHost.ActiveXInvokeKind.MethodInvoke);
-			object ret = ocx.get_PageBorderAttribute(attribute);
-			return ret;
+			return ocx.get_PageBorderAttribute(attribute);
 		}
 		public virtual void set_PageBorderAttribute(Tx4oleLib.PageBorderAttributeConstants attribute, object param0)
 		{
@@ -286,8 +264,7 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("ObjectChangeZOrder", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.ObjectChangeZOrder(zOrder);
-			return ret;
+			return ocx.ObjectChangeZOrder(zOrder);
 		}
 		public virtual System.Int16 TableInsertDialog()
 		{
@@ -301,22 +278,19 @@ namespace AxTx4oleLib
 			args = new object[] { System.Reflection.Missing.Value };
 			// The result is unboxed straight to Int16, so this cast throws if the control returns
 			// a boxed value of any other type.
-			System.Int16 ret = (System.Int16)method.Invoke(ocx, args);
-			return ret;
+			return (System.Int16)method.Invoke(ocx, args);
 		}
 		public virtual System.Int16 TableInsertDialog(object tableId)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableInsertDialog", AxHost.ActiveXInvokeKind.MethodInvoke);
-			System.Int16 ret = ocx.TableInsertDialog(tableId);
-			return ret;
+			return ocx.TableInsertDialog(tableId);
 		}
 		public virtual bool PageNumberDialog(System.Int16 fieldId)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("PageNumberDialog", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.PageNumberDialog(fieldId);
-			return ret;
+			return ocx.PageNumberDialog(fieldId);
 		}
 		public virtual void PrintDialog(string docName)
 		{
@@ -328,8 +302,7 @@ namespace AxTx4oleLib
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableCellSelect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.TableCellSelect(tableId, row, column);
-			return ret;
+			return ocx.TableCellSelect(tableId, row, column);
 		}
 		public virtual System.Int16 TableFromSelection(ref int row, ref int column)
 		{
@@ -337,92 +310,79 @@ namespace AxTx4oleLib
 				throw new AxHost.InvalidActiveXStateException("TableFromSelection", AxHost.ActiveXInvokeKind.MethodInvoke);
 			// row and column are passed by reference and come back filled in by the control, so
 			// their values on entry should not be relied on after the call.
-			System.Int16 ret = ocx.TableFromSelection(ref row, ref column);
-			return ret;
+			return ocx.TableFromSelection(ref row, ref column);
 		}
 		public virtual bool TableDelete(System.Int16 tableId)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableDelete", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.TableDelete(tableId);
-			return ret;
+			return ocx.TableDelete(tableId);
 		}
 		public virtual bool LocaleDialog()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("LocaleDialog", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.LocaleDialog();
-			return ret;
+			return ocx.LocaleDialog();
 		}
 		public virtual bool ChangeTextDirection(Tx4oleLib.TextDirectionConstants textDirection)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("ChangeTextDirection", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.ChangeTextDirection(textDirection);
-			return ret;
+			return ocx.ChangeTextDirection(textDirection);
 		}
 		public virtual bool TableSelectCells(System.Int16 tableId, int startRow, int startColumn, int endRow, int endColumn)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("TableSelectCells", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.TableSelectCells(tableId, startRow, startColumn, endRow, endColumn);
-			return ret;
+			return ocx.TableSelectCells(tableId, startRow, startColumn, endRow, endColumn);
 		}
 		public virtual int get_PageStart(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_PageStart", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = ocx.get_PageStart(number);
-			return ret;
+			return ocx.get_PageStart(number);
 		}
 		public virtual int get_PageLength(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_PageLength", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = ocx.get_PageLength(number);
-			return ret;
+			return ocx.get_PageLength(number);
 		}
 		public virtual bool PageSelect(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("PageSelect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			bool ret = ocx.PageSelect(number);
-			return ret;
+			return ocx.PageSelect(number);
 		}
 		public virtual int get_SectionStart(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_SectionStart", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = ocx.get_SectionStart(number);
-			return ret;
+			return ocx.get_SectionStart(number);
 		}
 		public virtual int get_SectionLength(int number)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_SectionLength", AxHost.ActiveXInvokeKind.MethodInvoke);
-			int ret = ocx.get_SectionLength(number);
-			return ret;
+			return ocx.get_SectionLength(number);
 		}
 		public virtual object GetLineRect(int line)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("GetLineRect", AxHost.ActiveXInvokeKind.MethodInvoke);
-			object ret = ocx.GetLineRect(line);
-			return ret;
+			return ocx.GetLineRect(line);
 		}
 		public virtual object GetTextExtent()
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("GetTextExtent", AxHost.ActiveXInvokeKind.MethodInvoke);
-			object ret = ocx.GetTextExtent();
-			return ret;
+			return ocx.GetTextExtent();
 		}
 		public virtual System.Int16 get_CaretWidth(System.Int16 caret)
 		{
 			if (ocx == null)
 				throw new AxHost.InvalidActiveXStateException("get_CaretWidth", AxHost.ActiveXInvokeKind.MethodInvoke);
-			System.Int16 ret = ocx.get_CaretWidth(caret);
-			return ret;
+			return ocx.get_CaretWidth(caret);
 		}
 		public virtual void set_CaretWidth(System.Int16 caret, System.Int16 param0)
 		{
