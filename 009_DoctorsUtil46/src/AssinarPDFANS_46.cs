@@ -219,7 +219,6 @@ namespace DoctorsUtil_46
 
                         try
                         {
-                            rsaProvider = new RSACryptoServiceProvider();
                             rsaProvider = (RSACryptoServiceProvider)rsa;
                             if (rsaProvider != null)
                             {

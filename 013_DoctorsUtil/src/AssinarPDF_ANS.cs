@@ -177,7 +177,6 @@ namespace DoctorsUtil
                             }
                             try
                             {
-                                rsaProvider = new RSACryptoServiceProvider();
                                 // The cast only succeeds for CAPI keys; a CNG-backed key throws
                                 // here and is caught by the outer handler below.
                                 rsaProvider = (RSACryptoServiceProvider)key_certi;

@@ -65,7 +65,6 @@ namespace AssinarHistoricoDoctors
                         }
                         try
                         {
-                            rsaProvider = new RSACryptoServiceProvider();
                             rsaProvider = (RSACryptoServiceProvider)publicKey;
                             if (rsaProvider != null)
                             {
