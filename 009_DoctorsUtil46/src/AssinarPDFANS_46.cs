@@ -286,11 +286,9 @@ namespace DoctorsUtil_46
                     // Earlier revisions and existing signatures stay byte-for-byte intact.
                     PdfStamper stamper = PdfStamper.CreateSignature(pdfReader, signedPdf, '\\', null, true);
 
-                    Dictionary<string, string> dict = new Dictionary<string, string>();
-
                     // The cast between the interface enum and the class enum relies on both having
                     // the same numeric values. Keep the two definitions in step.
-                    dict = GetMetaDados(Reg_Profissional_Med, UF_Reg_Prof, Especialidade, (AssinarPDFANS_46.TipoImpresso)TipoImpresso);
+                    Dictionary<string, string> dict = GetMetaDados(Reg_Profissional_Med, UF_Reg_Prof, Especialidade, (AssinarPDFANS_46.TipoImpresso)TipoImpresso);
 
                     stamper.MoreInfo = new System.util.NullValueDictionary<string, string>(dict);
                     stamper.XmpMetadata = getStreamedMetaDados(dict);

@@ -267,9 +267,8 @@ namespace DoctorsUtil
                     // Append mode (true) keeps the original revision and any existing signatures
                     // intact. '\\' is the temporary-file character passed to iTextSharp.
                     PdfStamper stamper = PdfStamper.CreateSignature(reader, fs, '\\', null, true);
-                    Dictionary<string, string> info = new Dictionary<string, string>();
                     // Casts between the interface enum and the class enum by numeric value.
-                    info = GetMetaDados( Reg_Profissional_Med,  UF_Reg_Prof,  Especialidade,  (TipoImpresso)TipoImpresso);
+                    Dictionary<string, string> info = GetMetaDados( Reg_Profissional_Med,  UF_Reg_Prof,  Especialidade,  (TipoImpresso)TipoImpresso);
                     stamper.MoreInfo = new System.util.NullValueDictionary<string, string>(info);
                     stamper.XmpMetadata = getStreamedMetaDados(info);
                     PdfSignatureAppearance appearance = stamper.SignatureAppearance;
