@@ -257,8 +257,7 @@ namespace DoctorsUtil
                     //le a senha se existir e não for nula!
                     if (SigPassword != null && string.Compare(SigPassword, "", false)!= 0)
                     {
-                        var enc = System.Text.Encoding.UTF8;
-                        var ownerPassword = enc.GetBytes(SigPassword);
+                        var ownerPassword = System.Text.Encoding.UTF8.GetBytes(SigPassword);
                         reader = new PdfReader(inputPDF, ownerPassword);
                     }else
                         reader = new PdfReader(inputPDF);

@@ -45,11 +45,9 @@ namespace DoctorsUtil
         [ComVisible(true)]
         public byte[] Sign(byte[] message)
         {
-            byte[] retorno;
             // Can return null when no certificate is selected, and iTextSharp then fails inside
             // SignDetached.
-            retorno = AssinarPDF_ANS.Sign(message);
-            return retorno;
+            return AssinarPDF_ANS.Sign(message);
         }
     }
 }

@@ -206,8 +206,7 @@ private bool VerificaAssinatura(string Texto, string Hash)
         
         private X509Certificate2 VerificaCertificadoExiste(string certName)
         {
-            X509Certificate2 retornar = default;
-            return retornar;
+            return default;
         }
 
         [global::System.Runtime.InteropServices.ComRegisterFunctionAttribute()]
