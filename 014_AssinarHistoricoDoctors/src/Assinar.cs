@@ -49,10 +49,10 @@ namespace AssinarHistoricoDoctors
                 {
                     if (certificado.HasPrivateKey)
                     {
-                        RSA publicKey = certificado.GetRSAPrivateKey();
+                        RSA rsa = certificado.GetRSAPrivateKey();
                         try
                         {
-                            rsaCng = (RSACng)publicKey;
+                            rsaCng = (RSACng)rsa;
                             if (rsaCng != null)
                             {
                                 tipo = "rsaCng";
@@ -65,12 +65,12 @@ namespace AssinarHistoricoDoctors
                         }
                         try
                         {
-                            rsaProvider = (RSACryptoServiceProvider)publicKey;
+                            rsaProvider = (RSACryptoServiceProvider)rsa;
                             if (rsaProvider != null)
                             {
                                 tipo = "rsaProvider";
                                 key = rsaProvider.SignData(Arquivo, SHA256.Create());
-                                publicKey = certificado.GetRSAPublicKey();
+                                rsa = certificado.GetRSAPublicKey();
                             }
 
                         }
@@ -78,8 +78,8 @@ namespace AssinarHistoricoDoctors
                         {
                             Debug.Print(e.Message);
                         }
-                        publicKey = certificado.GetRSAPublicKey();
-                        param = publicKey.ExportParameters(false);
+                        rsa = certificado.GetRSAPublicKey();
+                        param = rsa.ExportParameters(false);
                         exponent = param.Exponent;
                         modules = param.Modulus;
                         if (key == null) return "";
