@@ -132,12 +132,12 @@ namespace TissWS.TISS
                 requestStream.Close();
 
                 WebResponse Rsp = Req.GetResponse();
-                requestStream = Rsp.GetResponseStream();
+                Stream responseStream = Rsp.GetResponseStream();
 
-                StreamReader streamReader = new StreamReader(requestStream);
+                StreamReader streamReader = new StreamReader(responseStream);
                 string soapResponse = streamReader.ReadToEnd();
 
-                requestStream.Close();
+                responseStream.Close();
                 streamReader.Close();
                 Rsp.Close();
 
@@ -151,7 +151,7 @@ namespace TissWS.TISS
 
         private string montaXMLVerificarElegibilidade(string SequencialTransacao, String Matricula, String NomePaciente, String NomeContratado, String CnpjContratado, String RegistroANSOperadora, String CnpjOperadora = "00000000000100", bool incluirHeader = false)
         {
-            StringBuilder t = new StringBuilder();
+            StringBuilder dadosHash = new StringBuilder();
             StringBuilder xml = new StringBuilder();
 
             // VariaveisUsadas Para O HASH
@@ -167,7 +167,7 @@ namespace TissWS.TISS
             string usuario = Matricula;
             string nomeBeneficiario = NomePaciente;
 
-            t.Append(tipoTransacao + sequenciaTransacao + dataRegistroTransacao + horaRegistroTransacao + cnpjOperadora + registroANSOperadora + Padrao + cnpjContratado + nomeContratado + usuario + nomeBeneficiario);
+            dadosHash.Append(tipoTransacao + sequenciaTransacao + dataRegistroTransacao + horaRegistroTransacao + cnpjOperadora + registroANSOperadora + Padrao + cnpjContratado + nomeContratado + usuario + nomeBeneficiario);
 
             if (incluirHeader)
             {
@@ -199,7 +199,7 @@ namespace TissWS.TISS
             xml.Append("<numeroCarteira>" + System.Security.SecurityElement.Escape(usuario) + "</numeroCarteira>");
             xml.Append("<nomeBeneficiario>" + System.Security.SecurityElement.Escape(nomeBeneficiario) + "</nomeBeneficiario>");
             xml.Append("</pedidoElegibilidade>");
-            xml.Append("<hash xmlns=\"http://www.ans.gov.br/padroes/tiss/schemas\">" + CreateMD5(t.ToString()) + "</hash>");
+            xml.Append("<hash xmlns=\"http://www.ans.gov.br/padroes/tiss/schemas\">" + CreateMD5(dadosHash.ToString()) + "</hash>");
             xml.Append("</pedidoElegibilidadeWS>");
 
             return xml.ToString();
