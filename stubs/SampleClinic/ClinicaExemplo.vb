@@ -247,8 +247,8 @@ Public Module ClinicaExemplo
     ''' </summary>
     Private Sub CriaCadastrosDorreVex(ByVal Dados As String, ByVal Hoje As String)
         Insere(Path.Combine(Dados, "CLINICA.DAT"), TabelasDoctors.InformacoesClinicas,
-            {"CodPaciente", 1, "Formato", "assinatu", "Atributo", "Locação", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"},
-            {"CodPaciente", 1, "Formato", "eproteq", "Atributo", "Ativo", "CodMedico", 1, "DataConsulta", Hoje, "Historico", "Sim"})
+            {"CodPaciente", 1, "Formato", "assinatu", "Atributo", "Locação", "CodMedico", CodMedico, "DataConsulta", Hoje, "Historico", "Sim"},
+            {"CodPaciente", 1, "Formato", "eproteq", "Atributo", "Ativo", "CodMedico", CodMedico, "DataConsulta", Hoje, "Historico", "Sim"})
         Directory.CreateDirectory(Path.Combine(Dados, "IMAGENS"))
         File.WriteAllBytes(Path.Combine(Dados, "IMAGENS", "FOTO1.PNG"), Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAAAAAA6fptVAAAACklEQVR4nGP4DwABAQEAsTj2FAAAAABJRU5ErkJggg=="))
         Insere(Path.Combine(Dados, "IMAGENS.DAT"), TabelasDoctors.Imagens,
