@@ -12,35 +12,35 @@ Partial Public Class TabelasDoctors
     ''' shifts every field after it. Here the record ends at 67 + 4 = 71 bytes.
     ''' </summary>
     Public Shared Function AtendimentoPaciente() As BtrvTableDef
-        Dim tipoAtend As New BtrvTableDef
-        tipoAtend.DefaultTableName = "AtendimentoPaciente"
-        tipoAtend.DefaultFileName = "ATENDPAC.DAT"
-        tipoAtend.AddField("CodAtendPaciente", TBtrieveFieldType.BInteger, 0, 4)
-        tipoAtend.AddField("TipoVinculo", TBtrieveFieldType.BString, 4, 1)
-        tipoAtend.AddField("CodItemVinculo", TBtrieveFieldType.BInteger, 5, 4)
-        tipoAtend.AddField("CodTipoAtendimento", TBtrieveFieldType.BInteger, 9, 4)
-        tipoAtend.AddField("CodPaciente", TBtrieveFieldType.BInteger, 13, 4)
+        Dim tableDef As New BtrvTableDef
+        tableDef.DefaultTableName = "AtendimentoPaciente"
+        tableDef.DefaultFileName = "ATENDPAC.DAT"
+        tableDef.AddField("CodAtendPaciente", TBtrieveFieldType.BInteger, 0, 4)
+        tableDef.AddField("TipoVinculo", TBtrieveFieldType.BString, 4, 1)
+        tableDef.AddField("CodItemVinculo", TBtrieveFieldType.BInteger, 5, 4)
+        tableDef.AddField("CodTipoAtendimento", TBtrieveFieldType.BInteger, 9, 4)
+        tableDef.AddField("CodPaciente", TBtrieveFieldType.BInteger, 13, 4)
         ' Dates are 8-byte strings, so indexes that include them order by characters.
         ' Chronological order holds only when dates are written year first.
-        tipoAtend.AddField("DataAtendimento", TBtrieveFieldType.BString, 17, 8)
-        tipoAtend.AddField("CodConvenio", TBtrieveFieldType.BInteger, 25, 4)
-        tipoAtend.AddField("Medico", TBtrieveFieldType.BString, 29, 8)
-        tipoAtend.AddField("Filler", TBtrieveFieldType.BString, 37, 30)
-        tipoAtend.AddField("Filler2", TBtrieveFieldType.BInteger, 67, 4)
+        tableDef.AddField("DataAtendimento", TBtrieveFieldType.BString, 17, 8)
+        tableDef.AddField("CodConvenio", TBtrieveFieldType.BInteger, 25, 4)
+        tableDef.AddField("Medico", TBtrieveFieldType.BString, 29, 8)
+        tableDef.AddField("Filler", TBtrieveFieldType.BString, 37, 30)
+        tableDef.AddField("Filler2", TBtrieveFieldType.BInteger, 67, 4)
 
         ' The second argument is the key number, and reordering or renumbering these changes which
         ' key a number selects. Every key except 0 starts with TipoVinculo, so those lookups stay
         ' within one link type.
-        tipoAtend.AddIndex("CodAtendPaciente", 0, New String() {"CodAtendPaciente"})
-        tipoAtend.AddIndex("Index1", 1, New String() {"TipoVinculo", "CodItemVinculo"})
-        tipoAtend.AddIndex("Index2", 2, New String() {"TipoVinculo", "Medico", "CodTipoAtendimento", "DataAtendimento"})
-        tipoAtend.AddIndex("Index3", 3, New String() {"TipoVinculo", "Medico", "DataAtendimento", "CodTipoAtendimento"})
-        tipoAtend.AddIndex("Index4", 4, New String() {"TipoVinculo", "Medico", "CodItemVinculo"})
-        tipoAtend.AddIndex("Index5", 5, New String() {"TipoVinculo", "DataAtendimento"})
-        tipoAtend.AddIndex("Index6", 6, New String() {"TipoVinculo", "CodConvenio", "DataAtendimento"})
-        tipoAtend.AddIndex("Index7", 7, New String() {"TipoVinculo", "CodTipoAtendimento", "DataAtendimento"})
+        tableDef.AddIndex("CodAtendPaciente", 0, New String() {"CodAtendPaciente"})
+        tableDef.AddIndex("Index1", 1, New String() {"TipoVinculo", "CodItemVinculo"})
+        tableDef.AddIndex("Index2", 2, New String() {"TipoVinculo", "Medico", "CodTipoAtendimento", "DataAtendimento"})
+        tableDef.AddIndex("Index3", 3, New String() {"TipoVinculo", "Medico", "DataAtendimento", "CodTipoAtendimento"})
+        tableDef.AddIndex("Index4", 4, New String() {"TipoVinculo", "Medico", "CodItemVinculo"})
+        tableDef.AddIndex("Index5", 5, New String() {"TipoVinculo", "DataAtendimento"})
+        tableDef.AddIndex("Index6", 6, New String() {"TipoVinculo", "CodConvenio", "DataAtendimento"})
+        tableDef.AddIndex("Index7", 7, New String() {"TipoVinculo", "CodTipoAtendimento", "DataAtendimento"})
 
-        Return tipoAtend
+        Return tableDef
     End Function
 
     ''' <summary>
@@ -48,15 +48,15 @@ Partial Public Class TabelasDoctors
     ''' of its own), so a given file matches only one of the two definitions.
     ''' </summary>
     Public Shared Function LembreteOLD() As BtrvTableDef
-        Dim tipoConsult As New BtrvTableDef
-        tipoConsult.DefaultTableName = "LembreteOLD" 'essa é a antiga tabela.
-        tipoConsult.DefaultFileName = "LEMBRETE.DAT"
-        tipoConsult.AddField("CodPaciente", TBtrieveFieldType.BInteger, 0, 4)
-        tipoConsult.AddField("Lembrete", TBtrieveFieldType.BString, 4, 178)
-        tipoConsult.AddField("AvisoAutomatico", TBtrieveFieldType.BString, 182, 2)
+        Dim tableDef As New BtrvTableDef
+        tableDef.DefaultTableName = "LembreteOLD" 'essa é a antiga tabela.
+        tableDef.DefaultFileName = "LEMBRETE.DAT"
+        tableDef.AddField("CodPaciente", TBtrieveFieldType.BInteger, 0, 4)
+        tableDef.AddField("Lembrete", TBtrieveFieldType.BString, 4, 178)
+        tableDef.AddField("AvisoAutomatico", TBtrieveFieldType.BString, 182, 2)
 
-        tipoConsult.AddIndex("CodPaciente", 0, New String() {"CodPaciente"})
-        Return tipoConsult
+        tableDef.AddIndex("CodPaciente", 0, New String() {"CodPaciente"})
+        Return tableDef
     End Function
 
 
