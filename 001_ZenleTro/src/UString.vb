@@ -410,12 +410,12 @@ Public Module UString
         Dim Sdia As String, _
             Sano As String, _
             Smes As String, _
-            Dia As Integer = CInt(Dt.Day), _
-            Me1 As Integer = CInt(Dt.Month), _
-            Ano As Integer = CInt(Dt.Year), _
-            Dia1 As Integer = CInt(DataAtual.Day), _
-            Me2 As Integer = CInt(DataAtual.Month), _
-            Ano2 As Integer = CInt(DataAtual.Year)
+            Dia As Integer = Dt.Day, _
+            Me1 As Integer = Dt.Month, _
+            Ano As Integer = Dt.Year, _
+            Dia1 As Integer = DataAtual.Day, _
+            Me2 As Integer = DataAtual.Month, _
+            Ano2 As Integer = DataAtual.Year
         'Substitui estas variáveis pontos temporariamente para fazer o calculo da quantidade de dias no mês especificado
         Dim TM1 As Integer = Me1, _
             TDia As Integer = Dia, _
@@ -429,7 +429,7 @@ Public Module UString
 
         Me1 = Me2 - Me1
         If Me1 < 0 Then
-            Me1 = 12 - CInt(Math.Abs(Me1))
+            Me1 = 12 - Math.Abs(Me1)
             If Dia > Dia1 Then
                 Me1 -= 1
             End If
@@ -442,7 +442,7 @@ Public Module UString
         Dia = Dia1 - Dia
 
         If Dia < 0 Then
-            Dia = Date.DaysInMonth(TAno, TM1) - CInt(Math.Abs(Dia))
+            Dia = Date.DaysInMonth(TAno, TM1) - Math.Abs(Dia)
         End If
 
         If Ano > 0 Then
