@@ -126,7 +126,7 @@ Public Class BtrvDataReader
 
     Public Function GetFieldSize(ByVal i As Integer) As Integer
         ' Both date types report a fixed size of 10 instead of the stored FieldSize.
-        If CType(m_Command.SQL.ListFields.Item(i).BtrieveFieldType, TBtrieveFieldType) = TBtrieveFieldType.TReverseDate Or CType(m_Command.SQL.ListFields.Item(i).BtrieveFieldType, TBtrieveFieldType) = TBtrieveFieldType.TDoubleDate Then
+        If m_Command.SQL.ListFields.Item(i).BtrieveFieldType = TBtrieveFieldType.TReverseDate Or m_Command.SQL.ListFields.Item(i).BtrieveFieldType = TBtrieveFieldType.TDoubleDate Then
             Return 10
         Else
             Return m_Command.SQL.ListFields.Item(i).FieldSize

@@ -130,7 +130,7 @@ Public Class FieldCollection
     Default Public Property Item(ByVal Key As Integer) As BtrieveField
         Get
             If Key < Count Then
-                Return DirectCast(Values(Key), BtrieveField)
+                Return Values(Key)
             End If
             Return Nothing
         End Get
@@ -145,7 +145,7 @@ Public Class FieldCollection
         Get
             Dim o As Object = Keys.Item(Key)
             If o IsNot Nothing Then
-                Return DirectCast(Item(CInt(o)), BtrieveField)
+                Return Item(CInt(o))
             End If
             Return Nothing
         End Get
