@@ -30,7 +30,7 @@ Namespace Utils
          ' Read the memory stream and convert it back into byte array
          memStream.Position = 0
          Dim result(CInt(memStream.Length - 1)) As Byte
-         memStream.Read(result, 0, CInt(result.Length))
+         memStream.Read(result, 0, result.Length)
          ' close and release the streams
          memStream.Close()
          cryptStream.Close()
