@@ -154,16 +154,13 @@ Public Class BtrvTable
   ''' and take no position block. Each returns the Btrieve status, 0 on success.
   ''' </summary>
   Public Shared Function BeginTransaction() As Integer
-    Dim op As Integer = B_BEGIN_TRANSACTION
-    BeginTransaction = BtrCall(op, Nothing, Nothing, CType(0, Short), vbNullString, 0, eOpenMode.Normal)
+    BeginTransaction = BtrCall(B_BEGIN_TRANSACTION, Nothing, Nothing, CType(0, Short), vbNullString, 0, eOpenMode.Normal)
   End Function
   Public Shared Function EndTransaction() As Integer
-    Dim op As Integer = B_END_TRANSACTION
-    EndTransaction = BtrCall(op, Nothing, Nothing, CType(0, Short), vbNullString, 0, eOpenMode.Normal)
+    EndTransaction = BtrCall(B_END_TRANSACTION, Nothing, Nothing, CType(0, Short), vbNullString, 0, eOpenMode.Normal)
   End Function
   Public Shared Function AbortTransaction() As Integer
-    Dim op As Integer = B_ABORTTRANSACTION
-    AbortTransaction = BtrCall(op, Nothing, Nothing, CType(0, Short), vbNullString, 0, eOpenMode.Normal)
+    AbortTransaction = BtrCall(B_ABORTTRANSACTION, Nothing, Nothing, CType(0, Short), vbNullString, 0, eOpenMode.Normal)
   End Function
   Public Sub New()
     mvarBOF = True
@@ -744,9 +741,7 @@ Public Class BtrvTable
 
   Public ReadOnly Property IsKey(ByVal ParamArray FieldName() As String) As Boolean Implements PribeVio.IBtrvTable.IsKey
     Get
-      Dim Sts As Boolean
-      Sts = KeyNumber(FieldName) <> -1
-      Return Sts
+      Return KeyNumber(FieldName) <> -1
     End Get
   End Property
 
