@@ -35,8 +35,7 @@ Public Class ClasseORMCotacao
 
         ' Any index other than -1 must be 0 to 15, or the array access throws.
         If Not IdxMembro = -1 Then
-            Dim MebSel As String() = New String(0) {Membros(IdxMembro)}
-            Return MebSel
+            Return New String(0) {Membros(IdxMembro)}
         Else
             Return Membros
         End If

@@ -45,8 +45,7 @@ Public Class ClasseORMCotacaoItens
 
         ' The index must be -1 or 0 to 19.
         If Not IdxMembro = -1 Then
-            Dim MebSel As String() = New String(0) {Membros(IdxMembro)}
-            Return MebSel
+            Return New String(0) {Membros(IdxMembro)}
         Else
             Return Membros
         End If

@@ -39,8 +39,7 @@ Public Class ClasseORMEspera
         If IdxMembro = -1 Then
             Return e
         Else
-            Dim i() As String = {e(IdxMembro)}
-            Return i
+            Return {e(IdxMembro)}
         End If
     End Function
 

@@ -24,8 +24,7 @@ Public Class ClasseORMLaudos
         Dim AllMembros() As String = {"CodLaudo", "CodExamePaciente", "DataConsulta", "CodPaciente", "CodProcedimento", "TipoResultado", "Status", "DataHoraAlteracao", "Filler", "Laudo"}
         If IdxMembro = -1 Then Return AllMembros
 
-        Dim Membro() As String = {AllMembros(IdxMembro)}
-        Return Membro
+        Return {AllMembros(IdxMembro)}
     End Function
 
     Public Sub New()

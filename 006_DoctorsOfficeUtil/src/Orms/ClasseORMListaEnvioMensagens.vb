@@ -48,8 +48,7 @@ Public Class ClasseORMListaEnvioMensagens
         Dim AllMembros() As String = {"IDSeq", "Tipo", "Status", "ObsStatus", "DataCriou", "HoraCriou", "Usuario", "CodigoDono", "TipoCodDono", "DataEnviar", "HoraEnviar", "DataEnviou", "HoraEnviou", "QntEnvios", "Urgente", "EnviarDiaUtil", "Remetente", "Destinatarios", "MotivoMensagem", "MetodoEnvio", "Assunto", "Filler1Int", "Filler2Int", "Filler", "Mensagem"}
         If IdxMembro = -1 Then Return AllMembros
 
-        Dim Membro() As String = {AllMembros(IdxMembro)}
-        Return Membro
+        Return {AllMembros(IdxMembro)}
     End Function
 
     Public Sub New()

@@ -16,8 +16,7 @@ Public Class ClasseORMObsGeral
         Dim AllMembros() As String = {"CodObs", "TipoObs", "UltimaAlteracao", "Filler", "Obs"}
         If IdxMembro = -1 Then Return AllMembros
 
-        Dim Membro() As String = {AllMembros(IdxMembro)}
-        Return Membro
+        Return {AllMembros(IdxMembro)}
     End Function
 
     Public Sub New()
