@@ -1528,12 +1528,12 @@ Public Class BtrvTable
       For i As Integer = 0 To TableDef.Fields.Count - 1
         ' Flag bit 8 marks the manually incremented field and bit 4 the unique field; Chave is the
         ' key number kept for each. If several fields carry the same flag, the last one wins.
-        If (TableDef.Fields(i).Flags And 8) <> 0 Then
+        If (TableDef.Fields(i).Flags And enumFlagsCampoTableDef.eTipoCampoIncrementoManual) <> 0 Then
           IndiceCampoChaveIncrementoManual = i
           ChaveIncrementoManual = TableDef.Fields(i).Chave
           TabelaPossuiCampoIncrementoManual = True
         End If
-        If (TableDef.Fields(i).Flags And 4) <> 0 Then
+        If (TableDef.Fields(i).Flags And enumFlagsCampoTableDef.eTipoCampoChaveUnica) <> 0 Then
           UniqueFieldIndex = i
           UniqueFieldName = TableDef.Fields(i).Name
           UniqueKeyIndex = TableDef.Fields(i).Chave
