@@ -170,7 +170,7 @@ Public Class ClasseDataAccess
 
                 If Not Table.IsOpen Then
                     LastError = Table.OpenTable()
-                    LastErrorDescription = CStr(IIf((LastError = 0), "", "Erro na abertura da tabela '" & TablePath & "'"))
+                    LastErrorDescription = CStr(IIf((LastError = Ok), "", "Erro na abertura da tabela '" & TablePath & "'"))
                 End If
             Else
                 LastError = cErroTabelaInexistente
@@ -191,7 +191,7 @@ Public Class ClasseDataAccess
 
         VetFieldsToFetch = Nothing
 
-        Init = (LastError = 0)
+        Init = (LastError = Ok)
 
     End Function
 
@@ -275,26 +275,26 @@ Public Class ClasseDataAccess
     End Function
 
     Public Function GetFirst(ByVal Obj As Object) As Boolean
-        If Table.MoveFirst() = 0 Then
+        If Table.MoveFirst() = Ok Then
             GetData(Obj)
         End If
         GetFirst = ObtemCodigoErroRetorno(Table.LastError)
     End Function
 
     Public Function GetLast(ByVal Obj As Object) As Boolean
-        If Table.MoveLast = 0 Then GetData(Obj)
+        If Table.MoveLast = Ok Then GetData(Obj)
         GetLast = ObtemCodigoErroRetorno(Table.LastError)
     End Function
 
     Public Function GetNext(ByVal Obj As Object) As Boolean
-        If Table.MoveNext() = 0 Then
+        If Table.MoveNext() = Ok Then
             GetData(Obj)
         End If
         GetNext = ObtemCodigoErroRetorno(Table.LastError)
     End Function
 
     Public Function GetPrevious(ByVal Obj As Object) As Boolean
-        If Table.MovePrevious() = 0 Then
+        If Table.MovePrevious() = Ok Then
             GetData(Obj)
         End If
         GetPrevious = ObtemCodigoErroRetorno(Table.LastError)
@@ -307,14 +307,14 @@ Public Class ClasseDataAccess
         RowsReaded = 0
         RowsAffected = 0
         ResSeek = Table.Seek(op, Values)
-        If ResSeek = 0 Then
+        If ResSeek = Ok Then
             GetData(Obj)
         End If
         SeekRecordArray = ObtemCodigoErroRetorno(Table.LastError)
         'obtenho o código de erro ".LastError" porque na
         'função ORM2Class este valor é zerado.
 
-        RaiseEvent Finish(enumDataAccessOperation.eDAOGetData, False, Obj, IIf(ResSeek = 0, 1, 0), ResSeek, GetCancel)
+        RaiseEvent Finish(enumDataAccessOperation.eDAOGetData, False, Obj, IIf(ResSeek = Ok, 1, 0), ResSeek, GetCancel)
     End Function
 
     Public Function SeekRecord(ByVal Obj As Object, ByVal op As String, ByVal ParamArray Values() As Object) As Boolean
@@ -324,14 +324,14 @@ Public Class ClasseDataAccess
         RowsReaded = 0
         RowsAffected = 0
         ResSeek = Table.Seek(op, Values)
-        If ResSeek = 0 Then
+        If ResSeek = Ok Then
             GetData(Obj)
         End If
         SeekRecord = ObtemCodigoErroRetorno(Table.LastError)
         'obtenho o código de erro ".LastError" porque na
         'função ORM2Class este valor é zerado.
 
-        RaiseEvent Finish(enumDataAccessOperation.eDAOGetData, False, Obj, IIf(ResSeek = 0, 1, 0), ResSeek, GetCancel)
+        RaiseEvent Finish(enumDataAccessOperation.eDAOGetData, False, Obj, IIf(ResSeek = Ok, 1, 0), ResSeek, GetCancel)
     End Function
 
     Public Function GetById(ByVal result As Object, ByVal ID As Long) As Boolean
@@ -355,7 +355,7 @@ Public Class ClasseDataAccess
             Table.IndexNumber = CShort(Table.UniqueKeyIndex)
         End If
 
-        If Table.SeekRecord("=", ID) = 0 Then
+        If Table.SeekRecord("=", ID) = Ok Then
             ' For a collection only the record fields are exported. Bound controls, Position and
             ' RowState are not touched as they are in GetData.
             If isCollection(result) Then
@@ -419,7 +419,7 @@ Public Class ClasseDataAccess
 
             ResSeek = Table.Seek(op, ValuesArray)
 
-            If ResSeek = 0 Then
+            If ResSeek = Ok Then
                 'Se for uma coleção, é necessário popular a coleção
                 'com todos os registros recuperados
                 If isCollection(result) Then
@@ -430,7 +430,7 @@ Public Class ClasseDataAccess
                     ' After the seek, each row is checked against the search values, and the walk
                     ' ends at the first row that no longer matches. String values match as
                     ' prefixes.
-                    While ResSeek = 0 And VerificaValoresOk(FieldsArray, ValuesArray) And Not GetCancel
+                    While ResSeek = Ok And VerificaValoresOk(FieldsArray, ValuesArray) And Not GetCancel
                         RaiseEvent CreateNewObject(ObjResult)
 
                         If Not ObjResult Is Nothing Then
@@ -906,7 +906,7 @@ Public Class ClasseDataAccess
                             'e adiciona desta forma o último registro lido
                             Table.IndexNumber = CShort(KeyIndex)
                         End If
-                        Atualizou = Table.SeekRecord("=", ObjResult) = 0
+                        Atualizou = Table.SeekRecord("=", ObjResult) = Ok
                     Else
                         ' A Position of 0 means the record was never located. Nothing is deleted,
                         ' and the final status is whatever the table last reported.
@@ -947,7 +947,7 @@ Public Class ClasseDataAccess
                             'registro lido
                             Table.IndexNumber = CShort(KeyIndex)
                         End If
-                        Atualizou = (Table.SeekRecord("=", ObjResult) = 0)
+                        Atualizou = (Table.SeekRecord("=", ObjResult) = Ok)
                     Else
                         If ClasseORM.Position <> 0 Then
                             Table.Position = ClasseORM.Position
@@ -1295,7 +1295,7 @@ ByeTimerGet:
                     AplicaListDosCampos = True
                 End If
                 Res = Table.MoveFirst()
-                If Res <> 0 Then LastErrorDescription = "Tabela vazia ou valor das chaves não encontrado"
+                If Res <> Ok Then LastErrorDescription = "Tabela vazia ou valor das chaves não encontrado"
             Else
                 LastError = -1
                 LastErrorDescription = "Chave inválida ou campos não vazem parte de uma chave válida"
@@ -1308,7 +1308,7 @@ ByeTimerGet:
 
         RowsReaded = RowsReaded + 1
 
-        If Res = 0 Then
+        If Res = Ok Then
             RowOk = True
             If FilterAtual <> "" Then
                 'Executa a função
@@ -1329,7 +1329,7 @@ ByeTimerGet:
                         Res = Table.MoveNext()
                         RowsReaded = RowsReaded + 1
                     End If
-                Loop Until RowOk Or Res <> 0
+                Loop Until RowOk Or Res <> Ok
             End If
 
             If RowOk Then
