@@ -298,7 +298,7 @@ Public Class CALROLIAMemoryTable
     End Property
     Public Property LastError() As Integer Implements IBtrvTable.LastError
         Get
-            Return 0
+            Return cTudoOk
         End Get
         Set(ByVal Value As Integer)
         End Set
