@@ -188,14 +188,14 @@ Public Class cmdFluxoMetaAgendamento
             ApagaDadosFluxoByFone(Fone)
             '''''''''''Verificando o status do envio
             If TextoResposta.ToString.Trim = "" Then
-                If ((CType(obMensagemAtual, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.statuses[0]")) IsNot Nothing) Then
+                If ((obMensagemAtual.SelectToken("entry[0].changes[0].value.statuses[0]")) IsNot Nothing) Then
 
                     If strStatus = "" Then
                         strStatus = GetStatusMSG(obMensagemAtual)
                     End If
 
                     If (WAMID = "") Then
-                        WAMID = CType(CType(obMensagemAtual, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.statuses[0].id"), String)
+                        WAMID = CType(obMensagemAtual.SelectToken("entry[0].changes[0].value.statuses[0].id"), String)
 
                     End If
                     If strStatus = "failed" Or strStatus = "F" Then
@@ -227,8 +227,8 @@ Public Class cmdFluxoMetaAgendamento
             Dim MsgSMS As String = ""
 
             'Carregando o especialista
-            If CType(agendaJson, Newtonsoft.Json.Linq.JToken).SelectToken("CODAGENDAMENTO") IsNot Nothing Then CodAgentamento = CType(agendaJson, Newtonsoft.Json.Linq.JToken).SelectToken("CODAGENDAMENTO").ToString.Trim
-            If CType(agendaJson, Newtonsoft.Json.Linq.JToken).SelectToken("NOMEAGENDA") IsNot Nothing Then NomeAgenda = CType(agendaJson, Newtonsoft.Json.Linq.JToken).SelectToken("NOMEAGENDA").ToString.Trim
+            If agendaJson.SelectToken("CODAGENDAMENTO") IsNot Nothing Then CodAgentamento = agendaJson.SelectToken("CODAGENDAMENTO").ToString.Trim
+            If agendaJson.SelectToken("NOMEAGENDA") IsNot Nothing Then NomeAgenda = agendaJson.SelectToken("NOMEAGENDA").ToString.Trim
 
             ' Stored as "code;agenda", e.g. "57;AGENDA1", which is the form #0001# in
             ' TrataWebhookMETA splits.
@@ -713,14 +713,14 @@ Public Class cmdFluxoMetaAgendamento
         ' letter of the status reaches here (see GetStatusMSG), so "F" and "S" are the forms that
         ' match.
         If TextoResposta.ToString.Trim = "" Then
-            If ((CType(obMensagemAtual, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.statuses[0]")) IsNot Nothing) Then
+            If ((obMensagemAtual.SelectToken("entry[0].changes[0].value.statuses[0]")) IsNot Nothing) Then
 
                 If strStatus = "" Then
                     strStatus = GetStatusMSG(obMensagemAtual)
                 End If
 
                 If (WAMID = "") Then
-                    WAMID = CType(CType(obMensagemAtual, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.statuses[0].id"), String)
+                    WAMID = CType(obMensagemAtual.SelectToken("entry[0].changes[0].value.statuses[0].id"), String)
 
                 End If
 
@@ -945,9 +945,9 @@ Public Class cmdFluxoMetaAgendamento
         If obMsg Is Nothing Then Return ""
 
         Try
-            If (CType(obMsg, Newtonsoft.Json.Linq.JToken).SelectToken("from")) IsNot Nothing Then
+            If (obMsg.SelectToken("from")) IsNot Nothing Then
 
-                Dim token As Newtonsoft.Json.Linq.JToken = CType(obMsg, Newtonsoft.Json.Linq.JToken).SelectToken("from")
+                Dim token As Newtonsoft.Json.Linq.JToken = obMsg.SelectToken("from")
                 Return token.ToString.Trim
             End If
 
@@ -961,8 +961,8 @@ Public Class cmdFluxoMetaAgendamento
 
     Private Shared Function getMessageByJson(ByVal obJson As Newtonsoft.Json.Linq.JObject) As Newtonsoft.Json.Linq.JObject
         Try
-            If (CType(obJson, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.messages[0]")) IsNot Nothing Then
-                Dim obRetorno As Newtonsoft.Json.Linq.JToken = CType(obJson, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.messages[0]")
+            If (obJson.SelectToken("entry[0].changes[0].value.messages[0]")) IsNot Nothing Then
+                Dim obRetorno As Newtonsoft.Json.Linq.JToken = obJson.SelectToken("entry[0].changes[0].value.messages[0]")
                 Return obRetorno
             Else
                 Return Nothing
@@ -981,8 +981,8 @@ Public Class cmdFluxoMetaAgendamento
     ''' </summary>
     Private Shared Function getPhoneIDMessageByJson(ByVal obJson As Newtonsoft.Json.Linq.JObject) As String
         Try
-            If (CType(obJson, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.metadata.phone_number_id")) IsNot Nothing Then
-                Dim obRetorno As Newtonsoft.Json.Linq.JToken = CType(obJson, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.metadata.phone_number_id")
+            If (obJson.SelectToken("entry[0].changes[0].value.metadata.phone_number_id")) IsNot Nothing Then
+                Dim obRetorno As Newtonsoft.Json.Linq.JToken = obJson.SelectToken("entry[0].changes[0].value.metadata.phone_number_id")
                 Return obRetorno.ToString.Trim
             Else
                 Return Nothing
@@ -1005,13 +1005,13 @@ Public Class cmdFluxoMetaAgendamento
         Dim strRetorno As String = ""
         Dim obJson As Newtonsoft.Json.Linq.JObject
 
-        If (CType(JsonMensagemAtual, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.statuses[0]")) Is Nothing Then
+        If (JsonMensagemAtual.SelectToken("entry[0].changes[0].value.statuses[0]")) Is Nothing Then
             Return ""
         End If
 
         Try
-            If (CType(JsonMensagemAtual, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.statuses[0].status")) IsNot Nothing Then
-                strRetorno = CType(JsonMensagemAtual, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.statuses[0].status").ToString.Trim.Substring(0, 1).ToUpper
+            If (JsonMensagemAtual.SelectToken("entry[0].changes[0].value.statuses[0].status")) IsNot Nothing Then
+                strRetorno = JsonMensagemAtual.SelectToken("entry[0].changes[0].value.statuses[0].status").ToString.Trim.Substring(0, 1).ToUpper
             End If
 
         Catch ex As Exception
@@ -1034,12 +1034,12 @@ Public Class cmdFluxoMetaAgendamento
         If obMsg Is Nothing Then Return ""
 
         Try
-            If CType(obMsg, Newtonsoft.Json.Linq.JToken).SelectToken("text.body") IsNot Nothing Then
-                strRetorno = CType(obMsg, Newtonsoft.Json.Linq.JToken).SelectToken("text.body").ToString.Trim
-            ElseIf CType(obMsg, Newtonsoft.Json.Linq.JToken).SelectToken("interactive.list_reply.id") IsNot Nothing Then
-                strRetorno = CType(obMsg, Newtonsoft.Json.Linq.JToken).SelectToken("interactive.list_reply.id").ToString.Trim
-            ElseIf CType(obMsg, Newtonsoft.Json.Linq.JToken).SelectToken("interactive.button_reply.id") IsNot Nothing Then
-                strRetorno = CType(obMsg, Newtonsoft.Json.Linq.JToken).SelectToken("interactive.button_reply.id").ToString.Trim
+            If obMsg.SelectToken("text.body") IsNot Nothing Then
+                strRetorno = obMsg.SelectToken("text.body").ToString.Trim
+            ElseIf obMsg.SelectToken("interactive.list_reply.id") IsNot Nothing Then
+                strRetorno = obMsg.SelectToken("interactive.list_reply.id").ToString.Trim
+            ElseIf obMsg.SelectToken("interactive.button_reply.id") IsNot Nothing Then
+                strRetorno = obMsg.SelectToken("interactive.button_reply.id").ToString.Trim
 
             Else
                 strRetorno = ""
@@ -1063,8 +1063,8 @@ Public Class cmdFluxoMetaAgendamento
         If obJson Is Nothing Then Return ""
 
         Try
-            If (CType(obJson, Newtonsoft.Json.Linq.JToken).SelectToken("id")) IsNot Nothing Then
-                Dim obRetorno As Newtonsoft.Json.Linq.JToken = CType(obJson, Newtonsoft.Json.Linq.JToken).SelectToken("id")
+            If (obJson.SelectToken("id")) IsNot Nothing Then
+                Dim obRetorno As Newtonsoft.Json.Linq.JToken = obJson.SelectToken("id")
                 Return obRetorno.ToString.Trim
             Else
                 Return Nothing
@@ -1083,8 +1083,8 @@ Public Class cmdFluxoMetaAgendamento
     ''' </summary>
     Private Shared Function GetChatID(ByVal JsonMensagemAtual As Newtonsoft.Json.Linq.JObject) As String
         Try
-            If CType(JsonMensagemAtual, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.statuses[0].recipient_id") IsNot Nothing Then
-                Dim obRetorno As Newtonsoft.Json.Linq.JToken = CType(JsonMensagemAtual, Newtonsoft.Json.Linq.JToken).SelectToken("entry[0].changes[0].value.statuses[0].recipient_id")
+            If JsonMensagemAtual.SelectToken("entry[0].changes[0].value.statuses[0].recipient_id") IsNot Nothing Then
+                Dim obRetorno As Newtonsoft.Json.Linq.JToken = JsonMensagemAtual.SelectToken("entry[0].changes[0].value.statuses[0].recipient_id")
                 Return obRetorno.ToString.Trim
             Else
                 Return Nothing
