@@ -1541,7 +1541,7 @@ Public Class cmdEnvioWpps
         Dim TOKEN_WPPS_API As String = ""
         Dim url_check_whatsApp As String = ""
         Dim httpRequest As System.Net.HttpWebRequest
-        Dim TemWhatsApp As Boolean = False
+        Dim TentarSemNonoDigito As Boolean = False
         Dim retornoApi As String = ""
 
         'recupera as chaves do ini e/ou da global
@@ -1584,30 +1584,30 @@ Public Class cmdEnvioWpps
             If retornoApi.Contains("ERROR") Or retornoApi.Contains("FALSE") Then
                 ' True here means the first lookup did not confirm the number (error, FALSE or
                 ' exception), and the retry below runs.
-                TemWhatsApp = True
+                TentarSemNonoDigito = True
             ElseIf retornoApi.Contains("TRUE") Then
-                TemWhatsApp = False
+                TentarSemNonoDigito = False
                 Return fone
             End If
 
         Catch ex As Exception
-            TemWhatsApp = True
+            TentarSemNonoDigito = True
         End Try
 
         'tenta novamente sem o nono digito
-        If TemWhatsApp = True Then
+        If TentarSemNonoDigito = True Then
             fone = Phone
+            Dim ddi As String = ""
             Dim ddd As String = ""
-            Dim nove9 As String = ""
             Dim numero As String = ""
 
             ' Drops the fifth character and keeps the rest. For a 13-digit input "5511987654321",
-            ' ddd is "55", nove9 is "11" and numero is "87654321", giving "551187654321": the
+            ' ddi is "55", ddd is "11" and numero is "87654321", giving "551187654321": the
             ' mobile's leading 9 is removed after the country code and DDD.
-            ddd = fone.Substring(0, 2)
-            nove9 = fone.Substring(2, 2)
+            ddi = fone.Substring(0, 2)
+            ddd = fone.Substring(2, 2)
             numero = fone.Substring(5)
-            fone = ddd & nove9 & numero
+            fone = ddi & ddd & numero
 
             httpRequest = HttpWebRequest.Create(url_check_whatsApp & "phone-exists/" & fone)
             httpRequest.KeepAlive = True
