@@ -591,9 +591,9 @@ Public Class cmdEnvioPesquisa
 
                                 strSTEP = "0525"
                                 If objAg.CodAgendamento <> objSMS.Codigoagendamento Then
-                                    Dim retO As String = "Objeto Agendamento não cofere com Objeto Pesquisa"
-                                    Dim retiL As String = "objAg.CodAgendamento diferente de objPesquisa.Codigoagendamento  " & cmdAgendaMedica.LastEventDescription
-                                    utilLogs.EscreveLogErroEnvioSMS("cmdEnvioPesquisa.vb", "ProcessaFilaDePesquisasPendentes", strSTEP.ToString, retO, objSMS.CodPesquisa, retiL, "")
+                                    Dim msgResumo As String = "Objeto Agendamento não cofere com Objeto Pesquisa"
+                                    Dim msgDetalheErro As String = "objAg.CodAgendamento diferente de objPesquisa.Codigoagendamento  " & cmdAgendaMedica.LastEventDescription
+                                    utilLogs.EscreveLogErroEnvioSMS("cmdEnvioPesquisa.vb", "ProcessaFilaDePesquisasPendentes", strSTEP.ToString, msgResumo, objSMS.CodPesquisa, msgDetalheErro, "")
                                     Continue For
                                 End If
                                 strSTEP = "0530"
@@ -633,9 +633,9 @@ Public Class cmdEnvioPesquisa
                              getPrimeiroNomeMedico(NomeMedico) & "|@NomeCompletoPaciente=" & NamePaciente & "|@NomeMedico=" &
                              utilGenerics.getStringNormalizada(NomeMedico) & "|@DataAg=" & DataAgen & "|@HoraAg=" & HoraAgen & "|@Protocolo=Protocolo:" & Protocolo & "|@LinkPesquisa" & "=" & UrlCurta
                             Else
-                                Dim retO As String = "Falha ao tentar encontrar um Agendamento para pesquisa"
-                                Dim retiL As String = "Chamou cmdAgendaMedica.getObjByCodAgendament e não retornou o Agendamento. " & cmdAgendaMedica.LastEventDescription
-                                utilLogs.EscreveLogErroEnvioSMS("cmdEnvioPesquisa.vb", "ProcessaFilaDePesquisasPendentes", strSTEP.ToString, retO, objSMS.CodPesquisa, retiL, "")
+                                Dim msgResumo As String = "Falha ao tentar encontrar um Agendamento para pesquisa"
+                                Dim msgDetalheErro As String = "Chamou cmdAgendaMedica.getObjByCodAgendament e não retornou o Agendamento. " & cmdAgendaMedica.LastEventDescription
+                                utilLogs.EscreveLogErroEnvioSMS("cmdEnvioPesquisa.vb", "ProcessaFilaDePesquisasPendentes", strSTEP.ToString, msgResumo, objSMS.CodPesquisa, msgDetalheErro, "")
                                 Continue For
                             End If
                         End If

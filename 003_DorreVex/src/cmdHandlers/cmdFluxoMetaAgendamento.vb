@@ -1982,7 +1982,7 @@ Public Class cmdFluxoMetaAgendamento
         Dim GNUM As String = cmdMetaOficial.TratarTelefone(Destino)
         Dim GnumRcpt As String = remetentePadrao
         Dim msgenvio As String
-        Dim strRet As Boolean
+        Dim enviou As Boolean
 
         If Not (Opcoes Is Nothing) AndAlso Opcoes.Count > 0 Then
             For Each md As String In Opcoes
@@ -2014,16 +2014,16 @@ Public Class cmdFluxoMetaAgendamento
                     Return False
                 End If
 
-                strRet = cmdMetaOficial.EnviarMensagem_TextoLivre(Destino, msgenvio, GnumRcpt, ErroMsg)
+                enviou = cmdMetaOficial.EnviarMensagem_TextoLivre(Destino, msgenvio, GnumRcpt, ErroMsg)
 
 
             Else
 
-                strRet = cmdMetaOficial.EnviarListaInterativa(GNUM, cabecalho, corpoOpcoes, Opcoes, GnumRcpt, ErroMsg)
+                enviou = cmdMetaOficial.EnviarListaInterativa(GNUM, cabecalho, corpoOpcoes, Opcoes, GnumRcpt, ErroMsg)
 
             End If
 
-            If strRet Then Return True Else Return False
+            If enviou Then Return True Else Return False
 
         End If
     End Function

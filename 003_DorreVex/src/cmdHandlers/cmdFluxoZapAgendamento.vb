@@ -844,7 +844,7 @@ Public Class cmdFluxoZapAgendamento
                                         Return False
                                     End If
 
-                                    Dim localerrarrox As String = ""
+                                    Dim msgAoPaciente As String = ""
 
                                     ' Only the exact digits 1, 2 and 3 are accepted at this stage,
                                     ' not words.
@@ -855,10 +855,10 @@ Public Class cmdFluxoZapAgendamento
                                             ' The saved state is not cleared after confirming. It
                                             ' stays #0002#, so a later "1" hits the "already
                                             ' confirmed" reply.
-                                            localerrarrox = "✅ Seu agendamento na agenda " + NomeAgendamentoTemp + " foi confirmado com sucesso! ✅"
+                                            msgAoPaciente = "✅ Seu agendamento na agenda " + NomeAgendamentoTemp + " foi confirmado com sucesso! ✅"
 
                                             Dim retornoSendMsg As Boolean
-                                            retornoSendMsg = SendMensagemSimples(Fone, localerrarrox, erro)
+                                            retornoSendMsg = SendMensagemSimples(Fone, msgAoPaciente, erro)
 
                                             If retornoSendMsg = False Then
                                                 utilLogs.EscreveLogErroEnvioWPP("cmdFluxoZapAgendamento.vb", "TrataWbhookZAPI", obUltimoAtendimento.getUltimoFluxoCodigo.ToString, "Confirmação Agendamento", cmdEnvioWpps.LastErrorCode, erroTemp, "")
@@ -870,10 +870,10 @@ Public Class cmdFluxoZapAgendamento
                                             ' This must match the text set in
                                             ' AtualizarAgendamentoViaWhatsApp word for word.
                                             If erroTemp = "Agendamento já Confirmado ou Cancelado." Then
-                                                localerrarrox = "✅ Seu agendamento na agenda " + NomeAgendamentoTemp + " já foi confirmado anteriormente! ✅"
+                                                msgAoPaciente = "✅ Seu agendamento na agenda " + NomeAgendamentoTemp + " já foi confirmado anteriormente! ✅"
 
                                                 Dim retornoSendMsg As Boolean
-                                                retornoSendMsg = SendMensagemSimples(Fone, localerrarrox, erro)
+                                                retornoSendMsg = SendMensagemSimples(Fone, msgAoPaciente, erro)
 
                                                 If retornoSendMsg = False Then
                                                     utilLogs.EscreveLogErroEnvioWPP("cmdFluxoZapAgendamento.vb", "TrataWbhookZAPI", obUltimoAtendimento.getUltimoFluxoCodigo.ToString, "Confirmação Agendamento", cmdEnvioWpps.LastErrorCode, erroTemp, "")
@@ -893,10 +893,10 @@ Public Class cmdFluxoZapAgendamento
 
                                         'Cancelar
                                         If AtualizarAgendamentoViaWhatsApp(CodAgendamentoTemp, NomeAgendamentoTemp, "cancelar", erroTemp) = True Then
-                                            localerrarrox = "✅ Seu agendamento na agenda " + NomeAgendamentoTemp + " foi cancelado! ✅"
+                                            msgAoPaciente = "✅ Seu agendamento na agenda " + NomeAgendamentoTemp + " foi cancelado! ✅"
 
                                             Dim retornoSendMsg As Boolean
-                                            retornoSendMsg = SendMensagemSimples(Fone, localerrarrox, erro)
+                                            retornoSendMsg = SendMensagemSimples(Fone, msgAoPaciente, erro)
 
                                             If retornoSendMsg = False Then
                                                 utilLogs.EscreveLogErroEnvioWPP("cmdFluxoZapAgendamento.vb", "TrataWbhookZAPI", obUltimoAtendimento.getUltimoFluxoCodigo.ToString, "Cancelamento Agendamento", cmdEnvioWpps.LastErrorCode, erroTemp, "")
@@ -909,10 +909,10 @@ Public Class cmdFluxoZapAgendamento
                                             ' cancelled appointments, so this reply also appears
                                             ' when the appointment had been confirmed.
                                             If erroTemp = "Agendamento já Confirmado ou Cancelado." Then
-                                                localerrarrox = "✅ Seu agendamento na agenda " + NomeAgendamentoTemp + " já foi cancelado anteriormente! ✅"
+                                                msgAoPaciente = "✅ Seu agendamento na agenda " + NomeAgendamentoTemp + " já foi cancelado anteriormente! ✅"
 
                                                 Dim retornoSendMsg As Boolean
-                                                retornoSendMsg = SendMensagemSimples(Fone, localerrarrox, erro)
+                                                retornoSendMsg = SendMensagemSimples(Fone, msgAoPaciente, erro)
 
                                                 If retornoSendMsg = False Then
                                                     utilLogs.EscreveLogErroEnvioWPP("cmdFluxoZapAgendamento.vb", "TrataWbhookZAPI", obUltimoAtendimento.getUltimoFluxoCodigo.ToString, "Cancelamento Agendamento", cmdEnvioWpps.LastErrorCode, erroTemp, "")
@@ -967,10 +967,10 @@ Public Class cmdFluxoZapAgendamento
 
                                             'erro Agendamento
                                             If erroTemp = "Agendamento já Confirmado ou Cancelado." Then
-                                                localerrarrox = "✅ Seu agendamento na agenda " + NomeAgendamentoTemp + " já foi alterado anteriormente! ✅"
+                                                msgAoPaciente = "✅ Seu agendamento na agenda " + NomeAgendamentoTemp + " já foi alterado anteriormente! ✅"
 
                                                 Dim retornoSendMsg As Boolean
-                                                retornoSendMsg = SendMensagemSimples(Fone, localerrarrox, erro)
+                                                retornoSendMsg = SendMensagemSimples(Fone, msgAoPaciente, erro)
 
                                                 If retornoSendMsg = False Then
                                                     utilLogs.EscreveLogErroEnvioWPP("cmdFluxoZapAgendamento.vb", "TrataWbhookZAPI", obUltimoAtendimento.getUltimoFluxoCodigo.ToString, "Cancelamento Agendamento", cmdEnvioWpps.LastErrorCode, erroTemp, "")

@@ -2683,9 +2683,9 @@ Public Class cmdMetaOficial
                         If Not objAg Is Nothing Then
                             KEY = "0525"
                             If objAg.CodAgendamento <> objWPP.CodigoDono Then
-                                Dim msgUp As String = "Objeto Agendamento não cofere com Objeto WPP"
-                                Dim msgDW As String = "objAg.CodAgendamento diferente de objWPP.CodDono  " & cmdAgendaMedica.LastEventDescription
-                                utilLogs.EscreveLogErroEnvioWPP("cmdMetaOficial.vb", "ProcessaFilaDeWPPPendentes", KEY.ToString, msgUp, objWPP.IDSeq, msgDW, "")
+                                Dim msgResumo As String = "Objeto Agendamento não cofere com Objeto WPP"
+                                Dim msgDetalheErro As String = "objAg.CodAgendamento diferente de objWPP.CodDono  " & cmdAgendaMedica.LastEventDescription
+                                utilLogs.EscreveLogErroEnvioWPP("cmdMetaOficial.vb", "ProcessaFilaDeWPPPendentes", KEY.ToString, msgResumo, objWPP.IDSeq, msgDetalheErro, "")
                                 Return False
                             End If
                             KEY = "0530"
@@ -2722,9 +2722,9 @@ Public Class cmdMetaOficial
                             params = "@NOMEPACIENTESIMPLES>" & primeiroNomePaciente & "|" & "@PRIMEIRONOMEMEDICO>" & getPrimeiroNomeMedico(nomeCompletoMedico) & "|" & "@NOMECOMPLETOPACIENTE>" & pacienteNomeSimples & "|" & "@NOMEMEDICO>" & utilGenerics.getStringNormalizada(nomeCompletoMedico) & "|" & "@DATAAG>" & dataDaConsulta & "|" & "@HORAAG>" & horaDaConsulta & "|" & "@PROTOCOLO>" & "Protocolo:" & protocoloAgendamento & "|" & "@LINKAGENDAMENTO>" & linkConfirmacao & "|" & "@LINKAREAPACIENTEAGENDAMENTO>" & linkAreaPacienteAgendamento & "|" & "@LINKAREAPACIENTEAGENDA>" & linkAreaPaciente
                         Else
                             'Não foi posivel achar o Agendamento .. caso tenha!!
-                            Dim msgUp As String = "Falha ao tentar encontrar um Agendamento para WPP"
-                            Dim msgDW As String = "Chamou cmdAgendaMedica.getObjByCodAgendamento e não retornou o Agendamento. " & cmdAgendaMedica.LastEventDescription
-                            utilLogs.EscreveLogErroEnvioWPP("cmdMetaOficial.vb", "ProcessaFilaDeWPPSPendentes", KEY.ToString, msgUp, objWPP.IDSeq, msgDW, "")
+                            Dim msgResumo As String = "Falha ao tentar encontrar um Agendamento para WPP"
+                            Dim msgDetalheErro As String = "Chamou cmdAgendaMedica.getObjByCodAgendamento e não retornou o Agendamento. " & cmdAgendaMedica.LastEventDescription
+                            utilLogs.EscreveLogErroEnvioWPP("cmdMetaOficial.vb", "ProcessaFilaDeWPPSPendentes", KEY.ToString, msgResumo, objWPP.IDSeq, msgDetalheErro, "")
                             objWPP.Status = "F"
                             objWPP.ObsStatus = "Falha ao tentar encontrar um Agendamento para WPP"
                             setUpdateWPP(objWPP)
@@ -2855,8 +2855,8 @@ Public Class cmdMetaOficial
 
             End If
         Catch exP As Exception
-            Dim msgUp As String = "Falha ao processar um ObjWPP individual"
-            utilLogs.EscreveLogErroEnvioWPP("cmdMetaOficial.vb", "ProcessaFilaDeWPPSPendentes", KEY.ToString, msgUp, objWPP.IDSeq, exP.ToString, "")
+            Dim msgResumo As String = "Falha ao processar um ObjWPP individual"
+            utilLogs.EscreveLogErroEnvioWPP("cmdMetaOficial.vb", "ProcessaFilaDeWPPSPendentes", KEY.ToString, msgResumo, objWPP.IDSeq, exP.ToString, "")
             objWPP.Status = "F"
             objWPP.ObsStatus = exP.ToString
             setUpdateWPP(objWPP)
