@@ -390,8 +390,7 @@ Public Class cmdAnexos
 
 
             Dim Assinado As String = "0"
-            Dim TempAssinado = CodUsuarioAssinou
-            Integer.TryParse(TempAssinado, Assinado)
+            Integer.TryParse(CodUsuarioAssinou, Assinado)
 
             Dim TipoAnexo As Int16 = 1
             Int16.TryParse(TipoImpresso, TipoAnexo)
@@ -606,8 +605,7 @@ Public Class cmdAnexos
 
     Private Shared Function getUsuarioCurriculoFoto(nomeUsuario As String) As DataTable
         Dim cmdUsuario = "select Codigo,Nome,CodDetalhePessoa,Foto,CodObsCurriculum,CodObsCurriculumResumido from UsuarioDoctors join DetalhePessoas on UsuarioDoctors.CodDetalhePessoa=DetalhePessoas.CodDetalhePessoa Where Codigo='@NOMEUSUARIO'"
-        Dim dtProfissional As DataTable = dalGenerics.getDataTableFromSQL(cmdUsuario.Replace("@NOMEUSUARIO", nomeUsuario.ToUpper.Replace("'", "''")))
-        Return dtProfissional
+        Return dalGenerics.getDataTableFromSQL(cmdUsuario.Replace("@NOMEUSUARIO", nomeUsuario.ToUpper.Replace("'", "''")))
     End Function
 
     Private Shared Sub TrataRTF(ByRef obj As Models.mdlAnexos)

@@ -1573,8 +1573,7 @@ Public Class cmdAreaPaciente
                     If detPessoa <> "" Then
                         Dim imgResult As Byte() = cmdImagem.carregaImagem(detPessoa)
                         If Not imgResult Is Nothing Then
-                            Dim fotoEmBase64 As String = Convert.ToBase64String(imgResult)
-                            Return fotoEmBase64
+                            Return Convert.ToBase64String(imgResult)
                         End If
                     End If
                 End If

@@ -925,9 +925,8 @@ Public Class cmdFluxoMetaAgendamento
         '''''''''''''''BASEADO NA LEITURA DO ARQUIVO DE FLUXO
 
         If Not (ProcessaArquivoFluxo(Fone, isNewAtendimento, obUltimoFluxoProcessado, erro, obMensagemAtual)) Then
-            Dim bErro As String = erro
             LastEventHadError = True
-            LastEventDescription = bErro
+            LastEventDescription = erro
 
             If Globals.IsModoDebug Then utilLogs.EscreveLogEmArquivo("ChamadasFluxoMETA", DateAndTime.Now.ToString("G") + " - ProcessaArquivoFluxo - " + msgErro)
             Return False
@@ -962,8 +961,7 @@ Public Class cmdFluxoMetaAgendamento
     Private Shared Function getMessageByJson(ByVal obJson As Newtonsoft.Json.Linq.JObject) As Newtonsoft.Json.Linq.JObject
         Try
             If (obJson.SelectToken("entry[0].changes[0].value.messages[0]")) IsNot Nothing Then
-                Dim obRetorno As Newtonsoft.Json.Linq.JToken = obJson.SelectToken("entry[0].changes[0].value.messages[0]")
-                Return obRetorno
+                Return obJson.SelectToken("entry[0].changes[0].value.messages[0]")
             Else
                 Return Nothing
             End If

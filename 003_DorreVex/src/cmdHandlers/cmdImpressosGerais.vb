@@ -222,9 +222,7 @@ Public Class cmdImpressosGerais
             sConteudoArquivo = Replace(sConteudoArquivo, " ", "&nbsp;")
             sConteudoArquivo = Replace(sConteudoArquivo, vbCrLf, "<br/>")
             sConteudoArquivo = Replace(sConteudoArquivo, vbCr, "<br/>")
-            Dim bretorno As String = sConteudoArquivo
-            Dim ByteRetorno() As Byte = System.Text.Encoding.UTF8.GetBytes(bretorno)
-            Return ByteRetorno
+            Return System.Text.Encoding.UTF8.GetBytes(sConteudoArquivo)
 
         ElseIf extensaoCabecalhoRodape.ToLower = "jpg" Or _
                 extensaoCabecalhoRodape = "jpeg" Or _
@@ -330,9 +328,7 @@ Public Class cmdImpressosGerais
             sConteudoArquivo = Replace(sConteudoArquivo, " ", "&nbsp;")
             sConteudoArquivo = Replace(sConteudoArquivo, vbCrLf, "<br/>")
             sConteudoArquivo = Replace(sConteudoArquivo, vbCr, "<br/>")
-            Dim bretorno As String = sConteudoArquivo
-            Dim ByteRetorno() As Byte = System.Text.Encoding.UTF8.GetBytes(bretorno)
-            Return ByteRetorno
+            Return System.Text.Encoding.UTF8.GetBytes(sConteudoArquivo)
 
         ElseIf extensaoCabecalhoRodape.ToLower = "jpg" Or _
                 extensaoCabecalhoRodape = "jpeg" Or _

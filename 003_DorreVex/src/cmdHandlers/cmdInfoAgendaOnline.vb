@@ -217,8 +217,7 @@ Namespace cmdHandlers
                                         'Define a nova imagem
                                         Using ms As New MemoryStream()
                                             imgFoto.Save(ms, imgFoto.RawFormat)
-                                            Dim buffer As Byte() = ms.ToArray
-                                            Return buffer
+                                            Return ms.ToArray
                                         End Using
                                     Catch ex As Exception
                                         Debug.Print(ex.Message)

@@ -611,8 +611,7 @@ Public Class cmdLaudos
                                                 End If
                                             Else
                                                 If CaminhoFinalArquivoPDF.Substring(0, 1) = "\" Then
-                                                    Dim CaminhoAuxiliar As String = CaminhoFinalArquivoPDF
-                                                    CaminhoFinalArquivoPDF = DiretorioSistema & CaminhoAuxiliar
+                                                    CaminhoFinalArquivoPDF = DiretorioSistema & CaminhoFinalArquivoPDF
                                                     If IO.File.Exists(CaminhoFinalArquivoPDF) Then
                                                         If modelEx.ExamesPaciEstado >= StatusMaior Then
                                                             Dim arqPdf As Byte() = IO.File.ReadAllBytes(CaminhoFinalArquivoPDF)
@@ -814,8 +813,7 @@ Public Class cmdLaudos
                                                         End If
                                                     Else
                                                         If CaminhoFinalArquivoPDF.Substring(0, 1) = "\" Then
-                                                            Dim CaminhoAuxiliar As String = CaminhoFinalArquivoPDF
-                                                            CaminhoFinalArquivoPDF = DiretorioSistema & CaminhoAuxiliar
+                                                            CaminhoFinalArquivoPDF = DiretorioSistema & CaminhoFinalArquivoPDF
                                                             If IO.File.Exists(CaminhoFinalArquivoPDF) Then
                                                                 If modelEx.ExamesPaciEstado >= StatusMaior Then
                                                                     modelEx.PermitirDownload = True

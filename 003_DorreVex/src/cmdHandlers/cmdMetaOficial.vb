@@ -2318,8 +2318,7 @@ Public Class cmdMetaOficial
                 {"components", lstComponentes.ToArray}
             })
 
-            Dim jsonMensagem As String = Newtonsoft.Json.JsonConvert.SerializeObject(dicMensagem)
-            Return jsonMensagem
+            Return Newtonsoft.Json.JsonConvert.SerializeObject(dicMensagem)
         Catch ex As Exception
             Dim msgLog As String = Now.ToString("dd/MM/yyyy") & " - MetaOfial: Obter Body template - " & ex.Message
             utilLogs.EscreveLogEmArquivo("MetaOficial", ex.Message)

@@ -189,8 +189,7 @@ Public Class cmdReceita
             SBTXT = Replace(SBTXT, " ", "&nbsp;")
             SBTXT = Replace(SBTXT, vbCrLf, "<br/>")
             SBTXT = Replace(SBTXT, vbCr, "<br/>")
-            Dim TextoRodapeCabecalho As String = SBTXT
-            Return System.Text.Encoding.UTF8.GetBytes(TextoRodapeCabecalho)
+            Return System.Text.Encoding.UTF8.GetBytes(SBTXT)
         ElseIf ExtArquivo.ToLower = "jpg" Or ExtArquivo.ToLower = "jpeg" Or ExtArquivo.ToLower = "bmp" Or ExtArquivo.ToLower = "png" Or ExtArquivo.ToLower = "gif" Then
             Return cmdImagem.ObtemArquivoImagemDisco(CaminhoArquivo, 0, 0, 0, "")
         Else
@@ -445,8 +444,7 @@ Public Class cmdReceita
     Public Shared Function getAllMedicamentosDt() As DataSet
         Dim Result As DataSet = New DataSet
         Dim ResultDT As DataTable = New DataTable
-        Dim strSQL As String = sqlTodosMedicamentos
-        ResultDT = dalGenerics.getDataTableFromSQL(strSQL)
+        ResultDT = dalGenerics.getDataTableFromSQL(sqlTodosMedicamentos)
 
         If (ResultDT IsNot Nothing) Then
             Result.Tables.Add(ResultDT)

@@ -34,8 +34,7 @@ Namespace CALROLIA.DAL
             Try
                 RemoveApostrofoObjAgendaMedica(modelo)
                 cmd.CommandText = getSQLUpdate(modelo, "AGENDA_" & modelo.NomeAgenda.ToUpper, "CODAGENDAMENTO", modelo.CodAgendamento.ToString)
-                Dim result = cmd.ExecuteNonQuery()
-                Return result
+                Return cmd.ExecuteNonQuery()
             Catch ex As Exception
                 Debug.Print(ex.Message)
                 Throw New Exception(ex.Message)
@@ -46,8 +45,7 @@ Namespace CALROLIA.DAL
             If (cmd Is Nothing) Or (cmd.Connection Is Nothing) Then Return 0
             Try
                 cmd.CommandText = getSQLDelete("AGENDA_" & modelo.NomeAgenda.ToUpper, "CODAGENDAMENTO", CStr(modelo.CodAgendamento))
-                Dim result = cmd.ExecuteNonQuery()
-                Return result
+                Return cmd.ExecuteNonQuery()
             Catch ex As Exception
                 Debug.Print(ex.Message)
                 Throw New Exception(ex.Message)
