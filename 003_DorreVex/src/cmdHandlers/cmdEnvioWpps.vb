@@ -2593,7 +2593,7 @@ Public Class cmdEnvioWpps
         If dbListaMsg Is Nothing Then dbListaMsg = New ClasseDataAccess()
         If dbListaMsg.Table Is Nothing OrElse Not dbListaMsg.Table.IsOpen Then
             ClasseDataAccess.DataBasePath = Principal.DiretorioSistema & "\DADOS"
-            If Not dbListaMsg.Init(TabelasDoctors.enumTabelasDoctors.eListaEnvioMensagens, CType(0, ClasseDataAccess.enumDataBaseType), Nothing) Then Return False
+            If Not dbListaMsg.Init(TabelasDoctors.enumTabelasDoctors.eListaEnvioMensagens, ClasseDataAccess.enumDataBaseType.eDataBaseTypePublicFolder, Nothing) Then Return False
         End If
         Return True
     End Function
