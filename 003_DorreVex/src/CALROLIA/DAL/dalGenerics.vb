@@ -25,9 +25,7 @@ Namespace CALROLIA.DAL
             Try
                 If (command Is Nothing) Then command = New BtrvCommand(sql, conexao)
                 command.CommandText = sql
-                Dim i As Integer = 0
-                i = command.ExecuteNonQuery
-                Return i
+                Return command.ExecuteNonQuery
             Catch ex As Exception
                 Throw New Exception(ex.ToString)
             End Try

@@ -163,8 +163,7 @@ Public Class dalMemoryTables
         End Try
 
         If ErroNaExecucao = False Then
-            Dim bOriginal() As Byte = System.Text.Encoding.UTF8.GetBytes(sb.ToString)
-            Return bOriginal
+            Return System.Text.Encoding.UTF8.GetBytes(sb.ToString)
         Else
             Return Nothing
         End If
