@@ -143,7 +143,7 @@ Module MemoryTableDoctors
                 Linha2 = infoshare.ReadLine
                 If Linha2 <> "" Then
                     Valores = Linha2.Split(","c)
-                    hashtable1.Add(Valores(0).Trim.ToString(), Linha2)
+                    hashtable1.Add(Valores(0).Trim, Linha2)
                 End If
             Loop
         Catch ex As Exception
@@ -254,22 +254,22 @@ Module MemoryTableDoctors
                                     If Not Colunas < 3 Then
                                         If vcampos1(3).Trim <> "" Then dr("Sexo") = vcampos1(3).Trim.Substring(0, 1) Else dr("Sexo") = "M"
                                     End If
-                                    If Not Colunas < 4 Then dr("Especialidade") = UString.TruncaString(vcampos1(4).ToString.Trim, 50)
+                                    If Not Colunas < 4 Then dr("Especialidade") = UString.TruncaString(vcampos1(4).Trim, 50)
                                     If Not Colunas < 5 Then
                                         If vcampos1(5).Trim <> "" Then dr("CodEspecialidade") = Val(vcampos1(5).Trim) Else dr("CodEspecialidade") = 0
                                     End If
 
                                     Try
-                                        Linha2 = CType(hashtable1, Hashtable).Item(dr("CodMedico").ToString.Trim)
+                                        Linha2 = hashtable1.Item(dr("CodMedico").ToString.Trim)
 
                                         If Linha2 <> "" Then
                                             Valores = Linha2.Split(","c)
-                                            dr("CompartilhaMedicamentos") = IIf(Valores(1).ToString.Trim = "0", False, True)
-                                            dr("CompartilhaBiblioteca") = IIf(Valores(2).ToString.Trim = "0", False, True)
-                                            dr("CompartilhaTelefones") = IIf(Valores(3).ToString.Trim = "0", False, True)
-                                            dr("CompartilhaProcedimentos") = IIf(Valores(4).ToString.Trim = "0", False, True)
-                                            dr("CompartilhaCID") = IIf(Valores(5).ToString.Trim = "0", False, True)
-                                            dr("CompartilhaElementosHistorico") = IIf(Valores(6).ToString.Trim = "0", False, True)
+                                            dr("CompartilhaMedicamentos") = IIf(Valores(1).Trim = "0", False, True)
+                                            dr("CompartilhaBiblioteca") = IIf(Valores(2).Trim = "0", False, True)
+                                            dr("CompartilhaTelefones") = IIf(Valores(3).Trim = "0", False, True)
+                                            dr("CompartilhaProcedimentos") = IIf(Valores(4).Trim = "0", False, True)
+                                            dr("CompartilhaCID") = IIf(Valores(5).Trim = "0", False, True)
+                                            dr("CompartilhaElementosHistorico") = IIf(Valores(6).Trim = "0", False, True)
 
                                         End If
 
@@ -631,7 +631,7 @@ Module MemoryTableDoctors
                     INIAgenda = DiretorioSistema & "\DADOS\AGENDAS.INI"
                     seccao = nomeagenda
                 End If
-                usuariosagenda = UIni.INIRead(INIAgenda, seccao, "DonoAgenda", "").ToString
+                usuariosagenda = UIni.INIRead(INIAgenda, seccao, "DonoAgenda", "")
                 Linha("Dono") = UString.GetNumCharsFromString(usuariosagenda, 99)
                 Linha("DiasTrabalho") = UIni.INIRead(INIAgenda, seccao, "DiasDeTrabalho", "Seg,Ter,Qua,Qui,Sex,Sáb")
                 Grupo = UIni.INIRead(INIAgenda, seccao, "GrupoDonoAgenda", "")

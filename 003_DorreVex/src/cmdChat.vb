@@ -36,7 +36,7 @@ Public Class cmdChat
                     Return System.Text.Encoding.UTF8.GetBytes(JsonConvert.SerializeObject(Carregar_Conversas(codusuario)))
                 Case "Retornar_QntMsgs_N_LidasConversasAtivas"
                     Dim codusuario As Long = CLng(Parametros(0))
-                    Dim idconversas As String = CStr(Parametros(1))
+                    Dim idconversas As String = Parametros(1)
                     Return System.Text.Encoding.UTF8.GetBytes(JsonConvert.SerializeObject(Retornar_QntMsgs_N_LidasConversasAtivas(idconversas, codusuario)))
                 Case "Carregar_Mensagens_Conversa"
                     Dim codusuario As Long = CLng(Parametros(0))

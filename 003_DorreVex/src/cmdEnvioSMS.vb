@@ -543,7 +543,7 @@ Public Class cmdEnvioSMS
                 If dtSub IsNot Nothing AndAlso dtSub.Rows IsNot Nothing AndAlso dtSub.Rows.Count > 0 Then
 
                     Dim a() As String = dtSub.Rows(0).Item("Dono").ToString.Trim.Split(",")
-                    NomeProp = a(0).ToString.Trim.ToUpper
+                    NomeProp = a(0).Trim.ToUpper
 
                     For Each dtRow As DataRow In dt.Rows
 

@@ -376,7 +376,7 @@ Partial Public Class frmUsuarioRemoteServer
                 Return outputStream.ToArray
             End Using
         Finally
-            If inputStream IsNot Nothing Then DirectCast(inputStream, IDisposable).Dispose()
+            If inputStream IsNot Nothing Then inputStream.Dispose()
         End Try
     End Function
 

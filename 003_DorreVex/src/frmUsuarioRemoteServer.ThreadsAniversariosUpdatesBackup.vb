@@ -244,7 +244,7 @@ Partial Public Class frmUsuarioRemoteServer
 L0:
                 Try
                     timerline = "DIA"
-                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString)), System.Net.FtpWebRequest)
+                    request = DirectCast(System.Net.WebRequest.Create(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString), System.Net.FtpWebRequest)
                     request.Method = "MKD"
                     request.Credentials = New System.Net.NetworkCredential("backup", cSenhaDorreVex)
                     response = DirectCast(request.GetResponse(), System.Net.FtpWebResponse)
@@ -258,7 +258,7 @@ L0:
 L1:
                 Try
                     timerline = "MES"
-                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString)), System.Net.FtpWebRequest)
+                    request = DirectCast(System.Net.WebRequest.Create(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString), System.Net.FtpWebRequest)
                     request.Method = "MKD"
                     request.Credentials = New System.Net.NetworkCredential("backup", cSenhaDorreVex)
                     response = DirectCast(request.GetResponse(), System.Net.FtpWebResponse)
@@ -272,7 +272,7 @@ L1:
 L2:
                 Try
                     timerline = "ANO"
-                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString(UrlFtpBackup() & Now.Year.ToString)), System.Net.FtpWebRequest)
+                    request = DirectCast(System.Net.WebRequest.Create(UrlFtpBackup() & Now.Year.ToString), System.Net.FtpWebRequest)
                     request.Method = "MKD"
                     request.Credentials = New System.Net.NetworkCredential("backup", cSenhaDorreVex)
                     response = DirectCast(request.GetResponse(), System.Net.FtpWebResponse)
@@ -286,7 +286,7 @@ L2:
 L5:
                 Try
                     timerline = "ANO"
-                    request = DirectCast(System.Net.WebRequest.Create(Convert.ToString(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString)), System.Net.FtpWebRequest)
+                    request = DirectCast(System.Net.WebRequest.Create(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString), System.Net.FtpWebRequest)
                     request.Method = "NLST"
                     request.Credentials = New System.Net.NetworkCredential("backup", cSenhaDorreVex)
                     response = DirectCast(request.GetResponse(), System.Net.FtpWebResponse)
@@ -360,7 +360,7 @@ L4:
                     cod_erro = "0502"
                     BKP_nome_arquivo = Path.GetFileName(sourceFile) : BKP_nome_arquivo = Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString & "/" & BKP_nome_arquivo
 
-                    Source_ftpUrl = Convert.ToString(UrlFtpBackup()) : ftpUrl = Source_ftpUrl & BKP_nome_arquivo
+                    Source_ftpUrl = UrlFtpBackup() : ftpUrl = Source_ftpUrl & BKP_nome_arquivo
 
 
                     Dim request As FtpWebRequest = DirectCast(WebRequest.Create(ftpUrl), FtpWebRequest)

@@ -303,8 +303,8 @@ Public Class mdlZapAtendimentoAnterior
                         Dim it() As String = OutrosItens.Split(";"c)
                         For i As Integer = 0 To it.Length - 1
                             Dim itn() As String = it(i).Split("="c)
-                            If itn(0).ToString.Trim.ToUpper.Replace("@", "") = atributo Then
-                                Return itn(1).ToString.Trim
+                            If itn(0).Trim.ToUpper.Replace("@", "") = atributo Then
+                                Return itn(1).Trim
                             End If
                         Next
                     End If

@@ -239,7 +239,7 @@ Public Class utilArquivos
         Dim formatoPadrao As String = ""
 
         Try
-            formatoPadrao = UIni.INIRead(arqIni, SecaoRegistros, "FormatoPrincipal", "").ToString.ToLower.Trim
+            formatoPadrao = UIni.INIRead(arqIni, SecaoRegistros, "FormatoPrincipal", "").ToLower.Trim
             If Not formatoPadrao = "" Then builder.Append(formatoPadrao & ",")
             For Each arquivo As String In Directory.GetFiles(DiretorioHist, "*" & extFormatos)
                 arquivo = arquivo.ToLower

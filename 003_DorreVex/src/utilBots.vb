@@ -342,7 +342,7 @@ Public Class utilBots
     Public Shared Function VerificaRetorno(tipoAtend As String, AgendaNome As String) As Boolean
         Dim Temretorno As String = ""
         Dim DiretorioSistema As String = Principal.DiretorioSistema
-        Temretorno = INIRead(DiretorioSistema & "\" & AgendaNome & ".ini", "Agenda", "AgendaOnLineMostrarRetorno").ToString.Trim
+        Temretorno = INIRead(DiretorioSistema & "\" & AgendaNome & ".ini", "Agenda", "AgendaOnLineMostrarRetorno").Trim
         ' Only the exact, case-sensitive "Retorno" can return True, and only when the agenda's
         ' AgendaOnLineMostrarRetorno is not "-1". Callers skip agendas for which this is True, so
         ' "Consulta" never excludes any.
@@ -403,7 +403,7 @@ Public Class utilBots
 
     Public Shared Function ExcluirAgendamentoCancelado(RegAgenda As mdlAgendaMedica, ByRef erro As String) As Boolean
         Dim retorno As Boolean = False
-        Dim usaMeta As String = INIRead(DiretorioSistema & "\DOCTORS.INI", "METAOFICIAL", "USA_META").ToString.Trim
+        Dim usaMeta As String = INIRead(DiretorioSistema & "\DOCTORS.INI", "METAOFICIAL", "USA_META").Trim
         Try
             Dim ClasseORMMensagens = New ClasseORMMensagens()
             With ClasseORMMensagens
@@ -462,7 +462,7 @@ Public Class utilBots
     End Function
     Public Shared Function AtualizaAgendamento(RegAgenda As mdlAgendaMedica, ByRef erro As String, acao As String) As Boolean
 
-        Dim usaMeta As String = INIRead(DiretorioSistema & "\DOCTORS.INI", "METAOFICIAL", "USA_META").ToString.Trim
+        Dim usaMeta As String = INIRead(DiretorioSistema & "\DOCTORS.INI", "METAOFICIAL", "USA_META").Trim
         Dim retorno As Boolean = False
         Try
             Dim ClasseORMMensagens = New ClasseORMMensagens()
