@@ -359,7 +359,7 @@ Partial Public Class frmUsuarioRemoteServer
         System.Threading.Thread.CurrentThread.CurrentUICulture = Globals.BrCultureInfo
 
         Try
-            Tarefa = ws.UsuarioObterProximaTarefa(NumeroSerieSistema, cSenhaAcessoManutencao, 0, "")
+            Tarefa = ws.UsuarioObterProximaTarefa(NumeroSerieSistema, cSenhaAcessoManutencao, cStatusTarefaEncaminhada, "")
 
         Catch ex As Exception
             HouveErro = True
@@ -445,11 +445,11 @@ Partial Public Class frmUsuarioRemoteServer
                 Dim arrayCompactadoZip() As Byte = ZIPCompressByteArray(ArrayByteDados)
                 If arrayCompactadoZip IsNot Nothing AndAlso arrayCompactadoZip.Length <> 0 AndAlso arrayCompactadoZip.Length < ArrayByteDados.Length Then
                     ' Enviar via método ZIP
-                    ret = ws.UsuarioEnviarResultadoTarefaEx(lbNS.Text, cSenhaAcessoManutencao, Tarefa.Protocolo, CInt(IIf(HouveErro, 1, 0)), 3, arrayCompactadoZip)
+                    ret = ws.UsuarioEnviarResultadoTarefaEx(lbNS.Text, cSenhaAcessoManutencao, Tarefa.Protocolo, CInt(IIf(HouveErro, 1, 0)), cTipoResultadoZip, arrayCompactadoZip)
 
                 Else
                     ' Enviar conteudo padrão
-                    ret = ws.UsuarioEnviarResultadoTarefaEx(lbNS.Text, cSenhaAcessoManutencao, Tarefa.Protocolo, CInt(IIf(HouveErro, 1, 0)), 1, ArrayByteDados)
+                    ret = ws.UsuarioEnviarResultadoTarefaEx(lbNS.Text, cSenhaAcessoManutencao, Tarefa.Protocolo, CInt(IIf(HouveErro, 1, 0)), cTipoResultadoByteArray, ArrayByteDados)
                 End If
 
                 tempoTask = ((Environment.TickCount - T1) / 1000).ToString & " seg. "
@@ -471,7 +471,7 @@ Partial Public Class frmUsuarioRemoteServer
             'envia erro
             Try
                 ArrayByteDados = System.Text.Encoding.UTF8.GetBytes(MensagemErro)
-                ret = ws.UsuarioEnviarResultadoTarefaEx(lbNS.Text, cSenhaAcessoManutencao, Tarefa.Protocolo, 1, 1, ArrayByteDados)
+                ret = ws.UsuarioEnviarResultadoTarefaEx(lbNS.Text, cSenhaAcessoManutencao, Tarefa.Protocolo, 1, cTipoResultadoByteArray, ArrayByteDados)
             Catch ex As Exception
                 AnotarEvento("ERRO: Falha ao enviar tarefa para o servidor")
             End Try
@@ -480,7 +480,7 @@ Partial Public Class frmUsuarioRemoteServer
         Else
             'não há resultado retornado, envia então indicação de que não houve nenhum resultado
             Try
-                ret = ws.UsuarioEnviarResultadoTarefaEx(lbNS.Text, cSenhaAcessoManutencao, Tarefa.Protocolo, 0, 1, Nothing)
+                ret = ws.UsuarioEnviarResultadoTarefaEx(lbNS.Text, cSenhaAcessoManutencao, Tarefa.Protocolo, 0, cTipoResultadoByteArray, Nothing)
                 If Globals.IsModoDebug Then AnotarEvento("Comando executado sem retorno")
             Catch ex As Exception
                 AnotarEvento("ERRO: Falha ao enviar tarefa para o servidor")

@@ -15,13 +15,13 @@ Module utilWebService
         Dim Resultado As New DorreVex.ServicosDoctors.ClasseResultado
         Dim TipoColuna As String
 
-        Resultado.Status = 0
+        Resultado.Status = DorreVex.ServicosDoctors.ClasseResultado.eStatus.OK
         Resultado.Resultado = ""
         Resultado.TipoResultado = TipoResultado
 
         'Vai alterar a forma de preencher o resultado do dataset de retorno
         'no resultado em byte array, retornará byte[] com os dados do dataset
-        If TipoResultado = 2 Then 'cRetornoDataSet
+        If TipoResultado = cRetornoDataSet Then
             'Retorna o dataset direto
             Resultado.ResultadoDataSet = Ds
         Else
@@ -252,7 +252,7 @@ Module utilWebService
             Dim ns As String = utilGenerics.getNumerosFromString(NumeroSerieSistema)
             Dim chave As String = DoctorsOffice.Util.AgendamentoOnline.AgOnlineKeys.getAPIPESPrivateKeyV2(ns, Now.ToString("yyyyMMdd"), True)
             Dim ws As New ServicosDoctors.Servicos
-            Return ws.CalroliaApiEnviarDadosDebug(chave, ns, Destino, Assunto, Corpo).Status = 0
+            Return ws.CalroliaApiEnviarDadosDebug(chave, ns, Destino, Assunto, Corpo).Status = ServicosDoctors.ClasseResultado.eStatus.OK
         Catch ex As Exception
             Return False
         End Try
