@@ -241,7 +241,7 @@ Partial Public Class frmUsuarioRemoteServer
 
                 Dim TODAY_ROOT_DIR As String = ""
                 Dim timerline As String = ""
-L0:
+CriarPastaDia:
                 Try
                     timerline = "DIA"
                     request = DirectCast(System.Net.WebRequest.Create(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString), System.Net.FtpWebRequest)
@@ -252,10 +252,10 @@ L0:
                     reader = New System.IO.StreamReader(responseStream)
                     Console.WriteLine(reader.ReadToEnd())
                 Catch ex As Exception
-                    GoTo L1
+                    GoTo CriarPastaMes
                 End Try
-                GoTo L3
-L1:
+                GoTo PastaCriada
+CriarPastaMes:
                 Try
                     timerline = "MES"
                     request = DirectCast(System.Net.WebRequest.Create(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString), System.Net.FtpWebRequest)
@@ -266,10 +266,10 @@ L1:
                     reader = New System.IO.StreamReader(responseStream)
                     Console.WriteLine(reader.ReadToEnd())
                 Catch ex As Exception
-                    GoTo L2
+                    GoTo CriarPastaAno
                 End Try
-                GoTo L0
-L2:
+                GoTo CriarPastaDia
+CriarPastaAno:
                 Try
                     timerline = "ANO"
                     request = DirectCast(System.Net.WebRequest.Create(UrlFtpBackup() & Now.Year.ToString), System.Net.FtpWebRequest)
@@ -280,10 +280,10 @@ L2:
                     reader = New System.IO.StreamReader(responseStream)
                     Console.WriteLine(reader.ReadToEnd())
                 Catch ex As Exception
-                    GoTo L5
+                    GoTo ListarPastaDia
                 End Try
-                GoTo L1
-L5:
+                GoTo CriarPastaMes
+ListarPastaDia:
                 Try
                     timerline = "ANO"
                     request = DirectCast(System.Net.WebRequest.Create(UrlFtpBackup() & Now.Year.ToString & "/" & Now.Month.ToString & "/" & Now.Day.ToString), System.Net.FtpWebRequest)
@@ -295,11 +295,11 @@ L5:
                 Catch ex As Exception
 
 
-                    GoTo L4
+                    GoTo PastaNaoCriada
 
                 End Try
 
-L3:
+PastaCriada:
                 PASTA_CRIADA_DORREVEX_CALROLIA = Now.ToString("ddMMyyyy")
                 Try
 
@@ -310,7 +310,7 @@ L3:
                 End Try
 
                 Exit Sub
-L4:
+PastaNaoCriada:
                 PASTA_CRIADA_DORREVEX_CALROLIA = ""
                 Try
                     reader.Close()
