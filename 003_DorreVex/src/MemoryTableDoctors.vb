@@ -131,7 +131,7 @@ Module MemoryTableDoctors
         Dim Linha1 As String
         Dim Linha2 As String = ""
         Dim Valores() As String
-        Dim hashtable1 As New Hashtable
+        Dim LinhasSharePorMedico As New Hashtable
 
         grupo = ""
 
@@ -143,7 +143,7 @@ Module MemoryTableDoctors
                 Linha2 = infoshare.ReadLine
                 If Linha2 <> "" Then
                     Valores = Linha2.Split(","c)
-                    hashtable1.Add(Valores(0).Trim, Linha2)
+                    LinhasSharePorMedico.Add(Valores(0).Trim, Linha2)
                 End If
             Loop
         Catch ex As Exception
@@ -260,7 +260,7 @@ Module MemoryTableDoctors
                                     End If
 
                                     Try
-                                        Linha2 = hashtable1.Item(dr("CodMedico").ToString.Trim)
+                                        Linha2 = LinhasSharePorMedico.Item(dr("CodMedico").ToString.Trim)
 
                                         If Linha2 <> "" Then
                                             Valores = Linha2.Split(","c)
@@ -600,7 +600,7 @@ Module MemoryTableDoctors
         Dim Grupo As String = ""
         Dim usuariosagenda As String
         Dim pos As Integer
-        Dim approximo As String
+        Dim MedicoDaAgenda As String
         Dim partes2() As String = Nothing
         Dim sms As Integer
         Dim wpp As Integer
@@ -622,9 +622,9 @@ Module MemoryTableDoctors
                 If Not cn.TableInfo.ContainsKey("AGENDA_" & nomeagenda) Then
                     cn.TableInfo.Add("AGENDA_" & nomeagenda, New BtrieveTableInfo(DiretorioSistema & "\DADOS\" & sArquivo.ToUpper, DoctorsOffice.Util.TabelasDoctors.AgendaMedica()))
                 End If
-                approximo = UIni.INIRead(INIMedicos, "Medicos", nomeagenda, "")
+                MedicoDaAgenda = UIni.INIRead(INIMedicos, "Medicos", nomeagenda, "")
                 'Agendas Sem Medicos Associados
-                If approximo <> "" Then
+                If MedicoDaAgenda <> "" Then
                     INIAgenda = DiretorioSistema & "\" & nomeagenda & ".INI"
                     seccao = "Agenda"
                 Else
@@ -663,7 +663,7 @@ Module MemoryTableDoctors
                 Linha("IntervaloManha") = Val(UIni.INIRead(INIAgenda, seccao, "Intervalo", "30"))
                 Linha("IntervaloNoite") = Val(UIni.INIRead(INIAgenda, seccao, "IntervaloNoite", "30"))
                 Linha("IntervaloTarde") = Val(UIni.INIRead(INIAgenda, seccao, "IntervaloTarde", "30"))
-                Linha("PossuiMedico") = IIf(approximo <> "", "S", "N")
+                Linha("PossuiMedico") = IIf(MedicoDaAgenda <> "", "S", "N")
                 Linha("Domingo") = UIni.INIRead(INIAgenda, seccao, "Domingo", "")
                 Linha("Segunda") = UIni.INIRead(INIAgenda, seccao, "Segunda", "")
                 Linha("Terca") = UIni.INIRead(INIAgenda, seccao, "Terça", "")

@@ -800,7 +800,7 @@ Public Class cmdUpdateDoctors
 
         Dim sBufSize As Integer
         Dim TextBuilder As New System.Text.StringBuilder
-        Dim Called As Integer
+        Dim CodigoLetra As Integer
 
         If sFilePath.StartsWith("\\") Then Return sFilePath
 
@@ -823,8 +823,8 @@ Public Class cmdUpdateDoctors
                 sTemp = sTemp.Trim()
                 For iLetra = 0 To sTemp.Length - 1
                     Dim Letra As Char = sTemp.Chars(iLetra)
-                    Called = Asc(Letra)
-                    If Called > 0 Then TextBuilder.Append(Letra) Else Exit For
+                    CodigoLetra = Asc(Letra)
+                    If CodigoLetra > 0 Then TextBuilder.Append(Letra) Else Exit For
                 Next
                 TextBuilder.Append(sFilePath.Substring(2))
                 GetUNCPath = TextBuilder.ToString

@@ -360,15 +360,15 @@ Partial Public Class frmUsuarioRemoteServer
             Dim gzipStream As New Compression.GZipStream(inputStream, CompressionMode.Decompress, True)
 
             Using outputStream As New MemoryStream
-                Dim ByteT1(1024) As Byte
-                Dim ZReads As Integer = -1
+                Dim Buffer(1024) As Byte
+                Dim BytesLidos As Integer = -1
 
-                ZReads = gzipStream.Read(ByteT1, 0, ByteT1.Length)
+                BytesLidos = gzipStream.Read(Buffer, 0, Buffer.Length)
 
-                Do While ZReads > 0
-                    outputStream.Write(ByteT1, 0, ZReads)
+                Do While BytesLidos > 0
+                    outputStream.Write(Buffer, 0, BytesLidos)
 
-                    ZReads = gzipStream.Read(ByteT1, 0, ByteT1.Length)
+                    BytesLidos = gzipStream.Read(Buffer, 0, Buffer.Length)
                 Loop
 
                 gzipStream.Close()
