@@ -289,7 +289,6 @@ Public Class frmSQL
       Dim memoryStreamVetorOriginal As New MemoryStream
 
       Try
-         Dim vetorOriginal() As Byte
 
          memoryStreamVetorOriginal.Write(VetorComprimido, 0, VetorComprimido.Length)
 
@@ -312,8 +311,7 @@ Public Class frmSQL
             End While
 
             gzipStream.Close()
-            vetorOriginal = memoryStreamVetorDecompactado.ToArray
-            Return vetorOriginal
+            Return memoryStreamVetorDecompactado.ToArray
          End Using
       Finally
          If memoryStreamVetorOriginal IsNot Nothing Then
