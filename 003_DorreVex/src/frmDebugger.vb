@@ -162,9 +162,9 @@ Public Class frmDebugger
 
             Dim filterDelivered As String = "all"
             Dim saida As String = ""
-            Dim blogURL As String = cmdEnvioSMS.UrlApiSMS() & "v2/detailedreporting?StartDate={@startdate@}&EndDate={@enddate@}&Delivered={@entregues@}"
+            Dim reportUrlTemplate As String = cmdEnvioSMS.UrlApiSMS() & "v2/detailedreporting?StartDate={@startdate@}&EndDate={@enddate@}&Delivered={@entregues@}"
 
-            Dim reportUrl As String = blogURL.Replace("{@key@}", mykey).Replace("{@startdate@}", startdate).Replace("{@enddate@}", enddate).Replace("{@entregues@}", filterDelivered)
+            Dim reportUrl As String = reportUrlTemplate.Replace("{@key@}", mykey).Replace("{@startdate@}", startdate).Replace("{@enddate@}", enddate).Replace("{@entregues@}", filterDelivered)
 
             Dim request As HttpWebRequest = CType(WebRequest.Create(reportUrl), HttpWebRequest)
             request.ContentType = "application/json"

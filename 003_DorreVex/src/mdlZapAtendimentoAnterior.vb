@@ -156,10 +156,10 @@ Public Class mdlZapAtendimentoAnterior
     End Function
 
     Public Function getPacienteConvenioInteger() As Integer
-        Dim strCob As Integer = 0
+        Dim codConvenio As Integer = 0
         ' TryParse leaves 0 on failure, so "", Nothing or non-numeric text all give 0.
-        Integer.TryParse(Me.PacienteCodConvenio, strCob)
-        Return strCob
+        Integer.TryParse(Me.PacienteCodConvenio, codConvenio)
+        Return codConvenio
     End Function
     ''' <summary>
     ''' Strips a leading "55", so "5512345" gives "12345". Any other prefix gives "". PacienteFone
@@ -197,10 +197,10 @@ Public Class mdlZapAtendimentoAnterior
     End Function
 
     Public Function getEspecialidadeCBOInteger() As Integer
-        Dim strCBO As Integer = 0
+        Dim codCBO As Integer = 0
         ' Same rule as the insurance code: anything that is not an integer gives 0.
-        Integer.TryParse(Me.PacienteEspecialidadeEscolhida, strCBO)
-        Return strCBO
+        Integer.TryParse(Me.PacienteEspecialidadeEscolhida, codCBO)
+        Return codCBO
     End Function
     Public Function UltimoKeyWordFoiRead() As Boolean
         ' Compares the first four characters case-insensitively. FluxoUltimoKeyWord needs at least

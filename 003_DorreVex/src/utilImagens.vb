@@ -67,11 +67,11 @@ Public Class utilImagens
                 ' its own extension; the encoding comes from Formato, not from the name.
                 Dim lFullPath As String = Diretorio + "\" + NomeArquivo
 
-                Dim db As New Drawing.Bitmap(Imagem)
+                Dim bmp As New Drawing.Bitmap(Imagem)
 
                 ' A Formato outside the enum gives Nothing here, and the failed save ends in the
                 ' Catch.
-                db.Save(lFullPath, GetImageFormatByEnum(Formato))
+                bmp.Save(lFullPath, GetImageFormatByEnum(Formato))
 
                 Return True
 

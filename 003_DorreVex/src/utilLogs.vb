@@ -21,11 +21,11 @@ Public Class utilLogs
         Dim strPath As String = ""
         Dim logFile As String = ""
         Dim month As String = Now.ToString("yyyy") & Now.ToString("MM")
-        Dim x As String = Now.ToString("yyyy") & "-" & Now.ToString("MM") & "-" & Now.ToString("dd")
+        Dim nomeArquivoDia As String = Now.ToString("yyyy") & "-" & Now.ToString("MM") & "-" & Now.ToString("dd")
         If formato = utilLogs.EnumFormatoLog.eFormatoLOGSms Then
-            x += "-LOGSMS.log"
+            nomeArquivoDia += "-LOGSMS.log"
         Else
-            x += ".log"
+            nomeArquivoDia += ".log"
         End If
         Dim sw As System.IO.StreamWriter = Nothing
         ' Any IO failure is swallowed, so logging never throws to the caller and a failed line is
@@ -42,7 +42,7 @@ Public Class utilLogs
                 System.IO.Directory.CreateDirectory(vStrPath)
                 'verifica se o diretorio existe
                 'Acrescenta nome do arquivo ao caminho
-                logFile = vStrPath & "\" & x
+                logFile = vStrPath & "\" & nomeArquivoDia
                 'abre arquivo para gravacao
                 sw = New System.IO.StreamWriter(logFile, True)
 
@@ -105,11 +105,11 @@ Public Class utilLogs
         Dim strPath As String = ""
         Dim logFile As String = ""
         Dim month As String = Now.ToString("yyyy") & Now.ToString("MM")
-        Dim x As String = Now.ToString("yyyy") & "-" & Now.ToString("MM") & "-" & Now.ToString("dd")
+        Dim nomeArquivoDia As String = Now.ToString("yyyy") & "-" & Now.ToString("MM") & "-" & Now.ToString("dd")
         If formato = EnumFormatoLog.eFormatoLOGSms Then
-            x += "-LOGSMS.log"
+            nomeArquivoDia += "-LOGSMS.log"
         Else
-            x += ".log"
+            nomeArquivoDia += ".log"
         End If
         Dim sw As System.IO.StreamWriter = Nothing
         Dim vStrPath As String = ""
@@ -121,7 +121,7 @@ Public Class utilLogs
                 System.IO.Directory.CreateDirectory(vStrPath)
                 'verifica se o diretorio existe
                 'Acrescenta nome do arquivo ao caminho
-                logFile = vStrPath & "\" & x
+                logFile = vStrPath & "\" & nomeArquivoDia
                 If System.IO.File.Exists(logFile) Then
                     'abre arquivo para gravacao
                     sw = New System.IO.StreamWriter(logFile, True)
