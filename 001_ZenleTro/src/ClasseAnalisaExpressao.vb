@@ -32,8 +32,8 @@ Public Class ClasseAnalisaExpressao
     End Enum
 
     ''' <summary>
-    ''' This resets MensagemErro, which only an unsupported operator fills. RetornoExpressao
-    ''' receives eTipoTokenErro when evaluation failed.
+    ''' This resets MensagemErro, which only an unsupported operator or function fills.
+    ''' RetornoExpressao receives eTipoTokenErro when evaluation failed.
     ''' </summary>
     Public Function CalculaValorExpressao(ByVal Expressao As String, Optional ByRef RetornoExpressao As enumTipoToken = enumTipoToken.eTipoTokenNaoIndentificado) As Object
         MensagemErro = ""
@@ -66,7 +66,7 @@ Public Class ClasseAnalisaExpressao
         ' The token keeps both parentheses and Mid strips them, so "(1+2)" becomes "1+2".
         If Left(Primeiro, 1) = "(" Then
             'Efetuar a análise da primeira expressao, que esta entre parentesis
-            Primeiro = RTrim(Str(AnalisaExpressao(Mid(Primeiro, 2, Len(Primeiro) - 2), TipoToken)))
+            Primeiro = Trim(Str(AnalisaExpressao(Mid(Primeiro, 2, Len(Primeiro) - 2), TipoToken)))
         ElseIf TipoToken = enumTipoToken.eTipoTokenFuncao Or TipoToken = enumTipoToken.eTipoTokenVariavel Then
             Primeiro = ObtemValorVariavel(Primeiro, TipoToken)
         End If
@@ -93,17 +93,26 @@ Public Class ClasseAnalisaExpressao
             ' Only *, / and comparison operators take just the next token as the right operand. +,
             ' -, ^, AND, OR, or any operator followed directly by "(" take the value of the whole
             ' rest of the expression. So 1+2*3 gives 1+(2*3) = 7, and 2*3+1 gives 6, after which
-            ' "6+1" is parsed again to give 7.
+            ' "6+1" is parsed again to give 7. After -, the + and - operators of that rest are
+            ' inverted first, so 5-2-1 gives 5-(2+1).
             If (Op = "*" Or Op = "/" Or TipoToken2 = enumTipoToken.eTipoTokenOperadorLogico) And Mid(VExpressao, Pos, 1) <> "(" Then
                 'Operadores com precedência sobre adição e subtração, obter próximo token para ser o operando
                 Proximo = GetNextToken(Pos, VExpressao, , TipoToken2)
                 If TipoToken2 = enumTipoToken.eTipoTokenFuncao Or TipoToken2 = enumTipoToken.eTipoTokenVariavel Then
                     Proximo = ObtemValorVariavel(Proximo, TipoToken2)
+                    If TipoToken2 = enumTipoToken.eTipoTokenErro Then
+                        TipoExpressao = enumTipoToken.eTipoTokenErro
+                        Exit Function
+                    End If
                 End If
             Else
                 'Usuario delimitou expressao com parenteses. Obter conteudo do parentesis e calcular valor.
                 Dim ProxPar
-                ProxPar = AnalisaExpressao(Mid(VExpressao, Pos), TipoToken2)
+                If Op = "-" Then
+                    ProxPar = AnalisaExpressao(InverteSinais(Mid(VExpressao, Pos)), TipoToken2)
+                Else
+                    ProxPar = AnalisaExpressao(Mid(VExpressao, Pos), TipoToken2)
+                End If
                 If TipoToken2 = enumTipoToken.eTipoTokenErro Then
                     TipoExpressao = enumTipoToken.eTipoTokenErro
                     Exit Function
@@ -149,11 +158,19 @@ Public Class ClasseAnalisaExpressao
                                 'Se um dos componentes de comparacao for String, como otimizacao permitir que
                                 'o outro componente tb seja interpretado como String sem dar erro de conversão
                                 Resultado = Primeiro Like Proximo & "*"
+                            ElseIf IsNumeric(Primeiro) And IsNumeric(Proximo) Then
+                                Resultado = (Val(Primeiro) = Val(Proximo))
                             Else
                                 Resultado = (Primeiro = Proximo)
                             End If
                         Case "<>" 'Not equal
-                            Resultado = (Primeiro <> Proximo)
+                            If TipoToken = enumTipoToken.eTipoTokenConstanteString Or TipoToken2 = enumTipoToken.eTipoTokenConstanteString Then
+                                Resultado = (Primeiro <> Proximo)
+                            ElseIf IsNumeric(Primeiro) And IsNumeric(Proximo) Then
+                                Resultado = (Val(Primeiro) <> Val(Proximo))
+                            Else
+                                Resultado = (Primeiro <> Proximo)
+                            End If
                         Case ">" 'Greater
                             If TipoToken = enumTipoToken.eTipoTokenConstanteString Or TipoToken2 = enumTipoToken.eTipoTokenConstanteString Then
                                 Resultado = (Primeiro > Proximo)
@@ -218,6 +235,7 @@ Public Class ClasseAnalisaExpressao
                     'deve ser uma comparacao. Assim, sempre retornar Boolean...
                     AnalisaExpressao = AnalisaExpressao(RTrim(Str(Resultado)) & Mid(VExpressao, Pos), TipoToken)
                 End If
+                TipoExpressao = TipoToken
             End If
         Else
             'Expressao completa entre parentesis foi obtida e resolvida pela recursiva anterior
@@ -237,14 +255,14 @@ Public Class ClasseAnalisaExpressao
         PPar = InStr(Variavel, "(")
         If PPar > 0 Then
             'Forma de chamada da Funcao: <Nome funcao>([parâmetro [, parâmetro ...]]
-            Funcao = Mid(Variavel, PPar + 1, InStr(Variavel, ")") - PPar - 1)
+            Funcao = Mid(Variavel, PPar + 1, InStrRev(Variavel, ")") - PPar - 1)
             Select Case UCase(Left(Variavel, PPar - 1))
                 Case "SUBSTRING"
                     Parametros = Split(Funcao, ",")
                     Dim Param1 As String
                     Param1 = AnalisaExpressao(Parametros(0))
                     If RTrim(Param1) <> "" Then
-                        Result = Mid(Val(Parametros(1)), Val(Parametros(2)))
+                        Result = Mid(Param1, Val(Parametros(1)), Val(Parametros(2)))
                     End If
                 Case "LCASE"
                     Result = LCase(AnalisaExpressao(Funcao))
@@ -281,6 +299,8 @@ Public Class ClasseAnalisaExpressao
                     Result = UString.DataInvertida(AnalisaExpressao(Funcao))
                 Case Else
                     Erro = "Função '" & UCase(Left(Variavel, PPar - 1)) & "' não suportada"
+                    MensagemErro = Erro
+                    TipoToken = enumTipoToken.eTipoTokenErro
             End Select
         Else
             Select Case Variavel
@@ -316,6 +336,32 @@ Public Class ClasseAnalisaExpressao
             End Select
         End If
         Return Result
+    End Function
+
+    Private Function InverteSinais(ByVal Texto As String) As String
+        'Troca os operadores + e - que estao fora de parenteses e de strings
+        Dim I As Integer, C As String, Anterior As String, Nivel As Integer, EmString As Boolean
+        Dim Saida As String
+        Saida = ""
+        Anterior = ""
+        For I = 1 To Len(Texto)
+            C = Mid(Texto, I, 1)
+            If C = "'" Then
+                EmString = Not EmString
+            ElseIf Not EmString Then
+                If C = "(" Then
+                    Nivel = Nivel + 1
+                ElseIf C = ")" Then
+                    Nivel = Nivel - 1
+                ElseIf Nivel = 0 And (C = "+" Or C = "-") And Anterior <> "" And InStr("+-*/^=<>", Anterior) = 0 Then
+                    'Apenas operadores binarios; sinal de numero fica como esta
+                    If C = "+" Then C = "-" Else C = "+"
+                End If
+            End If
+            Saida = Saida & C
+            If C <> " " Then Anterior = C
+        Next
+        Return Saida
     End Function
 
     Public Shared Function GetNextToken(ByRef P As Integer, ByVal VStr As String, Optional ByVal AvancaPosicao As Boolean = True, Optional ByRef TipoToken As enumTipoToken = enumTipoToken.eTipoTokenNaoIndentificado, Optional ByVal TipoTokenEsperado As enumTipoToken = enumTipoToken.eTipoTokenNaoIndentificado) As String
