@@ -6,6 +6,7 @@
 ''' LastEdit:03/04/2011
 ''' </remarks>
 Public Class URandom
+    Private Shared ReadOnly sharedRand As New Random
     ''' <summary>
     ''' Returns a random number between lower and upper bounds
     ''' </summary>
@@ -19,12 +20,14 @@ Public Class URandom
     ''' </example>
     ''' </examples>
     Shared Function getRandomIntBetween(ByVal Inicio As Int32, ByVal Fim As Int32) As Int32
-        Dim rand As New Random
+        Dim rand As Random = sharedRand
 
-        If Inicio < Fim Then
-            Return rand.Next(Inicio, Fim)
-        Else
-            Return rand.Next(Fim)
-        End If
+        SyncLock rand
+            If Inicio < Fim Then
+                Return rand.Next(Inicio, Fim)
+            Else
+                Return rand.Next(Fim)
+            End If
+        End SyncLock
     End Function
 End Class
