@@ -74,6 +74,7 @@ Public Class BtrvCommand
             ' BtrvConnection or the cast throws.
             If Not Value Is m_connection Then
                 Transaction = Nothing
+                SQL = Nothing
             End If
             m_connection = CType(Value, BtrvConnection)
         End Set
