@@ -104,7 +104,7 @@ Public Class BtrvDataAdapter
 
     Public Property MissingMappingAction() As System.Data.MissingMappingAction Implements System.Data.IDataAdapter.MissingMappingAction
         Get
-            Return New System.Data.MissingMappingAction
+            Return System.Data.MissingMappingAction.Passthrough
         End Get
         Set(ByVal Value As System.Data.MissingMappingAction)
             'ojo no guardamos este valor en ningún sitio
@@ -113,7 +113,7 @@ Public Class BtrvDataAdapter
 
     Public Property MissingSchemaAction() As System.Data.MissingSchemaAction Implements System.Data.IDataAdapter.MissingSchemaAction
         Get
-            Return New System.Data.MissingSchemaAction
+            Return System.Data.MissingSchemaAction.Add
         End Get
         Set(ByVal Value As System.Data.MissingSchemaAction)
             'ojo no guardamos este valor en ningún sitio
