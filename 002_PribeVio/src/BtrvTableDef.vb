@@ -277,7 +277,7 @@ Public Class BtrvTableDef
     Public Function GetField(ByVal fieldName As String) As BtrieveField
 
         If Fields.GetIndex(fieldName) <> -1 Then
-            Return Fields(fieldName)
+            Return Fields(fieldName.ToUpper)
         Else
             Return Nothing
         End If
