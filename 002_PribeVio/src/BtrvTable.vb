@@ -255,7 +255,9 @@ Public Class BtrvTable
 
     ' Btrieve Open takes the file name in the key buffer and the open mode in the key-number slot.
     ' The position block filled here identifies the file in every later call.
-    mvarLastError = BtrCall(B_OPEN, PBlock, Buffer, CType(Buffer.Length, Short), mvarFileName, mvarFileName.Length, OpenMode)
+    Dim ModoAbertura As eOpenMode = OpenMode
+    If pOpenMode <> eOpenMode.Normal Then ModoAbertura = pOpenMode
+    mvarLastError = BtrCall(B_OPEN, PBlock, Buffer, CType(Buffer.Length, Short), mvarFileName, mvarFileName.Length, ModoAbertura)
 
     If mvarLastError = 0 Then
       ' STAT goes into the 1921-byte buffer before the buffer is resized for records.
@@ -315,6 +317,9 @@ Public Class BtrvTable
     Else
       If Not RangeMin Then
         mvarLastError = BtrCall(B_GET_FIRST, PBlock, Buffer, mvarRecordSize, KeyBuffer, 255, mvarIndexNumber)
+        If mvarLastError = 0 AndAlso RangeMax AndAlso Not CheckRange() Then
+          mvarLastError = cBtrieveErroChaveNaoEncontrada
+        End If
       Else
         If RangeField.Count = 1 Then
           mvarLastError = Seek(IIf(RangeField(0).MinInclusive, ">=", ">"), RangeField(0).MinValue)
@@ -359,6 +364,9 @@ Public Class BtrvTable
     Else
       If Not RangeMax Then
         mvarLastError = BtrCall(B_GET_LAST, PBlock, Buffer, mvarRecordSize, KeyBuffer, 255, mvarIndexNumber)
+        If mvarLastError = 0 AndAlso RangeMin AndAlso Not CheckRange() Then
+          mvarLastError = cBtrieveErroChaveNaoEncontrada
+        End If
       Else
         If RangeField.Count = 1 Then
           mvarLastError = Seek(IIf(RangeField(0).MaxInclusive, "<=", "<"), RangeField(0).MaxValue)
@@ -446,7 +454,7 @@ Public Class BtrvTable
         ' Get Equal needs every key segment. With fewer values, Get Greater-or-Equal is used
         ' instead. The unfilled segments keep the padding from CopyValuesToKeyBuffer, so the seek
         ' lands on the first record at or after that prefix, which need not start with it.
-        If CType(Me.TableDef.Indexes(Me.mvarIndexNumber), BtrieveIndex).Fields.Length = Values.Length Then
+        If CType(Me.TableDef.Indexes(Me.mvarIndexPosition), BtrieveIndex).Fields.Length = Values.Length Then
           'Chave completa, pode usar op de igual.
           LastError = BtrCall(B_GET_EQUAL, PBlock, Buffer, mvarRecordSize, KeyBuffer, TotalSizes, mvarIndexNumber)
         Else
@@ -511,6 +519,8 @@ Public Class BtrvTable
       Else
         Me.ListaOrdenada = New SortedDictionary(Of String, Integer)
       End If
+      Dim NovaLista As SortedDictionary(Of String, Integer) = Me.ListaOrdenada
+      Me.ListaOrdenada = Nothing
       Me.MoveFirst()
       While Not Me.EOF
         'Verifica o Range Caso ela esteja sendo usado.
@@ -523,10 +533,11 @@ Public Class BtrvTable
             ' before "9".
             strKey &= Me.FieldValue(vetFields(i)) & "|" & Me.Position
           Next
-          Me.ListaOrdenada.Add(strKey, Me.Position)
+          NovaLista.Add(strKey, Me.Position)
         End If
         Me.MoveNext()
       End While
+      Me.ListaOrdenada = NovaLista
 
     End If
 
@@ -561,7 +572,9 @@ Public Class BtrvTable
       Me.InsereValorCampoIncrementoManual()
     End If
 
-    UpdateValues()
+    If Not UpdateValues() Then
+      Return mvarLastError
+    End If
     If mvarIsVariableLength Then
       mvarRecordSize = mvarRecordSizeFixed + Me.Row(FieldCount - 1).ToString.Length
     Else
@@ -683,7 +696,7 @@ Public Class BtrvTable
   End Property
   Public ReadOnly Property IsField(ByVal FieldName As String) As Boolean Implements PribeVio.IBtrvTable.IsField
     Get
-      Return TableDef.Fields.Contains(FieldName)
+      Return TableDef.IsField(FieldName)
     End Get
   End Property
 
@@ -1181,7 +1194,11 @@ Public Class BtrvTable
         End If
       Else
         ' Reorders "dd/mm/yyyy" to "yyyymmdd" so that text comparison follows date order. Example:
-        ' "25/12/2023" becomes "20231225". The value must be at least 10 characters long.
+        ' "25/12/2023" becomes "20231225". Empty text stays empty; any other value must be at
+        ' least 10 characters long.
+        If CStr(Valor) = "" Then
+          Return ""
+        End If
         Return Valor.ToString.Substring(6, 4) + Valor.ToString.Substring(3, 2) + Valor.ToString.Substring(0, 2)
       End If
     Else
@@ -1295,13 +1312,20 @@ Public Class BtrvTable
           End Try
         Next
         If FillEmptySpace Then
-          For i = Offset + Caracteres.Length To Offset + Caracteres.Length + (FieldSize - Caracteres.Length)
+          For i = Offset + Caracteres.Length To Offset + FieldSize - 1
             Buf(i) = 32
           Next
         End If
       Case TBtrieveFieldType.TReverseDate
         If Value Is Nothing Then
           Value = ""
+        End If
+        If TypeOf Value Is Date Then
+          If CDate(Value) = Date.MinValue Then
+            Value = ""
+          Else
+            Value = CDate(Value).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture)
+          End If
         End If
         ' Rewrites "dd/mm/yyyy" by character position as the 8 characters "yyyymmdd". Example:
         ' "25/12/2023" stores "20231225". Text shorter than 10 characters stores 8 spaces.
@@ -1431,7 +1455,7 @@ Public Class BtrvTable
     ' the rest. The whole key length is returned even when fewer values are given. Example: an
     ' index on an Int32 (4) and a 30-byte string returns 34, and Seek("=", 5) writes only the
     ' first 4 bytes.
-    For J As Integer = 0 To CType(TableDef.Indexes(mvarIndexNumber), BtrieveIndex).Fields.Length - 1
+    For J As Integer = 0 To CType(TableDef.Indexes(mvarIndexPosition), BtrieveIndex).Fields.Length - 1
       Campo = TableDef.Fields(CType(Indexes(mvarIndexPosition), BtrieveIndex).Fields(J))
       For I = PosBuffer To PosBuffer + Campo.Size - 1
         If Campo.BtrieveType = TBtrieveFieldType.TString OrElse Campo.BtrieveType = TBtrieveFieldType.TReverseDate Then
@@ -1466,12 +1490,12 @@ Public Class BtrvTable
   ''' </summary>
   Public Function GetInt16(ByVal FieldIndex As Integer) As Short
     Dim Pos As Integer = TableDef.Fields(FieldIndex).OffSet
-    Return CShort(Buffer(Pos) + Buffer(Pos + 1) * 256)
+    Return BitConverter.ToInt16(Buffer, Pos)
   End Function
 
   Public Function GetInt32(ByVal FieldIndex As Integer) As Integer
     Dim Pos As Integer = TableDef.Fields(FieldIndex).OffSet
-    Return Buffer(Pos) + Buffer(Pos + 1) * 256 + Buffer(Pos + 2) * 65536 + Buffer(Pos + 3) * 16777216
+    Return BitConverter.ToInt32(Buffer, Pos)
   End Function
 
   Public Sub Dispose() Implements System.IDisposable.Dispose, PribeVio.IBtrvTable.Dispose
