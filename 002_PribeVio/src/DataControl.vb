@@ -22,7 +22,10 @@ Public Class DataControl
                 Dim da As New BtrvDataAdapter(mvarSQL, cn)
                 da.Fill(Me)
             Else
-                If Not cn Is Nothing Then cn.Dispose()
+                If Not cn Is Nothing Then
+                    cn.Dispose()
+                    cn = Nothing
+                End If
                 Me.Clear()
             End If
         End Set
@@ -79,6 +82,10 @@ Public Class DataControl
         If disposing Then
             If Not components Is Nothing Then
                 components.Dispose()
+            End If
+            If Not cn Is Nothing Then
+                cn.Dispose()
+                cn = Nothing
             End If
         End If
         MyBase.Dispose(disposing)
