@@ -43,6 +43,7 @@ Public Class DataLayer
                     Atr.Append(",")
                 End If
             Catch
+                Throw
             End Try
         Next
         Dim cm As IDbCommand = GenericDataAccess.GetCommand("UPDATE " & Tabela & " SET " & Atr.ToString & " WHERE " & sKey & "=" & vKey, Connection)
@@ -50,9 +51,18 @@ Public Class DataLayer
         o.Modo = dbEntidade.Modos.Apresentação
     End Sub
     Private Shared Function ValorSQL(ByVal Prop As Reflection.PropertyInfo, ByVal o As Object) As String
-        Dim Valor As String = Prop.GetValue(o, Nothing).ToString
+        Dim Bruto As Object = Prop.GetValue(o, Nothing)
+        Dim Valor As String = Convert.ToString(Bruto)
         If Prop.PropertyType Is Type.GetType("System.String") Then
             Return "'" & Valor.Replace("'", "''") & "'"
+        End If
+        ' BtrvQuery reads a date as dd/mm/yyyy (blank for none) and a number in the current culture.
+        If TypeOf Bruto Is Date Then
+            If CDate(Bruto) = Date.MinValue Then Return "''"
+            Return "'" & CDate(Bruto).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "'"
+        End If
+        If TypeOf Bruto Is Single OrElse TypeOf Bruto Is Double OrElse TypeOf Bruto Is Decimal Then
+            Return "'" & Valor & "'"
         End If
         Return Valor
     End Function
@@ -73,16 +83,17 @@ Public Class DataLayer
             obj = Activator.CreateInstance(Tipo)
             obj.Modo = dbEntidade.Modos.Interno
             Props = obj.GetType.GetProperties
-            Try
-                For I = 0 To Props.Length - 1
+            For I = 0 To Props.Length - 1
+                Try
                     Props(I).SetValue(obj, dr(Props(I).Name), Nothing)
-                Next
-            Catch
+                Catch
 
-            End Try
+                End Try
+            Next
             obj.Modo = dbEntidade.Modos.Apresentação
             Colecao.Add(obj)
         End While
+        dr.Close()
         Return Colecao
     End Function
 End Class
