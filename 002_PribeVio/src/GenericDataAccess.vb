@@ -45,7 +45,7 @@ Public Class GenericDataAccess
     Public Shared Function GetDataAdapter(ByVal SQL As String, ByVal Connection As IDbConnection) As IDataAdapter
         Select Case DBType
             Case DBTypes.SqlServer
-                Return New System.Data.SqlClient.SqlDataAdapter()
+                Return New System.Data.SqlClient.SqlDataAdapter(SQL, CType(Connection, System.Data.SqlClient.SqlConnection))
             Case DBTypes.Oracle
                 Return Nothing
             Case DBTypes.Btrieve
