@@ -2,7 +2,7 @@ Public Class Rotinas
 
 #Region " Converte string CSVData em Datatable "
     Public Shared Function StringToDataTable(ByVal S As String, ByVal SeparadorColunas As String, ByVal SeparadorLinhas As String) As System.Data.DataTable
-        Dim CSVdata As String() = S.Split(CChar(SeparadorLinhas))
+        Dim CSVdata As String() = S.Split(New String() {SeparadorLinhas}, StringSplitOptions.None)
         Dim headings As String() = CSVdata(0).Split(CChar(SeparadorColunas))
 
 
