@@ -17,11 +17,11 @@ Friend Class Solver
         If item = "-" Or item = "+" Then
             item = item & UString.GetNextToken(Exp, tpos)
         End If
-        If Char.IsLetter(item(0)) Then
+        If item <> "" AndAlso Char.IsLetter(item(0)) Then
             ' The Variable handler supplies the value ByRef. With no handler, result stays
             ' Nothing.
             RaiseEvent Variable(item, result)
-        ElseIf item(0) = "'" Or item(0) = Convert.ToChar(34) Then
+        ElseIf item <> "" AndAlso (item(0) = "'" Or item(0) = Convert.ToChar(34)) Then
             result = item.Trim("'"c, Convert.ToChar(34))
         Else
             ' Val turns non-numeric text into 0.
