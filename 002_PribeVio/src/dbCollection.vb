@@ -14,8 +14,9 @@ Partial Public Class dbCollection
     End Sub
 
     Public Function Add(ByVal Valor As Object) As Object
-        RaiseEvent ListChanged(Me, New ListChangedEventArgs(ListChangedType.ItemAdded, List.Count - 1))
-        Return List.Add(Valor)
+        Dim Indice As Integer = List.Add(Valor)
+        RaiseEvent ListChanged(Me, New ListChangedEventArgs(ListChangedType.ItemAdded, Indice))
+        Return Indice
     End Function
 
     Default Public Property Item(ByVal I As Integer) As Object
@@ -42,8 +43,9 @@ Partial Public Class dbCollection
     End Sub
 
     Public Sub Remove(ByVal value As Object)
+        Dim Indice As Integer = List.IndexOf(value)
         List.Remove(value)
-        RaiseEvent ListChanged(Me, New ListChangedEventArgs(ListChangedType.ItemDeleted, List.Count - 1))
+        RaiseEvent ListChanged(Me, New ListChangedEventArgs(ListChangedType.ItemDeleted, Indice))
     End Sub
 
 #Region " IBindingList "
