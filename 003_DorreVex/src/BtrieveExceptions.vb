@@ -314,7 +314,7 @@ Public Class CALROLIAMemoryTable
             Dim strCampolista As String = ""
             For ncampos As Integer = 0 To FieldName.Length - 1
                 If FieldName(ncampos) <> "" Then
-                    strCampolista += FieldName(ncampos)
+                    strCampolista += CStr(FieldName(ncampos)).ToUpper()
                 Else
                     Exit For
                 End If
@@ -438,7 +438,7 @@ Public Class CALROLIAMemoryTable
             ' Only String index fields get single quotes; every other type is written with
             ' ToString.
             If myIndice.Fields(ncampo).FieldType Is System.Type.GetType("System.String") Then
-                valor = "'" + Values(ncampo) + "'"
+                valor = "'" + Convert.ToString(Values(ncampo)).Replace("'", "''") + "'"
             Else
                 valor = Values(ncampo).ToString
             End If
@@ -482,13 +482,14 @@ Public Class CALROLIAMemoryTable
             Dim valor As String
             If VetField(ncampo) <> "" Then
                 If TypeOf VetValues(ncampo) Is String Then
-                    valor = "'" + VetValues(ncampo) + "'"
+                    valor = "'" + CStr(VetValues(ncampo)).Replace("'", "''") + "'"
                 Else
                     valor = VetValues(ncampo).ToString
                 End If
                 strFiltro += "[" + VetField(ncampo) + "]" + IIf(Inclusive, ">=", ">") + valor + IIf(ncampo < VetField.Length - 1, " AND ", "")
             End If
         Next
+        RangeMin = strFiltro
     End Sub
 
     Public Sub SetMinRangeCompositeKey(ByVal Fields As String, ByVal Inclusive As Boolean, ByVal ParamArray Values() As Object) Implements IBtrvTable.SetMinRangeCompositeKey
