@@ -72,6 +72,7 @@ Public Class BtrvCommand
         Set(ByVal Value As System.Data.IDbConnection)
             If Not (m_connection Is Value) Then
                 Transaction = Nothing
+                SQL = Nothing
             End If
             m_connection = CType(Value, BtrvConnection)
         End Set
