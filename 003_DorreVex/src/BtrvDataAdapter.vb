@@ -21,8 +21,8 @@ Public Class BtrvDataAdapter
     End Sub
 
     ''' <summary>
-    ''' With this constructor there is no adapter connection. Fill then needs the command to already
-    ''' hold a query, and QueryTime reports -1.
+    ''' With this constructor there is no adapter connection. Fill then uses the command's query,
+    ''' or its connection's when it has none, and QueryTime reports -1.
     ''' </summary>
     Public Sub New(ByVal SelectCommand As BtrvCommand)
         mvarSelectCommand = SelectCommand
@@ -55,7 +55,7 @@ Public Class BtrvDataAdapter
     Public Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Fill
         ' Falls back to the connection's query when the command was built before Open. If neither
         ' has one, nothing is read and the last stored count (0 on a new adapter) is returned.
-        If mvarSelectCommand.SQL Is Nothing Then mvarSelectCommand.SQL = m_Connection.SQL
+        If mvarSelectCommand.SQL Is Nothing AndAlso Not SelectConnection() Is Nothing Then mvarSelectCommand.SQL = SelectConnection().SQL
         If Not mvarSelectCommand.SQL Is Nothing Then
             mvarSelectCommand.SQL.Fill(mvarSelectCommand.CommandText, dataSet)
             ' Both counters are copied from the shared query right after filling. A later query on
@@ -69,7 +69,7 @@ Public Class BtrvDataAdapter
     Public Function Fill(ByVal dataSet As System.Data.DataSet, _
          ByVal srcTable As String) As Integer
 
-        If mvarSelectCommand.SQL Is Nothing Then mvarSelectCommand.SQL = m_Connection.SQL
+        If mvarSelectCommand.SQL Is Nothing AndAlso Not SelectConnection() Is Nothing Then mvarSelectCommand.SQL = SelectConnection().SQL
         If Not mvarSelectCommand.SQL Is Nothing Then
             mvarSelectCommand.SQL.Fill(mvarSelectCommand.CommandText, dataSet, srcTable)
             mvarRowsAffected = mvarSelectCommand.SQL.RowsAffected
@@ -79,7 +79,7 @@ Public Class BtrvDataAdapter
     End Function
 
     Public Function Fill(ByVal dt As System.Data.DataTable) As Integer
-        If mvarSelectCommand.SQL Is Nothing Then mvarSelectCommand.SQL = m_Connection.SQL
+        If mvarSelectCommand.SQL Is Nothing AndAlso Not SelectConnection() Is Nothing Then mvarSelectCommand.SQL = SelectConnection().SQL
         If Not mvarSelectCommand.SQL Is Nothing Then
             mvarSelectCommand.SQL.Fill(mvarSelectCommand.CommandText, dt)
             mvarRowsAffected = mvarSelectCommand.SQL.RowsAffected
@@ -90,12 +90,17 @@ Public Class BtrvDataAdapter
 
     Public Function FillSchema(ByVal dataSet As System.Data.DataSet, _
          ByVal schemaType As System.Data.SchemaType) As System.Data.DataTable() Implements System.Data.IDataAdapter.FillSchema
-        If mvarSelectCommand.SQL Is Nothing Then mvarSelectCommand.SQL = m_Connection.SQL
+        If mvarSelectCommand.SQL Is Nothing AndAlso Not SelectConnection() Is Nothing Then mvarSelectCommand.SQL = SelectConnection().SQL
         If Not mvarSelectCommand.SQL Is Nothing Then
             ' The data set's schema is filled through the query, but no table array is returned.
             mvarSelectCommand.SQL.FillSchema(SelectCommand.CommandText, dataSet)
         End If
         Return Nothing
+    End Function
+
+    Private Function SelectConnection() As BtrvConnection
+        If Not m_Connection Is Nothing Then Return m_Connection
+        Return TryCast(CType(mvarSelectCommand, System.Data.IDbCommand).Connection, BtrvConnection)
     End Function
 
     Public Function GetFillParameters() As System.Data.IDataParameter() Implements System.Data.IDataAdapter.GetFillParameters
