@@ -161,10 +161,10 @@ Public Class BtrvDataReader
     End Function
 
     Public Function GetValues(ByVal values() As Object) As Integer Implements System.Data.IDataReader.GetValues
-        ' Copies the smaller of the two lengths but returns values.Length. For example, 5 fields
-        ' (6 slots) into a 10-element array copies 6 and returns 10.
+        ' Copies the smaller of the two lengths and returns that count. For example, 5 fields
+        ' (6 slots) into a 10-element array copies 6 and returns 6.
         Array.Copy(Rows, values, IIf(Rows.Length < values.Length, Rows.Length, values.Length))
-        Return values.Length
+        Return CInt(IIf(Rows.Length < values.Length, Rows.Length, values.Length))
     End Function
 
     Public Function IsDBNull(ByVal i As Integer) As Boolean Implements System.Data.IDataReader.IsDBNull
