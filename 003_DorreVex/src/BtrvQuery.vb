@@ -522,7 +522,7 @@ Public Class BtrvQuery : Implements IDisposable
         If M Then
             TF = New SQLFieldCollection
             For F = 0 To Me.ListFields.Count - 1
-                If Me.ListFields(F).FieldName.IndexOf("*") <> -1 Then
+                If Me.ListFields(F).FieldName = "*" OrElse Me.ListFields(F).FieldName.EndsWith(".*") Then
                     ' Expande um campo * para suportar a inclusão de todos os campos quando existe um asterisco
                     ' Procura a posição do separador '.' para identificar o Nome da Tabela que o campo pertence.
                     Pos = Me.ListFields(F).FieldName.IndexOf(".")
@@ -606,12 +606,12 @@ Public Class BtrvQuery : Implements IDisposable
             End If
 
             ' An entry beginning with a quote is a literal and is evaluated per row.
-            If "(+-*/".IndexOf(Me.ListFields.Item(F).FieldName) <> -1 Or Me.ListFields.Item(F).FieldName.Substring(0, 1) = "'" Then
+            If Me.ListFields.Item(F).FieldName.IndexOfAny("(+-*/".ToCharArray) <> -1 Or Me.ListFields.Item(F).FieldName.Substring(0, 1) = "'" Then
                 Me.ListFields.Item(F).IsCalculated = True
             Else
                 ' Registered scalar functions are evaluated per row through EvalWhere. Their
                 ' parameter was already split off by ParseSELECT.
-                If Me.InternalFunctions(Me.ListFields.Item(F).FieldName) <> Nothing Then
+                If Me.InternalFunctions.ContainsKey(Me.ListFields.Item(F).FieldName) Then
                     Me.ListFields.Item(F).IsCalculated = True
                     Continue For
                 End If
@@ -903,6 +903,8 @@ Public Class BtrvQuery : Implements IDisposable
                 ' handled as an expression.
                 If Char.IsDigit(Exp2.Chars(0)) OrElse Exp2.Chars(0) = "'" OrElse OPString = "IN" Then
                     .IsConstantExp2 = True
+                Else
+                    .IsConstantExp2 = False
                 End If
                 .Exp2 = Exp2.ToString.Trim(Chr(39))
                 If OPString = "IN" Then
@@ -986,7 +988,8 @@ Public Class BtrvQuery : Implements IDisposable
 
     ''' <summary>
     ''' Collects main-table fields that are compared with a constant by an operator compatible
-    ''' with Operador; '=' pairs with '&gt;=' and with '&lt;='. It keeps the first value per
+    ''' with Operador; '=' and '&gt;=' pair both ways, and '&lt;=' also takes '=', but '=' takes no
+    ''' '&lt;=', whose value would become a lower bound. It keeps the first value per
     ''' field and looks for a key made of those fields. It returns -1 when no key fits, or when
     ''' the key differs from ChaveAtual, which keeps all bounds on one index.
     ''' </summary>
@@ -1023,7 +1026,6 @@ Public Class BtrvQuery : Implements IDisposable
             If Me.VetCriterios(I).Op = Operador OrElse _
                (Operador = Operadores.opMaiorIgual AndAlso Me.VetCriterios(I).Op = Operadores.opIgual) OrElse _
                (Operador = Operadores.opIgual AndAlso Me.VetCriterios(I).Op = Operadores.opMaiorIgual) OrElse _
-               (Operador = Operadores.opIgual AndAlso Me.VetCriterios(I).Op = Operadores.opMenorIgual) OrElse _
                (Operador = Operadores.opMenorIgual AndAlso Me.VetCriterios(I).Op = Operadores.opIgual) Then
                 If Not Me.VetCriterios(I).IsConstantExp1 Then
                     ' Only criteria on the main table count: unqualified names, names
@@ -1558,6 +1560,7 @@ Public Class BtrvQuery : Implements IDisposable
         Else
             For I = 0 To Itens - 1
                 Me.VetUpdate(I).Exp = Vet(I).Trim(" "c, Chr(39))
+                Me.VetUpdate(I).FieldName = Nothing
                 ' Without a column list, the value position is the field position.
                 Me.VetUpdate(I).FieldIndex = I
                 Me.VetUpdate(I).TableIndex = 0
@@ -1704,6 +1707,8 @@ Public Class BtrvQuery : Implements IDisposable
                         P.Append("'" & Query & "'")
                     End If
                 End If
+                ' The subquery moved the shared token position; Item puts it back after the
+                ' subquery's text.
                 Token = UString.GetNextToken(SQL, Item)
             Else
                 ' Commas and parentheses are copied without a trailing space. Other tokens get
@@ -1967,6 +1972,7 @@ Public Class BtrvQuery : Implements IDisposable
                 For K = 0 To Me.ListTables.Count - 1
                     F = Me.Tables.Find(Me.ListTables.Item(K))
                     For I = 0 To Me.Tables.Item(F).FieldCount - 1
+                        If J > Row.Length - 1 Then Exit For
                         ' A field that cannot be read gives Nothing instead of ending the
                         ' scan.
                         Try
@@ -2015,7 +2021,7 @@ Public Class BtrvQuery : Implements IDisposable
         Dim Btrv As IBtrvTable
         Dim MaxValue(), MinValue(), Soma() As Double
 
-        If Sa Then Sa = False : Return False
+        If Sa AndAlso Not Me.NewQuery Then Sa = False : Return False
 
         ReDim MaxValue(Me.ListFields.Count - 1)
         ReDim MinValue(Me.ListFields.Count - 1)
@@ -2031,7 +2037,7 @@ Public Class BtrvQuery : Implements IDisposable
         Dim FAgregada As String
         Dim J As Integer
 
-        While Me.NextRow(Btrv, 0)
+        While Me.NextRow(Btrv, Me.MainTableIndex)
             Me.vCOUNT += 1
             Me.mvarRowsAffected += 1
             For I = 0 To Me.ListFields.Count - 1
@@ -2088,7 +2094,7 @@ Public Class BtrvQuery : Implements IDisposable
     Private Function ExecutaDelete(ByVal Row() As Object) As Boolean
         Dim Bt As IBtrvTable = Me.Tables.Item(Me.ListTables.Item(0))
 
-        If Me.NextRow(Bt, 0) Then
+        If Me.NextRow(Bt, Me.MainTableIndex) Then
             If Bt.Delete = 0 Then
                 Me.mvarRowsAffected += 1
             End If
@@ -2106,7 +2112,7 @@ Public Class BtrvQuery : Implements IDisposable
     Private Function ExecutaUpdate(ByVal Row() As Object) As Boolean
         Dim Bt As IBtrvTable = Me.Tables.Item(Me.ListTables.Item(0))
 
-        If Me.NextRow(Bt, 0) Then
+        If Me.NextRow(Bt, Me.MainTableIndex) Then
             For I As Integer = 0 To Me.NItensUpdate - 1
                 If Me.VetUpdate(I).ExpressaoConstante Then
                     If Me.VetUpdate(I).Exp <> "DEFAULT" Then
@@ -2158,6 +2164,7 @@ Public Class BtrvQuery : Implements IDisposable
         Else
             Me.mvarRowsAffected = 0
             Me.mvarErrorMessage = "INSERT: erro #" & Btrv.LastError.ToString & " ao inserir registro"
+            Return False
         End If
 
         Sa = True
@@ -2215,6 +2222,7 @@ Public Class BtrvQuery : Implements IDisposable
     ''' and leave RespAnterior as it was.
     ''' </summary>
     Private Function AvaliaExpressaoLogica(ByVal TableIndex As Integer) As Boolean
+        Me.RespAnterior = True
         For Me.I = 0 To Me.NCriterios - 1
             If Me.VetCriterios(Me.I).Exp1TableIndex <> TableIndex Then
                 Me.Resp = True
@@ -2293,7 +2301,7 @@ Public Class BtrvQuery : Implements IDisposable
                 Me.RespAnterior = Me.Resp
             End If
         Next
-        Return Me.Resp
+        Return Me.RespAnterior
     End Function
 
     ''' <summary>
@@ -2421,7 +2429,7 @@ Public Class BtrvQuery : Implements IDisposable
                         Valor = Tables.Item(P(0)).FieldValue(P(1))
                     Else
                         For I = 0 To Me.ListTables.Count - 1
-                            If CType(Tables.Item(Me.ListTables.Item(I).ToString), BtrvTable).IsField(Variavel) Then
+                            If Tables.Item(Me.ListTables.Item(I).ToString).IsField(Variavel) Then
                                 Valor = Me.Tables.Item(Me.ListTables.Item(I).ToString).FieldValue(Variavel)
                                 Exit Sub
                             End If
