@@ -292,6 +292,8 @@ Partial Public Class BtrvTable
         ReDim Row(TableDef.Fields.Count - 1)
         ' An empty name keeps the one given to the constructor or to FileName.
         If pFileName <> "" Then mvarFileName = pFileName
+        ' Normal keeps the mode already set through OpenMode.
+        If pOpenMode <> eOpenMode.Normal Then mvarOpenMode = pOpenMode
         ' 1921 bytes, enough room for the B_STAT reply before the buffer is resized to the record
         ' size.
         ReDim Buffer(1920)
@@ -306,7 +308,7 @@ Partial Public Class BtrvTable
             ' The record length is in the first two bytes, low byte first. Bytes 64 and 1 give 64
             ' + 1 * 256 = 320.
             FileInfo.RecordSize = CShort(Buffer(0) + Buffer(1) * 256)
-            FileInfo.NRecords = Buffer(6) + Buffer(7) * 256 + Buffer(8) * 512 + Buffer(9) * 1024
+            FileInfo.NRecords = System.BitConverter.ToInt32(Buffer, 6)
 
             Dim Flags As Short
             ' Bit 0 of the file flags marks a variable-length file.
@@ -357,7 +359,7 @@ Partial Public Class BtrvTable
         ' record read, so it must be reset before every read.
         mvarRecordSize = BufferLength
         If Not ListaOrdenada Is Nothing Then
-            PosicaoLista = ListaOrdenada.Count - 1
+            PosicaoLista = 0
         Else
             If Not RangeMin Then
                 ' Without a lower bound, reading starts at the first record of the current index.
@@ -559,7 +561,7 @@ Partial Public Class BtrvTable
                 ' With fewer values than key fields, "=" becomes B_GET_GE. The missing key parts
                 ' hold filler, so the engine lands on the first key at or after the given values,
                 ' and the caller must compare the fields read to know whether they match.
-                If CType(TableDef.Indexes(mvarIndexNumber), BtrieveIndex).Fields.Length = Values.Length Then
+                If CType(TableDef.Indexes(mvarIndexPosition), BtrieveIndex).Fields.Length = Values.Length Then
                     LastError = BtrCall(B_GET_EQUAL, PBlock, Buffer, mvarRecordSize, KeyBuffer, auxlen, mvarIndexNumber)
                 Else
                     LastError = BtrCall(B_GET_GE, PBlock, Buffer, mvarRecordSize, KeyBuffer, auxlen, mvarIndexNumber)
@@ -608,24 +610,29 @@ Partial Public Class BtrvTable
         Else
             ListaOrdenada = New Generic.SortedDictionary(Of String, Integer)
         End If
+        ' The list is set aside while it is filled, so MoveFirst reads the first record.
+        Dim Lista As Generic.SortedDictionary(Of String, Integer) = ListaOrdenada
+        ListaOrdenada = Nothing
         MoveFirst()
         While Not EOF
             If CheckRange() Then
                 FieldValue = ""
 
                 For i = 0 To VFields.Length - 1
-                    ' Each field adds its value, "|" and the record position, so no two records
-                    ' give the same key, which Add would reject. Fields A = "X" and B = "Y" at
-                    ' position 100 give "X|100Y|100". Keys sort as text, so a numeric field
+                    ' Each field adds its value and "|", and the record position ends the key, so
+                    ' no two records give the same key, which Add would reject. Fields A = "X" and
+                    ' B = "Y" at position 100 give "X|Y|100". Keys sort as text, so a numeric field
                     ' holding 10 sorts before 9.
-                    FieldValue = FieldValue & Me.FieldValue(VFields(i)) & "|" & Me.Position
+                    FieldValue = FieldValue & Me.FieldValue(VFields(i)) & "|"
                 Next
-                ' Position is read from the engine on every use: one B_GET_POSITION per field and
+                FieldValue = FieldValue & Me.Position
+                ' Position is read from the engine on every use: one B_GET_POSITION for the key and
                 ' one more here.
-                ListaOrdenada.Add(FieldValue, Me.Position)
+                Lista.Add(FieldValue, Me.Position)
             End If
             MoveNext()
         End While
+        ListaOrdenada = Lista
     End Sub
 
 
@@ -1065,7 +1072,7 @@ Partial Public Class BtrvTable
     End Sub
 
     Public Sub AddIndex(ByVal IndexName As String, ByVal KeyNumber As Integer, ByVal ParamArray FieldNames() As String) Implements IBtrvTable.AddIndex
-        TableDef.Indexes.Add(New BtrieveIndex(IndexName, FieldNames, -1))
+        TableDef.Indexes.Add(New BtrieveIndex(IndexName, FieldNames, KeyNumber))
     End Sub
 
     Public Sub AddIndex(ByVal IndexName As String, ByVal ParamArray FieldNames() As String) Implements IBtrvTable.AddIndex
@@ -1284,7 +1291,7 @@ Partial Public Class BtrvTable
         If Me.IsKey(KeyField) Then
             RangeMin = True
             RangeMax = True
-            RangeField.Add(New TRange With {.FieldIndex = Me.TableDef.Fields.GetIndex(KeyField), .MinValue = VMin, .MaxValue = VMax, .MaxInclusive = True, .MinInclusive = True})
+            RangeField.Add(New TRange With {.FieldIndex = Me.TableDef.Fields.GetIndex(KeyField), .FieldName = KeyField.ToUpper, .MinValue = VMin, .MaxValue = VMax, .MaxInclusive = True, .MinInclusive = True})
 
         End If
     End Sub
@@ -1502,7 +1509,7 @@ Partial Public Class BtrvTable
         ' date parts and zeros otherwise, so parts the caller does not give keep filler. A String
         ' 10 part plus an Int32 part gives 14 bytes.
         VKeyBufferLength = 0 ' KEY Buffer pre-cleanup
-        For j = 0 To CType(Me.TableDef.Indexes(mvarIndexNumber), BtrieveIndex).Fields.Length - 1
+        For j = 0 To CType(Me.TableDef.Indexes(Me.mvarIndexPosition), BtrieveIndex).Fields.Length - 1
             VField = TableDef.Fields(CType(Me.Indexes(Me.mvarIndexPosition), BtrieveIndex).Fields(j))
             For i = VKeyBufferLength To VKeyBufferLength + VField.Size - 1
                 If VField.BtrieveType = TBtrieveFieldType.TString OrElse VField.BtrieveType = TBtrieveFieldType.TReverseDate Then
@@ -1638,13 +1645,13 @@ Partial Public Class BtrvTable
     Public Function GetInt16(ByVal FieldIndex As Integer) As Int16
         Dim offs As Integer
         offs = TableDef.Fields(FieldIndex).OffSet
-        Return CType(Buffer(offs) + (Buffer(offs + 1) * 256), Int16)
+        Return System.BitConverter.ToInt16(Buffer, offs)
     End Function
 
     Public Function GetInt32(ByVal FieldIndex As Integer) As Int32
         Dim offs As Integer
         offs = TableDef.Fields(FieldIndex).OffSet
-        Return CType(Buffer(offs) + (Buffer(offs + 1) * 256) + (Buffer(offs + 2) * 256 * 256) + (Buffer(offs + 3) * 256 * 256 * 256), Int32)
+        Return System.BitConverter.ToInt32(Buffer, offs)
     End Function
     Private Sub SetKeyBuffer(ByVal Value As Object)
 
@@ -1695,7 +1702,11 @@ Partial Public Class BtrvTable
 
             Case TBtrieveFieldType.TReverseDate
                 ' Expects "dd/mm/yyyy" text of 10 characters and stores it in "yyyymmdd" order.
-                ' Anything else writes eight spaces, which reads treat as no date.
+                ' Anything else writes eight spaces, which reads treat as no date. A Date is
+                ' first turned into that text, and Date.MinValue into "".
+                If TypeOf Value Is Date Then
+                    If CDate(Value) = Date.MinValue Then Value = "" Else Value = CDate(Value).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture)
+                End If
                 If Value <> "" AndAlso Value.ToString.Length = 10 Then
                     VDateTime = Value.ToString.ToCharArray()
                     Buf(Offset) = Convert.ToByte(VDateTime(6))
