@@ -53,8 +53,9 @@ Public Class BtrieveIndexes
     ''' <remarks>FieldNames may be repeated on multiple indexes, so, it is valid to ask for
     ''' index if we are searching only for the first field of those multiple indexes</remarks>
     Public Function GetIndex(ByVal FieldName As String) As Integer
-        ' Looks only at the first field of each index. Returns the position of the first index
-        ' whose first field is FieldName. Returns -99 when no index matches, or when an index with
+        ' Looks only at the first field of each index. Returns the position of the index whose
+        ' first field is FieldName, or -1 when several indexes start with it. Returns -99 when no
+        ' index matches, or when an index with
         ' no fields comes first.
         Dim Indexes As Dictionary(Of String, Integer)
         Dim Index As BtrieveIndex
@@ -73,8 +74,6 @@ Public Class BtrieveIndexes
                 If FieldName = Index.Fields(0) Then
                     If Result <> -99 AndAlso Result <> i Then
                         Return -1 'Result é maior que -1, significando que foi ocupado por um valor válido
-                    Else
-                        Return i
                     End If
                 End If
                 If Not Indexes.ContainsKey(Index.Fields(0)) OrElse Indexes(Index.Fields(0)) <> -1 Then
@@ -86,12 +85,18 @@ Public Class BtrieveIndexes
                 End If
 
             Else
+                If Indexes.ContainsKey(FieldName) Then
+                    Return Indexes(FieldName)
+                End If
                 Return -99 'Desconhecido. Pode ser válido, se estiver mais à frente
             End If
             i = i + 1
 
         Next
 
+        If Indexes.ContainsKey(FieldName) Then
+            Return Indexes(FieldName)
+        End If
         Return -99
     End Function
 
