@@ -18,6 +18,7 @@ Namespace CALROLIA.DAL
             If (cmd Is Nothing) Or (cmd.Connection Is Nothing) Then Return 0
             Try
                 RemoveApostrofoObjAgendaMedica(modelo)
+                If Not modelo.NomeAgenda.All(Function(c) Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return 0
                 cmd.CommandText = getSQLInsert(modelo, "AGENDA_" & modelo.NomeAgenda.ToUpper)
                 Debug.Print(cmd.CommandText)
                 Dim result = cmd.ExecuteNonQuery()
@@ -33,6 +34,7 @@ Namespace CALROLIA.DAL
             If (cmd Is Nothing) Or (cmd.Connection Is Nothing) Then Return 0
             Try
                 RemoveApostrofoObjAgendaMedica(modelo)
+                If Not modelo.NomeAgenda.All(Function(c) Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return 0
                 cmd.CommandText = getSQLUpdate(modelo, "AGENDA_" & modelo.NomeAgenda.ToUpper, "CODAGENDAMENTO", modelo.CodAgendamento.ToString)
                 Return cmd.ExecuteNonQuery()
             Catch ex As Exception
@@ -44,6 +46,7 @@ Namespace CALROLIA.DAL
             If modelo Is Nothing Then Return 0
             If (cmd Is Nothing) Or (cmd.Connection Is Nothing) Then Return 0
             Try
+                If Not modelo.NomeAgenda.All(Function(c) Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return 0
                 cmd.CommandText = getSQLDelete("AGENDA_" & modelo.NomeAgenda.ToUpper, "CODAGENDAMENTO", CStr(modelo.CodAgendamento))
                 Return cmd.ExecuteNonQuery()
             Catch ex As Exception
@@ -77,7 +80,7 @@ Namespace CALROLIA.DAL
             Try
                 Dim dt As New DataTable
                 dt = dbExecutaSQLRetornaDataTable(strSQL, cmd)
-                If (dt IsNot Nothing) And (dt.Rows.Count > 0) Then
+                If (dt IsNot Nothing) AndAlso (dt.Rows.Count > 0) Then
                     Return New mdlAgendaMedica(dt.Rows(0))
                 Else
                     Return Nothing
