@@ -149,11 +149,13 @@ Namespace CALROLIA.DAL
             If dbObsGeral.Init(TabelasDoctors.enumTabelasDoctors.OBSGERAL, ClasseDataAccess.enumDataBaseType.BTRIEVE, Nothing) = False Then
                 LastError = dbObsGeral.LastError
                 LastErrorDescription = dbObsGeral.LastErrorDescription
+                Return False
             End If
             'fornecedor
             If dbFornecedor.Init(TabelasDoctors.enumTabelasDoctors.FORNECEDORES, ClasseDataAccess.enumDataBaseType.BTRIEVE, Nothing) = False Then
                 LastError = dbFornecedor.LastError
                 LastErrorDescription = dbFornecedor.LastErrorDescription
+                Return False
             End If
 
             Return True
