@@ -49,13 +49,13 @@ Namespace CALROLIA.Model
             TipoPessoa = r("TipoPessoa").ToString.Trim
             Usuario = r("Usuario").ToString.Trim
             Ativo = r("Ativo").ToString.Trim
-            CBOS = r("CBOS").ToString.Trim()
+            CBOS = IIf(Integer.TryParse(r("CBOS").ToString.Trim(), iValue), iValue, 0)
 
             Endereco = r("Endereco").ToString.Trim
             CBOSv2X = r("CBOSv2x").ToString.Trim
             Municipio = r("Municipio").ToString.Trim
             UF = r("UF").ToString.Trim
-            IBGE = r("IBGE").ToString.Trim
+            IBGE = IIf(Integer.TryParse(r("IBGE").ToString.Trim, iValue), iValue, 0)
             CEP = IIf(Integer.TryParse(r("CEP").ToString.Trim, iValue), iValue, 0)
             CNES = IIf(Integer.TryParse(r("CNES").ToString.Trim, iValue), iValue, 0)
             TipoLogradouro = IIf(Short.TryParse(r("TipoLogradouro").ToString.Trim, shtValue), shtValue, 0)
