@@ -207,7 +207,7 @@ Module MemoryTableDoctors
                                                 Debug.Print(err)
                                                 utilLogs.EscreveLogErroGeral(utilLogs.EnumFormatoLog.eFormatoErro, "MemoryTableDoctors.vb", "CarregaUsuarios", "", "Erro ao tentar ler as permissoes do usuario " & UString.ULCase(vcampos(0).Trim), "", ex.Message, "")
                                             Finally
-                                                permissoes.Close()
+                                                If permissoes IsNot Nothing Then permissoes.Close()
                                             End Try
                                         End If
 
@@ -650,7 +650,7 @@ Module MemoryTableDoctors
                 End If
 
                 If Grupo = "" Then
-                    If Not ListaGruposUsuarios.TryGetValue(Linha("Dono").ToString().ToUpper(), Grupo) Then
+                    If Not ListaGruposUsuarios.TryGetValue(UString.ULCase(Linha("Dono").ToString()), Grupo) Then
                         Grupo = ""
                     End If
                 End If
@@ -681,13 +681,13 @@ Module MemoryTableDoctors
                 Linha("GrupoDonoAgenda") = Grupo
                 Linha("AgendaParticular") = UIni.INIRead(INIAgenda, seccao, "AgendaParticular", "0")
                 Linha("MostraAgendaEncaixe") = UIni.INIRead(INIAgenda, seccao, "MostraAgendaEncaixes", "0")
-                Linha("RepetirHSegunda") = UIni.INIRead(INIAgenda, seccao, "RepetirHSegunda", "0")
-                Linha("RepetirHTerca") = UIni.INIRead(INIAgenda, seccao, "RepetirHTerca", "0")
-                Linha("RepetirHQuarta") = UIni.INIRead(INIAgenda, seccao, "RepetirHQuarta", "0")
-                Linha("RepetirHQuinta") = UIni.INIRead(INIAgenda, seccao, "RepetirHQuinta", "0")
-                Linha("RepetirHSexta") = UIni.INIRead(INIAgenda, seccao, "RepetirHSexta", "0")
-                Linha("RepetirHSabado") = UIni.INIRead(INIAgenda, seccao, "RepetirHSabado", "0")
-                Linha("RepetirHDomingo") = UIni.INIRead(INIAgenda, seccao, "RepetirHDomingo", "0")
+                Linha("RepetirHSegunda") = Val(UIni.INIRead(INIAgenda, seccao, "RepetirHSegunda", "0"))
+                Linha("RepetirHTerca") = Val(UIni.INIRead(INIAgenda, seccao, "RepetirHTerca", "0"))
+                Linha("RepetirHQuarta") = Val(UIni.INIRead(INIAgenda, seccao, "RepetirHQuarta", "0"))
+                Linha("RepetirHQuinta") = Val(UIni.INIRead(INIAgenda, seccao, "RepetirHQuinta", "0"))
+                Linha("RepetirHSexta") = Val(UIni.INIRead(INIAgenda, seccao, "RepetirHSexta", "0"))
+                Linha("RepetirHSabado") = Val(UIni.INIRead(INIAgenda, seccao, "RepetirHSabado", "0"))
+                Linha("RepetirHDomingo") = Val(UIni.INIRead(INIAgenda, seccao, "RepetirHDomingo", "0"))
                 Linha("DescrMedico") = Descricao
                 Linha("EspecialidadeAgenda") = Especialidade
                 Linha("AgendaOnline") = Val(UIni.INIRead(INIAgenda, seccao, "PermiteAgendamentoOnLine", "0").Trim)
@@ -829,7 +829,7 @@ Module MemoryTableDoctors
 
             AtualizarTabelaUsuarios()
             dtPermissoes = CALROLIA.DAL.dalGenerics.getDataTableFromSQL("select * from USUARIO where Codigo='" & Usuario.Replace("'", "''") & "'")
-            If dtPermissoes IsNot Nothing Then
+            If dtPermissoes IsNot Nothing AndAlso dtPermissoes.Rows.Count > 0 Then
                 ListaPermissoesUsuario = dtPermissoes.Rows(0)("Permissoes").ToString.Trim
             End If
 
@@ -924,7 +924,7 @@ Module MemoryTableDoctors
                        (codmed <> CodMedicoUsuario AndAlso Not Admin AndAlso codmed <> 0)) OrElse Not Medico Then
 
                     Entra = True
-                    If Cliente.TipoDorreVex = cTipoDorreVexUsuarios Then
+                    If Cliente IsNot Nothing AndAlso Cliente.TipoDorreVex = cTipoDorreVexUsuarios Then
                         If ListaMedicosVisiveis.IndexOf("," & CodigoMedico.ToUpper & ",") = -1 Then
                             Entra = False
                         End If
@@ -1086,7 +1086,11 @@ Module MemoryTableDoctors
                     dr("Medico") = CodigoMedico
                     dr("PosicaoHistoricoDia") = Post
                     dr("Imagens") = CellText
-                    dr("Alterar") = IIf(cmdHandlers.cmdHistorico.HistoricoPodeAlterar(DataHist, CodigoMedico, CodMedicoUsuario, Medico, Usuario, ListaPermissoesUsuario), "S", "N")
+                    If Alteracao.ToUpper = "H" Then
+                        dr("Alterar") = "N"
+                    Else
+                        dr("Alterar") = IIf(cmdHandlers.cmdHistorico.HistoricoPodeAlterar(DataHist, CodigoMedico, CodMedicoUsuario, Medico, Usuario, ListaPermissoesUsuario), "S", "N")
+                    End If
 
                     If IncluirAtributosAdicionais <> "" Then
                         For j As Integer = 0 To vetoratr.Length - 1
@@ -1271,7 +1275,7 @@ Module MemoryTableDoctors
                        (codmed <> CodMedicoUsuario AndAlso Not Admin AndAlso codmed <> 0)) OrElse Not Medico Then
 
                     Entra1 = True
-                    If Cliente.TipoDorreVex = cTipoDorreVexUsuarios Then
+                    If Cliente IsNot Nothing AndAlso Cliente.TipoDorreVex = cTipoDorreVexUsuarios Then
                         If ListaMedicosVisiveis.IndexOf("," & CodigoMedico.ToUpper & ",") = -1 Then
                             Entra1 = False
                         End If
@@ -1502,7 +1506,7 @@ Module MemoryTableDoctors
             partes = texto.Split(Chr(10))
 
             For contador As Integer = 0 To partes.Length - 1
-                If partes(contador)(0) = "["c Then
+                If partes(contador).Length > 0 AndAlso partes(contador)(0) = "["c Then
                     grupo = partes(contador).Substring(1, partes(contador).Trim.Length - 2)
                 ElseIf grupo <> "" Then
                     pos = partes(contador).IndexOf("="c)
