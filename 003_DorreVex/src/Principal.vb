@@ -77,16 +77,17 @@ Public Class Principal
             regKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
             Try
                 If InicializandoAutomatico Then
-                    regKey.SetValue("DoctorsDorreVex", Application.StartupPath.TrimEnd("\") & "\DORREVEX.EXE")
                     UIni.INIWrite(Principal.DiretorioSistema & "\DOCTORS.INI", "Servidor", "IniciarDorreVexAutomatico", "-1")
+                    regKey.SetValue("DoctorsDorreVex", Application.StartupPath.TrimEnd("\") & "\DORREVEX.EXE")
                 Else
-                    regKey.DeleteValue("DoctorsDorreVex")
                     UIni.INIWrite(Principal.DiretorioSistema & "\DOCTORS.INI", "Servidor", "IniciarDorreVexAutomatico", "0")
+                    If regKey IsNot Nothing Then regKey.DeleteValue("DoctorsDorreVex", False)
                 End If
             Finally
-                regKey.Close()
+                If regKey IsNot Nothing Then regKey.Close()
             End Try
         Catch ex As Exception
+            MsgBox("Não foi possível configurar a inicialização automática do DorreVex com o Windows: " & ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
     End Sub
