@@ -13,7 +13,7 @@ Public Class Rotinas
 
     StringToDataTable = New DataTable()
 
-    Linhas = S.Split(SeparadorLinhas)
+    Linhas = S.Split(New String() {SeparadorLinhas}, StringSplitOptions.None)
 
     'cria um datatable com as colunas reais. Não muda caption nem tipo de dado.
     Colunas = Linhas(0).Split(SeparadorColunas)
