@@ -38,7 +38,7 @@ Public Class SQLTableCollection
             Dim Index As Object = Nothing
             ' A Nothing name makes the lookup throw, which is swallowed, so the result is Nothing.
             Try
-                Index = Names.Item(TableName)
+                Index = Names.Item(TableName.ToUpper)
             Catch
             End Try
             If Index IsNot Nothing Then
@@ -48,13 +48,17 @@ Public Class SQLTableCollection
             End If
         End Get
         Set(ByVal Value As IBtrvTable)
-            Tables(Names.Item(TableName)) = Value
+            Dim Index As Object = Names.Item(TableName.ToUpper)
+            If Index Is Nothing Then
+                Throw New ArgumentException("Table not registered: " & TableName, "TableName")
+            End If
+            Tables(CInt(Index)) = Value
         End Set
     End Property
     Public Function Find(ByVal TableName As String) As Integer
         Dim Index As Object = Nothing
         Try
-            Index = Names.Item(TableName)
+            Index = Names.Item(TableName.ToUpper)
         Catch
         End Try
         If Index IsNot Nothing Then
@@ -95,6 +99,14 @@ Public Class SQLTableCollection
             For i As Integer = TableIndex To mvarCount - 1
                 Tables(i) = Tables(i + 1)
             Next
+            For Each Key As Object In New ArrayList(Names.Keys)
+                Dim Slot As Integer = CInt(Names(Key))
+                If Slot = TableIndex Then
+                    Names.Remove(Key)
+                ElseIf Slot > TableIndex Then
+                    Names(Key) = Slot - 1
+                End If
+            Next
             Tables(mvarCount) = Nothing
             Return True
         End If
@@ -104,11 +116,11 @@ Public Class SQLTableCollection
     Public Function Remove(ByVal TableName As String) As Boolean
         Dim Index As Object = Nothing
         Try
-            Index = Names.Item(TableName)
+            Index = Names.Item(TableName.ToUpper)
         Catch
         End Try
         If Index IsNot Nothing Then
-            Names.Remove(TableName)
+            Names.Remove(TableName.ToUpper)
             Return Remove(CInt(Index))
         End If
         Return False
