@@ -24,7 +24,7 @@ Public Class TabelasDoctors
         ' Makes the folder end in exactly one backslash, so "C:\Sis" and "C:\Sis\\" both become
         ' "C:\Sis\" before "DADOS\" is appended. A folder of Nothing throws here, before anything
         ' is registered.
-        PastaSistema = PastaSistema.Trim(New Char() {"\"c}) & "\"
+        PastaSistema = PastaSistema.TrimEnd(New Char() {"\"c}) & "\"
         ' Calling with only the folder gives an empty ParamArray, which selects the full
         ' catalogue.
         If VetTabelas.Length = 0 Then
