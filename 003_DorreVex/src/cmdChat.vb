@@ -50,6 +50,8 @@ Public Class cmdChat
             End Select
         Catch ex As Exception
             System.Diagnostics.Debug.Print(ex.Message())
+            LastEventHadError = True
+            LastEventDescription = ex.Message
         End Try
 
     End Function
@@ -170,7 +172,7 @@ Public Class cmdChat
             End If
         End If
         If NovaImagem Then
-            Dim Image = utilImagensDoctors.CreateNewImage(utilImagensDoctors.enumTipoImagem.eTipoImagemGenerica, ZenleTro.UString.StrCRight(NomeArquivo, "\"), ".jpg", "", 0, 0, Nothing, "", "")
+            Dim Image = utilImagensDoctors.CreateNewImage(CType(TipoImagem, utilImagensDoctors.enumTipoImagem), ZenleTro.UString.StrCRight(NomeArquivo, "\"), ".jpg", "", 0, 0, Nothing, "", "")
             Dim Bit As New Bitmap(NomeArquivo)
             If Image IsNot Nothing Then
                 Err.Clear()
@@ -186,6 +188,7 @@ Public Class cmdChat
                     Imagens.DeleteImage(Image, True)
                 End If
             End If
+            Bit.Dispose()
         End If
         If (CodImagem <> 0) Then
             Enviar_Mensagem(enumTipoAnexoMensagem.eTipoAnexoImagem, CodImagem, "", False, "")
@@ -232,12 +235,12 @@ Public Class cmdChat
         Else
             TextoMensagem = Mensagem
         End If
-        If TipoAnexo = enumTipoAnexoMensagem.eTipoAnexoNenhum And Mensagem = "" Then
+        If TipoAnexo = enumTipoAnexoMensagem.eTipoAnexoNenhum And TextoMensagem = "" Then
             MsgBox("Nenhuma mensagem a enviar", MsgBoxStyle.Information)
             Exit Function
         End If
         Ret = chat.EnviarMensagemConversa(CodConversa, TextoMensagem, TipoAnexo, CodAnexo, False, False)
-        If NovaConversa Then Exit Function
+        If Not NovaConversa Then Exit Function
         ConversaAtual = chat.ObterConversa(CodConversa)
     End Function
 
