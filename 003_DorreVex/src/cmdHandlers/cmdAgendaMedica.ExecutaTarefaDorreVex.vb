@@ -257,9 +257,8 @@ Partial Public Class cmdAgendaMedica
                                         End Try
 
 
-                                        Integer.TryParse(dt.Rows(0).Item("guia.CODPACIENTE"), posCodPaciente)
-
                                         If _batido Then
+                                            Integer.TryParse(dt.Rows(0).Item("guia.CODPACIENTE"), posCodPaciente)
                                             _achouPaciente = True
                                             If Len(dt.Rows(0).Item("paciente.nome").ToString.Trim.ToUpper) > 0 Then
                                                 NomeCliente = dt.Rows(0).Item("paciente.nome").ToString.Trim.ToUpper
@@ -283,8 +282,8 @@ Partial Public Class cmdAgendaMedica
                                                 End Try
 
 
-                                                Integer.TryParse(r.Item("guia.CODPACIENTE"), posCodPaciente)
                                                 If _batido Then
+                                                    Integer.TryParse(r.Item("guia.CODPACIENTE"), posCodPaciente)
                                                     _achouPaciente = True
                                                     NomeCliente = NomePac
                                                     Exit For
