@@ -89,6 +89,7 @@ Partial Public Class cmdAgendaMedica
       Try
          ' If the table cannot be opened, nothing is deleted or inserted.
          If AbreArquivos() = False Then Exit Try
+         retorno = True
          '' apaga antes os atendimentos agendados que estao como tipo 'A' p/ este agendamento
          Dim ListaApagar As New Collection
          ' Existing 'A' links for this appointment are deleted first, so the types written below
@@ -96,6 +97,7 @@ Partial Public Class cmdAgendaMedica
          If dbAtendimentoPaciente.GetByFilter(ListaApagar, True, 0, "*", "TIPOVINCULO = 'A' AND MEDICO='" & Replace(NomeAgenda, "'", "''") & "' AND CODITEMVINCULO = " & Integer.Parse(CodAgendamento), "", 4) Then
             For Each RegPaciente As ClasseORMAtendimentosPaciente In ListaApagar
                If dbAtendimentoPaciente.Delete(RegPaciente) = False Then
+                  retorno = False
 
                End If
             Next
@@ -120,6 +122,7 @@ Partial Public Class cmdAgendaMedica
             End If
             ClassePac.Medico = NomeAgenda.ToUpper
             If dbAtendimentoPaciente.Insert(ClassePac) = False Then
+               retorno = False
 
             End If
             ' Each insert gets a fresh object, so a record already passed to Insert is never
@@ -128,6 +131,7 @@ Partial Public Class cmdAgendaMedica
          Next
          FechaArquivos()
       Catch ex As Exception
+         retorno = False
       End Try
       Return retorno
    End Function
