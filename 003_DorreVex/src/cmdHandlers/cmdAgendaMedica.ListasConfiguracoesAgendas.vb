@@ -330,7 +330,7 @@ Partial Public Class cmdAgendaMedica
 
             'pega o nome do médico correspondente
             For Each incmed As DataRow In dtMedicos.Rows
-                If incmed.Item("Codigo").ToString.Trim = "" Then
+                If incmed.Item("Codigo").ToString.Trim.ToUpper = NomeAgenda.ToUpper Then
 
                     agendaSms.NomeMedico = incmed.Item("Nome").ToString.Trim
                     Exit For
@@ -379,7 +379,7 @@ Partial Public Class cmdAgendaMedica
 
             'pega o nome do médico correspondente
             For Each incmed As DataRow In dtMedicos.Rows
-                If incmed.Item("Codigo").ToString.Trim = "" Then
+                If incmed.Item("Codigo").ToString.Trim.ToUpper = NomeAgenda.ToUpper Then
 
                     agendaSms.NomeMedico = incmed.Item("Nome").ToString.Trim
                     Exit For
@@ -444,7 +444,7 @@ Partial Public Class cmdAgendaMedica
 
             'pega o nome do médico correspondente
             For Each incmed As DataRow In dtMedicos.Rows
-                If incmed.Item("Codigo").ToString.Trim = "" Then
+                If incmed.Item("Codigo").ToString.Trim.ToUpper = NomeAgenda.ToUpper Then
 
                     agendaPesquisa.NomeMedico = incmed.Item("Nome").ToString.Trim
                     Exit For
