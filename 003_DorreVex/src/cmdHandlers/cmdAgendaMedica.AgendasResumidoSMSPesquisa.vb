@@ -57,6 +57,8 @@ Partial Public Class cmdAgendaMedica
             For Each drAgenda As DataRow In dtAgendas.Rows
                 Try
                     agendaResumo = New AgOnlineResumido
+                    medico = Nothing
+                    colConvenios = Nothing
                     agendaResumo.AgendaNome = drAgenda("NomeAgenda").ToString.Trim.ToUpper
                     If AgOnlineIsAgendaUnicaBuscar Then
                         ' AgendaNome is trimmed and upper-cased, so the single-agenda filter only
@@ -217,6 +219,8 @@ Partial Public Class cmdAgendaMedica
                                         Dim gsmNumer As String = utilGeral.getSomenteNumerosFromString(dr("REGISTROANS").ToString.Trim)
                                         Dim CodANSint As Integer = 0
                                         If Integer.TryParse(gsmNumer, CodANSint) Then
+                                            cANSnovo = New AgOnlineConvenioANS
+                                            cANSnovo.CodDoctors = CodDoctorsConv
                                             cANSnovo.CodANS = CodANSint
                                             cANSnovo.NomeConvenio = getNomeConvenioByCodANS(CodANSint)
                                             ' An insurer is listed only when its ANS code resolves
@@ -391,7 +395,8 @@ Partial Public Class cmdAgendaMedica
                 End If
 
             Catch ex As Exception
-
+                LastEventHadError = True
+                LastEventDescription = "Erro em 'ObtemAgendamentosParaSMS()' Agenda: " + NomeAgenda + "<CRLF>" + ex.ToString
             End Try
 
         Next
@@ -410,12 +415,12 @@ Partial Public Class cmdAgendaMedica
 
             SaidaAgendamentos.Tables.Clear()
             SaidaAgendamentos.Tables.Add(dtAgenda)
-        Else
+        ElseIf Not LastEventHadError Then
             ' The message is left as "Nenhum agendamento encontrado" when nothing matched,
-            ' otherwise it reports the row count.
+            ' otherwise it reports the row count; an agenda's error keeps its own message.
             LastEventDescription = "Nenhum agendamento encontrado"
         End If
-        If SaidaAgendamentos.Tables.Count > 0 Then
+        If SaidaAgendamentos.Tables.Count > 0 AndAlso Not LastEventHadError Then
             If SaidaAgendamentos.Tables(0).Rows.Count > 0 Then LastEventDescription = "Linhas retornadas: " & SaidaAgendamentos.Tables(0).Rows.Count.ToString
         End If
 
@@ -516,7 +521,7 @@ Partial Public Class cmdAgendaMedica
             ' Walks backwards so deleting a row does not shift the rows still to be checked.
             For x As Integer = dt.Rows.Count - 1 To 0 Step -1
                 If dt.Rows(x).Item("NOMEPACIENTE").ToString.ToLower.Contains("xxxx") Then
-                    dt.Rows(x).Delete()
+                    dt.Rows.RemoveAt(x)
                 End If
 
             Next
