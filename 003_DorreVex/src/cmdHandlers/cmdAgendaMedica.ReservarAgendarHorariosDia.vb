@@ -27,10 +27,13 @@ Partial Public Class cmdAgendaMedica
             Dim nomeAgenda As String = "AGENDA_" & regAgenda.NomeAgenda
             Dim data As String = regAgenda.Data
             Dim hora As String = regAgenda.Hora
+            If Not NomeTabelaValido(nomeAgenda) Then
+                Throw New ArgumentException("Nome de agenda inválido!")
+            End If
 
             sqlChecaAgenda = sqlChecaAgenda.Replace("@NOMEAGENDA", nomeAgenda) _
-                                           .Replace("@DATA", data) _
-                                           .Replace("@HORA", hora)
+                                           .Replace("@DATA", If(data, "").Replace("'", "''")) _
+                                           .Replace("@HORA", If(hora, "").Replace("'", "''"))
             Dim objAgendaAtual As CALROLIA.Model.mdlAgendaMedica = objDal.dbSelectToModel(sqlChecaAgenda)
 
             If objAgendaAtual IsNot Nothing Then
@@ -164,8 +167,9 @@ Partial Public Class cmdAgendaMedica
     Public Shared Function ExcluirAgendamento(ByVal regAgenda As CALROLIA.Model.mdlAgendaMedica,
                                               Optional ByRef msgErro As String = "") As Boolean
 
+        Dim cmd As BtrvCommand = Nothing
         Try
-            Dim cmd As New BtrvCommand("", conexao)
+            cmd = New BtrvCommand("", conexao)
             Dim objDalAgenda As New CALROLIA.DAL.dalAgendaMedica(cmd)
             Dim retorno As Integer = 0
             Dim reg As CALROLIA.Model.mdlAgendaMedica = getObjByCodAgendamento(regAgenda.CodAgendamento, regAgenda.NomeAgenda, cmd)
@@ -177,6 +181,7 @@ Partial Public Class cmdAgendaMedica
 
                     retorno = objDalAgenda.dbDelete(reg)
                     cmd.Dispose()
+                    cmd = Nothing
                     LastEventDescription = "Linhas afetadas: " & retorno.ToString
                     If retorno > 0 Then
                         RegistraDiarioExclusaoAgenda(reg)
@@ -196,6 +201,8 @@ Partial Public Class cmdAgendaMedica
         Catch ex As Exception
             Debug.Print(ex.Message)
             Return False
+        Finally
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
 
     End Function
@@ -229,9 +236,9 @@ Partial Public Class cmdAgendaMedica
             Dim resposta As Integer
 
             Dim regAntigo As CALROLIA.Model.mdlAgendaMedica = cmdAgendaMedica.getObjByCodAgendamento(CodAgendamento, AgendaAtual, cmd)
-            regAntigo.NomeAgenda = AgendaAtual
+            If regAntigo IsNot Nothing Then regAntigo.NomeAgenda = AgendaAtual
 
-            If regAntigo IsNot Nothing And regAntigo.NomeAgenda = NovaAgenda Then
+            If regAntigo IsNot Nothing AndAlso regAntigo.NomeAgenda = NovaAgenda Then
                 'Neste caso, é o mesmo médico e apenas mudou data e horário
                 'Neste caso, não exclui, só atualiza os dados
                 regAntigo.Data = NovaData
@@ -257,6 +264,9 @@ Partial Public Class cmdAgendaMedica
                 Else
                     Throw New Exception("Não consegui realizar o reagendamento. Erro ao excluir agendamento antigo.")
                 End If
+            Else
+                LastEventHadError = True
+                LastEventDescription = "Agendamento não encontrado para reagendamento."
             End If
             cmd.Dispose()
             Return resposta
@@ -281,6 +291,9 @@ Partial Public Class cmdAgendaMedica
         End If
         If Len(NomeAgenda) = 0 Then
             Throw New ArgumentException("Parâmetro NomeAgenda é obrigatório!")
+        End If
+        If Not NomeTabelaValido("AGENDA_" & NomeAgenda.ToUpper.Replace("AGENDA_", "")) Then
+            Throw New ArgumentException("Nome de agenda inválido!")
         End If
 
         If cmd Is Nothing Then
@@ -318,7 +331,7 @@ Partial Public Class cmdAgendaMedica
         sql = sql.Replace("@NOMEAGENDA", obj.NomeAgenda.Trim.ToUpper)
         sql = sql.Replace("@DATA", obj.Data)
         sql = sql.Replace("@HORA", obj.Hora)
-        sql = sql.Replace("@NOMEPACIENTE", obj.NomePaciente)
+        sql = sql.Replace("@NOMEPACIENTE", If(obj.NomePaciente, "").Replace("'", "''"))
         cmd.CommandText = sql
         respStr = cmd.ExecuteScalar
 
@@ -335,10 +348,18 @@ Partial Public Class cmdAgendaMedica
 
     Private Shared Function getProximoCodAgendamento(nomeAgenda As String, cmd As BtrvCommand) As Integer
 
-        Dim sql As String = "Select TOP 1 CODAGENDAMENTO FROM AGENDA_" & nomeAgenda.Replace("AGENDA_", "").ToUpper & " order by CODAGENDAMENTO asc"
+        Dim sql As String = "Select TOP 1 CODAGENDAMENTO FROM AGENDA_" & nomeAgenda.Replace("AGENDA_", "").ToUpper & " order by CODAGENDAMENTO desc"
         cmd.CommandText = sql
-        Return Convert.ToInt32(cmd.ExecuteScalar)
+        Return Convert.ToInt32(cmd.ExecuteScalar) + 1
 
+    End Function
+
+    Private Shared Function NomeTabelaValido(nome As String) As Boolean
+        If String.IsNullOrEmpty(nome) Then Return False
+        For Each c As Char In nome
+            If Not (Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return False
+        Next
+        Return True
     End Function
 
     Private Shared Function SetUpdateModelAgendaMedica(ByVal reg As CALROLIA.Model.mdlAgendaMedica) As Boolean
@@ -382,6 +403,8 @@ Partial Public Class cmdAgendaMedica
         Catch ex As Exception
             Debug.Print(ex.Message)
             Throw New Exception(ex.Message)
+        Finally
+            cmd.Dispose()
         End Try
 
     End Function
@@ -392,9 +415,10 @@ Partial Public Class cmdAgendaMedica
 
     Public Shared Function ExcluiReservaOrfa(reg As CALROLIA.Model.mdlAgendaMedica) As Boolean
         Dim resp As Boolean = False
+        Dim cmd As BtrvCommand = Nothing
         Try
             If reg IsNot Nothing AndAlso reg.CodAgendamento > 0 Then
-                Dim cmd As New BtrvCommand("", conexao)
+                cmd = New BtrvCommand("", conexao)
                 Dim dal As New CALROLIA.DAL.dalAgendaMedica(cmd)
                 Dim sql As String
                 sql = "select * from AGENDA_@NOMEAGENDA where CodAgendamento=@CODAGEND"
@@ -413,6 +437,8 @@ Partial Public Class cmdAgendaMedica
 
         Catch ex As Exception
             resp = False
+        Finally
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
         Return resp
     End Function
@@ -500,7 +526,9 @@ Partial Public Class cmdAgendaMedica
         Try
             ' Calcula numero de dias entre o inicio e o final
             If UString.DataInvertida(DataFinal) > UString.DataInvertida(DataInicio) Then
-                DiffDias = Convert.ToInt32(UString.DataInvertida(DataFinal)) - Convert.ToInt32(UString.DataInvertida(DataInicio))
+                DoctorsOffice.Util.Utils.utilGeral.getDataNormalParse(UString.DataInvertida(DataInicio), dtInicio)
+                DoctorsOffice.Util.Utils.utilGeral.getDataNormalParse(UString.DataInvertida(DataFinal), dtFinal)
+                DiffDias = (dtFinal - dtInicio).Days
                 DiffDias += 1
                 If DiffDias > 7 Then DiffDias = 7
                 If DiffDias < 1 Then DiffDias = 1
@@ -621,6 +649,9 @@ Partial Public Class cmdAgendaMedica
 
         Try
             Dim LOCALNOMEAGENDA As String = "AGENDA_" & NomeAgenda.ToUpper
+            If Not NomeTabelaValido(LOCALNOMEAGENDA) Then
+                Throw New ArgumentException("Nome de agenda inválido!")
+            End If
             Dim LOCALWDATA As String = CStr(Dia)
 
             Dim templateSQL As String = "SELECT @NomeAgenda@.*, NomeConvenio FROM @NomeAgenda@ JOIN Convenio ON @NomeAgenda@.Convenio=Convenio.CodConvenio WHERE Data='@DataInvertida@' ORDER BY Data"
@@ -647,7 +678,7 @@ Partial Public Class cmdAgendaMedica
         Dim numRepeticoes As Integer = 1
         Dim sql As String
 
-        sql = "select * from LISTAAGENDA WHERE nomeagenda='" & NomeAgenda.ToUpper & "'"
+        sql = "select * from LISTAAGENDA WHERE nomeagenda='" & NomeAgenda.ToUpper.Replace("'", "''") & "'"
         Resp = CALROLIA.DAL.dalGenerics.getDataTableFromSQL(sql)
 
         If Dia = #12:00:00 AM# Then
@@ -700,7 +731,7 @@ Partial Public Class cmdAgendaMedica
         Try
             Dim LOCALNOMEAGENDA As String = NomeAgenda.ToUpper
             Dim LOCALWDATA As String = Dia.ToString("yyyyMMdd")
-            Dim Sql As String = "select * from CONFIGURAHORARIOAG where AGENDA='" & NomeAgenda & "' AND PERIODO='" & LOCALWDATA & "'"
+            Dim Sql As String = "select * from CONFIGURAHORARIOAG where AGENDA='" & NomeAgenda.Replace("'", "''") & "' AND PERIODO='" & LOCALWDATA & "'"
             Resp = DorreVex.CALROLIA.DAL.dalGenerics.getDataTableFromSQL(Sql)
 
         Catch ex As Exception
