@@ -43,17 +43,17 @@ Partial Public Class cmdAgendaMedica
             If IsNumeric(fxNoite(2)) Then
                 dtNew.Rows(0)("INTERVALONOITE") = Convert.ToInt32(fxNoite(2))
             Else
-                dtNew.Rows(0)("INTERVALONOITE") = 0
+                dtNew.Rows(0)("INTERVALONOITE") = Convert.ToInt32(ObtemValorHorario(fxNoite(2), 0, 120))
             End If
             If IsNumeric(fxManha(2)) Then
                 dtNew.Rows(0)("INTERVALOMANHA") = Convert.ToInt32(fxManha(2))
             Else
-                dtNew.Rows(0)("INTERVALOMANHA") = 0
+                dtNew.Rows(0)("INTERVALOMANHA") = Convert.ToInt32(ObtemValorHorario(fxManha(2), 0, 120))
             End If
             If IsNumeric(fxTarde(2)) Then
                 dtNew.Rows(0)("INTERVALOTARDE") = Convert.ToInt32(fxTarde(2))
             Else
-                dtNew.Rows(0)("INTERVALOTARDE") = 0
+                dtNew.Rows(0)("INTERVALOTARDE") = Convert.ToInt32(ObtemValorHorario(fxTarde(2), 0, 120))
             End If
             ' 07:00|11:00|00:30,14:00|18:00|00:30,19:00|23:00|00:30 => original
             ' 07:00|12:00|||<PI>14:00|19:00|||<PI>20:00|22:00|||
@@ -269,7 +269,7 @@ Partial Public Class cmdAgendaMedica
 
         ValorInicio = ObtemValorHorario(FormataHora(Inicio), HoraMin, HoraMax)
         ValorFim = ObtemValorHorario(FormataHora(Fim), HoraMin, HoraMax)
-        ValorIntervalo = ObtemValorHorario(Intervalo, 1, 120)
+        ValorIntervalo = ObtemValorHorario(Intervalo, 0, 120)
 
         If ValorIntervalo = 0 Then ValorIntervalo = 30
 
@@ -394,7 +394,7 @@ Partial Public Class cmdAgendaMedica
         Dim NecessitaCopiarDados As Boolean
         NecessitaCopiarDados = (Campos = "*")
         CamposCopy = Campos.ToUpper
-        If dtConfigAgenda.Columns.Contains("NUMREPETICOESHORARIOS") Then
+        If dtConfigAgenda.Columns.Contains("NUMREPETICAOHORARIOS") Then
             If Integer.TryParse(dtConfigAgenda.Rows(0)("NUMREPETICAOHORARIOS").ToString, RepeticoesHorarios) = False Then
                 RepeticoesHorarios = 1
             End If
@@ -420,12 +420,12 @@ Partial Public Class cmdAgendaMedica
             ' repetition.
             For Linha = 0 To ListaTodosHorariosAgenda.Count - 1
                 DtNewRow = DtAgenda.NewRow
-                If (NecessitaCopiarDados) OrElse (CamposCopy.IndexOf("DATA") <> -1) Then
+                If (NecessitaCopiarDados) OrElse DtAgenda.Columns.Contains("DATA") Then
                     If DateTime.TryParse(data, Data1) Then
                         DtNewRow!DATA = Data1
                     End If
                 End If
-                If (NecessitaCopiarDados) OrElse (CamposCopy.IndexOf("HORA") <> -1) Then
+                If (NecessitaCopiarDados) OrElse DtAgenda.Columns.Contains("HORA") Then
                     DtNewRow!HORA = ListaTodosHorariosAgenda(Linha)
                 End If
                 If (NecessitaCopiarDados) OrElse (CamposCopy.IndexOf("PERIODO") <> -1) Then
@@ -538,9 +538,11 @@ Partial Public Class cmdAgendaMedica
             Dim Pos As Integer
             If Campos.ToUpper.IndexOf("DATA") = -1 Then
                 Coluna = New DataColumn("DATA", System.Type.GetType("System.DateTime"))
+                dt.Columns.Add(Coluna)
             End If
             If Campos.ToUpper.IndexOf("HORA") = -1 Then
                 Coluna = New DataColumn("HORA", System.Type.GetType("System.String"))
+                dt.Columns.Add(Coluna)
             End If
             For Coluna2 As Integer = 0 To CamposArr.Length - 1
                 Pos = CamposArr2(Coluna2).IndexOf("|")
@@ -582,12 +584,21 @@ Partial Public Class cmdAgendaMedica
 
 
             ' The last slot's hour marks the end of the agenda, and bookings later than it are
-            ' appended. An empty slot table makes this line throw, the catch below swallows it,
-            ' and no booking is merged.
-            ValorLinhaAnterior = DtDestino.Rows(DtDestino.Rows.Count - 1)!Hora
+            ' appended. With an empty slot table every booking is appended as its own row.
+            Dim bSemHorarios As Boolean = (DtDestino.Rows.Count = 0)
+            If Not bSemHorarios Then ValorLinhaAnterior = DtDestino.Rows(DtDestino.Rows.Count - 1)!Hora
 
             For LinhaOrigem As Integer = 0 To DtOrigem.Rows.Count - 1
                 ValorOrigem = DtOrigem.Rows(LinhaOrigem)!Hora
+                If bSemHorarios Then
+                    NewRow = DtDestino.NewRow
+                    DtDestino.Rows.Add(NewRow)
+                    CopiaDados(DtDestino, DtDestino.Rows.IndexOf(NewRow), DtOrigem, LinhaOrigem)
+                    If bCopiaCompleta OrElse (Campos.ToUpper.IndexOf("OCUPADO") <> -1) Then
+                        NewRow!Ocupado = True
+                    End If
+                    Continue For
+                End If
 
                 For LinhaDestino As Integer = 0 To DtDestino.Rows.Count - 1
 
@@ -623,7 +634,7 @@ Partial Public Class cmdAgendaMedica
                         If bCopiaCompleta OrElse (Campos.ToUpper.IndexOf("OCUPADO") <> -1) Then
                             NewRow!Ocupado = True
                         End If
-                        Lista.Add(ValorDestino.ToString)
+                        Lista.Add(ValorOrigem.ToString)
                         Exit For
                     ElseIf ValorOrigem.ToUpper.Trim = "TT:TT" Or ValorOrigem.ToUpper.Trim = "MM:MM" Then
                         qtEncaixes += 1
@@ -637,7 +648,7 @@ Partial Public Class cmdAgendaMedica
                         If bCopiaCompleta OrElse (Campos.ToUpper.IndexOf("OCUPADO") <> -1) Then
                             NewRow!Ocupado = True
                         End If
-                        Lista.Add(ValorDestino.ToString)
+                        Lista.Add(ValorOrigem.ToString)
                         Exit For
 
                     End If
