@@ -22,7 +22,7 @@ Namespace cmdHandlers
         ''' </summary>
         Private Shared DiretorioSistema As String = Principal.DiretorioSistema
         Private Shared AgendasINI As String = Principal.DiretorioSistema & "\dados\agendas.ini"
-        Private Shared DoctorsINI As String = Principal.DiretorioSistema & "doctors.ini"
+        Private Shared DoctorsINI As String = Principal.DiretorioSistema & "\doctors.ini"
         Private Shared NS As String = Principal.NS
         Private Shared conexao As PribeVio.BtrvConnection = Principal.Cn
         ''' <summary>
