@@ -35,6 +35,7 @@ Namespace cmdHandlers
             ' DataBasePath is set through the class, not the instance, so it applies to every
             ' ClasseDataAccess.
             ClasseDataAccess.DataBasePath = DiretorioDadosPublico
+            Return True
 
         End Function
 
