@@ -77,6 +77,8 @@ Public Class cmdAnexos
 
         Catch ex As Exception
             Debug.Print(ex.Message)
+            LastEventDescription = ex.Message
+            LastEventHadError = True
         End Try
 
         Return Nothing
@@ -173,7 +175,9 @@ Public Class cmdAnexos
                 dsAnexos.Tables.Add(dtAnexos)
             End If
             Return dsAnexos
-        Catch
+        Catch ex As Exception
+            LastEventDescription = ex.Message
+            LastEventHadError = True
             Return Nothing
         End Try
     End Function
@@ -220,6 +224,10 @@ Public Class cmdAnexos
             End If
         Catch ex As Exception
             Debug.Print(ex.Message)
+            Retorno = "Erro;" & ex.Message
+            LastEventDescription = ex.Message
+            LastEventHadError = True
+            Return False
         End Try
     End Function
 
@@ -551,13 +559,13 @@ Public Class cmdAnexos
         Dim IdSeqNumerico As Long
         If Not Long.TryParse(IdSeq, IdSeqNumerico) Then Return Nothing
         DTAAnexo = dalGenerics.getDataTableFromSQL(cmdAnexo.Replace("@IDAnexo", IdSeqNumerico.ToString()))
-        If DTAAnexo IsNot Nothing And DTAAnexo.Rows.Count > 0 Then
+        If DTAAnexo IsNot Nothing AndAlso DTAAnexo.Rows.Count > 0 Then
             Try
                 Dim mdl As Models.mdlAnexos = New Models.mdlAnexos(DTAAnexo.Rows(0))
                 If mdl IsNot Nothing Then
                     If mdl.CodPaciente > 0 Then
                         Dim cmdPaciente As String
-                        cmdPaciente = "select Paciente.*, NomeConvenio, Matricula, CPF, FoneAdicional2, FoneSMS from Paciente left outer join convenio on convenio.CodConvenio=Paciente.CodConvenio left outer join GUIA on GUIA.CodPaciente=Paciente.CodPaciente where CodPaciente=@CodPaciente"
+                        cmdPaciente = "select Paciente.*, NomeConvenio, Matricula, CPF, FoneAdicional2, FoneSMS from Paciente left outer join convenio on convenio.CodConvenio=Paciente.CodConvenio left outer join GUIA on GUIA.CodPaciente=Paciente.CodPaciente where Paciente.CodPaciente=@CodPaciente"
                         Dim dtPaciente = dalGenerics.getDataTableFromSQL(cmdPaciente.Replace("@CodPaciente", mdl.CodPaciente.ToString()))
                         If dtPaciente IsNot Nothing AndAlso dtPaciente.Rows.Count > 0 Then
                             mdl.FillCamposPaciente(dtPaciente.Rows(0))
@@ -684,7 +692,7 @@ Public Class cmdAnexos
                 If dbAnexos.GetById(ormAnexos, CLng(IdAnexo)) Then
                     Dim ar() As Byte
                     Dim FilePath As String = ormAnexos.CaminhoArquivo & "\" & ormAnexos.NomeArquivo
-                    If FilePath.StartsWith("\DADOS", StringComparison.Ordinal) Then FilePath = DiretorioSistema & FilePath ' saved without the drive (ObterPastaSalvarPDF)
+                    If FilePath.StartsWith("\") Then FilePath = DiretorioSistema & FilePath ' saved without the drive (ObterPastaSalvarPDF)
                     If FileIO.FileSystem.FileExists(FilePath) Then ar = FileIO.FileSystem.ReadAllBytes(FilePath) : Return ar
                     Return Nothing
                 End If
@@ -692,6 +700,8 @@ Public Class cmdAnexos
             End If
             Return Nothing
         Catch ex As Exception
+            LastEventDescription = ex.Message
+            LastEventHadError = True
             Return Nothing
         Finally
             FechaArquivos()
