@@ -149,6 +149,9 @@ Public Class cmdAreaPaciente
                 End If
                 Dim t = New BtrvTable(sDataBasePath, x)
 
+                If dbAgendaMedica IsNot Nothing AndAlso dbAgendaMedica.Table IsNot Nothing Then
+                    dbAgendaMedica.CloseTable()
+                End If
                 dbAgendaMedica = New ClasseDataAccess
                 ClasseDataAccess.DataBasePath = Geral.DiretorioDados
                 If Not dbAgendaMedica.Init(TabelasDoctors.enumTabelasDoctors.eAgendaMedica, ClasseDataAccess.enumDataBaseType.eBtrieve, t) Then
@@ -182,6 +185,8 @@ Public Class cmdAreaPaciente
 
         Catch ex As Exception
             Debug.Print(ex.Message)
+            MsgErro = ex.Message
+            Return False
         End Try
 
         Return True
@@ -427,7 +432,7 @@ Public Class cmdAreaPaciente
 
 
                         Dim colReceitas As New Collection
-                        If dbAnexos.GetByFilter(colReceitas, True, , "*", "STATUS='A' AND DATAINSERCAO>='" & Now.AddDays(-30).ToString("yyyyMMdd") & "'", "CODPACIENTE=" & codigoPaciente.ToString & " AND TIPOANEXO=1 OR TIPOANEXO=2") Then
+                        If dbAnexos.GetByFilter(colReceitas, True, , "*", "STATUS='A' AND DATAINSERCAO>='" & Now.AddDays(-30).ToString("yyyyMMdd") & "'", "CODPACIENTE=" & codigoPaciente.ToString & " AND (TIPOANEXO=1 OR TIPOANEXO=2)") Then
                             dr("NumReceitasGeradas") = colReceitas.Count
                         Else
                             dr("NumReceitasGeradas") = 0
@@ -741,16 +746,18 @@ Public Class cmdAreaPaciente
                             agendasInfoStrings.Add(agendaInfo)
                             dr("DadosAgendasConfig") = JsonConvert.SerializeObject(agendasInfoStrings)
 
-                            Dim prof As CALROLIA.Model.mdlProfissional = New CALROLIA.Model.mdlProfissional(profissional)
-                            prof.Especialidade = prof.obtemEspecialidade(prof.CBOS)
-                            prof.Foto = ObterFotoDetalhePessoa(prof.CodProfissional.ToString)
-                            Dim d As New Dictionary(Of String, CALROLIA.Model.mdlProfissional)
-                            d.Add(nomeUsuario, prof)
-                            dr("DadosProfissionalAgenda") = JsonConvert.SerializeObject(d)
+                            If profissional IsNot Nothing Then
+                                Dim prof As CALROLIA.Model.mdlProfissional = New CALROLIA.Model.mdlProfissional(profissional)
+                                prof.Especialidade = prof.obtemEspecialidade(prof.CBOS)
+                                prof.Foto = ObterFotoDetalhePessoa(prof.CodProfissional.ToString)
+                                Dim d As New Dictionary(Of String, CALROLIA.Model.mdlProfissional)
+                                d.Add(nomeUsuario, prof)
+                                dr("DadosProfissionalAgenda") = JsonConvert.SerializeObject(d)
+                            End If
 
 
                         End If
-                        Dim nomeProfOuUsuarioDoctors As String = profissional.Usuario
+                        Dim nomeProfOuUsuarioDoctors As String = If(profissional IsNot Nothing, profissional.Usuario, nomeUsuario)
                         Dim codProf As Integer = 0
                         msgetapa = "012"
                         codProf = getCodigoProfissional_ByUsuario(nomeProfOuUsuarioDoctors)
@@ -822,7 +829,7 @@ Public Class cmdAreaPaciente
                         Dim colReceitas As New Collection
                         sCondWhere = "STATUS='A' AND MEDICO='" & nomeProfOuUsuarioDoctors.ToString & "'"
                         sCondWhere2 = "CODPACIENTE=" & codigoPaciente.ToString &
-                        " AND DATAINSERCAO>='" & Now.AddDays(-30).ToString("yyyyMMdd") & "' AND TIPOANEXO=1 OR TIPOANEXO=2"
+                        " AND DATAINSERCAO>='" & Now.AddDays(-30).ToString("yyyyMMdd") & "' AND (TIPOANEXO=1 OR TIPOANEXO=2)"
 
                         msgetapa = "016"
                         If dbAnexos.GetByFilter(colReceitas, True, , "*", sCondWhere, sCondWhere2) Then
@@ -958,7 +965,7 @@ Public Class cmdAreaPaciente
 
 
         Catch ex As Exception
-            Return Nothing
+            Throw
         End Try
 
     End Function
@@ -1072,14 +1079,16 @@ Public Class cmdAreaPaciente
                                 agendasInfoStrings.Add(agendaInfo)
                                 dr("DadosAgendasConfig") = JsonConvert.SerializeObject(agendasInfoStrings)
 
-                                Dim prof As CALROLIA.Model.mdlProfissional = New CALROLIA.Model.mdlProfissional(profissional)
-                                prof.Especialidade = prof.obtemEspecialidade(prof.CBOS)
-                                prof.Foto = ObterFotoDetalhePessoa(prof.CodProfissional.ToString)
-                                Dim d As New Dictionary(Of String, CALROLIA.Model.mdlProfissional)
-                                d.Add(nomeAgendaUsuario, prof)
-                                dr("DadosProfissionalAgenda") = JsonConvert.SerializeObject(d)
+                                If profissional IsNot Nothing Then
+                                    Dim prof As CALROLIA.Model.mdlProfissional = New CALROLIA.Model.mdlProfissional(profissional)
+                                    prof.Especialidade = prof.obtemEspecialidade(prof.CBOS)
+                                    prof.Foto = ObterFotoDetalhePessoa(prof.CodProfissional.ToString)
+                                    Dim d As New Dictionary(Of String, CALROLIA.Model.mdlProfissional)
+                                    d.Add(nomeAgendaUsuario, prof)
+                                    dr("DadosProfissionalAgenda") = JsonConvert.SerializeObject(d)
+                                End If
                             End If
-                            Dim nomeProfOuUsuarioDoctors As String = profissional.Usuario
+                            Dim nomeProfOuUsuarioDoctors As String = If(profissional IsNot Nothing, profissional.Usuario, nomeAgendaUsuario)
 
                             msgetapa = "009"
                             If ormAgMedica.TemFicha Then    'mudei de objectValue = true para diferente de falso, porque o atributo temficha não é booleano
@@ -1153,7 +1162,7 @@ Public Class cmdAreaPaciente
                                     Dim colReceitas As New Collection
                                     sCondWhere = "STATUS='A' AND MEDICO='" & nomeProfOuUsuarioDoctors.ToString & "'"
                                     sCondWhere2 = "CODPACIENTE=" & codPaciente.ToString &
-                                        " AND DATAINSERCAO>='" & Now.AddDays(-30).ToString("yyyyMMdd") & "' AND TIPOANEXO=1 OR TIPOANEXO=2"
+                                        " AND DATAINSERCAO>='" & Now.AddDays(-30).ToString("yyyyMMdd") & "' AND (TIPOANEXO=1 OR TIPOANEXO=2)"
 
                                     msgetapa = "017"
                                     If dbAnexos.GetByFilter(colReceitas, True, , "*", sCondWhere, sCondWhere2) Then
@@ -1337,7 +1346,7 @@ Public Class cmdAreaPaciente
                             If OrmAnexos.NomeArquivo <> "" AndAlso OrmAnexos.CaminhoArquivo <> "" AndAlso OrmAnexos.NomeArquivo.ToString.ToLower.Contains(".pdf") Then
                                 Dim dr As DataRow = dt.NewRow
                                 insereORMAnexo_in_DataRow(OrmAnexos, dr)
-                                dr("NomeCompletoProfissional") = ormProfissional.NomeProfissional
+                                dr("NomeCompletoProfissional") = If(ormProfissional IsNot Nothing, ormProfissional.NomeProfissional, "")
                                 dt.Rows.Add(dr)
                             End If
                         Next
@@ -1347,6 +1356,9 @@ Public Class cmdAreaPaciente
                 End If
             End If
         Catch ex As Exception
+            LastEventHadError = True
+            LastEventDescription = "erro; " & ex.Message
+            LastErrorCode = Enumeracoes.eCodigoErroDorreVexAPI.eException
         End Try
 
         Return Nothing
@@ -1528,7 +1540,7 @@ Public Class cmdAreaPaciente
                     If agenda.Data = Now.ToString("dd/MM/yyyy") Then
                         dr("PossuiAgendamentoHoje") = True
                     End If
-                    agenda.NomeAgenda = nomeAgenda
+                    agenda.NomeAgenda = d.Key
                     mdlAgendamentosInfo.Add(agenda)
                 Next
                 col = Nothing
@@ -1536,7 +1548,7 @@ Public Class cmdAreaPaciente
             Next
 
             dr("NumAgendamentosProximos") = totalEventos
-            mdlAgendamentosInfo.Sort(Function(x, y) x.Data.CompareTo(y.Data))
+            mdlAgendamentosInfo.Sort(Function(x, y) DateTime.ParseExact(x.Data, "dd/MM/yyyy", CultureInfo.InvariantCulture).CompareTo(DateTime.ParseExact(y.Data, "dd/MM/yyyy", CultureInfo.InvariantCulture)))
             dr("AgendamentoProximo") = JsonConvert.SerializeObject(mdlAgendamentosInfo)
 
         End If
