@@ -39,7 +39,7 @@ Namespace cmdHandlers
                         '1-ativa 2-inativa 3-Em edicao 8-cancelada 9-Finalizada
 
 
-                        If ObjRetorno.HeaderCotacao.Status <> 2 Then
+                        If ObjRetorno.HeaderCotacao.Status <> 1 Then
                             msgErro = "erro;" + AgendamentoOnline.AgOnlineErros.getErrorFullDescriptionByCode(8107)
                             Return Nothing
                         End If
@@ -99,6 +99,7 @@ Namespace cmdHandlers
             Try
                 If Not Integer.TryParse(vetParams(0), CodFornecedor) Then
                     msgErro = "erro;Codigo de fornecedor invalido"
+                    Dao.FechaConexoes()
                     Return False
                 End If
                 fone1 = vetParams(1).Replace("""", "")
@@ -220,6 +221,7 @@ Namespace cmdHandlers
                                             Else
                                                 LastEventDescription = DaoCotacao.LastErrorDescription
                                                 LastEventHadError = True
+                                                DaoCotacao.FechaConexoes()
                                                 Return False
                                             End If
                                         End If
@@ -297,7 +299,7 @@ Namespace cmdHandlers
         End Function
 
         Public Shared Function getMdlCotacaoItensByIDCotacaoFornecedor(ByVal IDSeqCotacao As Integer, ByVal CodFornecedor As Integer) As List(Of mdlCotacaoItem)
-            Dim strSql As String = "select COTACAOITENS.*, OBSGERAL.obs from cotacaoitens join obsgeral on cotacaoitens.codobsgeral=obsgeral.CodObs where COTACAOITENS.CODCOTACAO=@_IDSeqCot and COTACAOITENS.CODFORNECEDOR=@_IDFornec"
+            Dim strSql As String = "select COTACAOITENS.*, OBSGERAL.obs from cotacaoitens left outer join obsgeral on cotacaoitens.codobsgeral=obsgeral.CodObs where COTACAOITENS.CODCOTACAO=@_IDSeqCot and COTACAOITENS.CODFORNECEDOR=@_IDFornec"
             strSql = strSql.Replace("@_IDSeqCot", IDSeqCotacao.ToString())
             strSql = strSql.Replace("@_IDFornec", CodFornecedor.ToString())
             Dim dt As DataTable = dalGenerics.getDataTableFromSQL(strSql)
@@ -400,12 +402,14 @@ Namespace cmdHandlers
                             ExteriorList = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of mdlCotacaoItem))(Tarefa.Parametros)
 
                             If Not ExteriorList Is Nothing AndAlso ExteriorList.Count >= 1 Then
-                                atualizados = ExteriorList.Count
+                                atualizados = 0
+                                Dim Ofertados As Integer = ExteriorList.FindAll(Function(i) i.QtdOfertada > 0).Count
 
-                                If UpdateItensCotacaoFromWeb(ExteriorList, NaoAtualizados, msgErro) Then
+                                If UpdateItensCotacaoFromWeb(ExteriorList, atualizados, msgErro) AndAlso atualizados > 0 AndAlso atualizados = Ofertados Then
                                     msgErro = "sucesso;Oferta feita com sucesso"
                                     Return System.Text.Encoding.UTF8.GetBytes(msgErro)
                                 Else
+                                    NaoAtualizados = Ofertados - atualizados
                                     If NaoAtualizados > 0 Then
                                         msgErro = "erro;Nem todos os produtos foram ser atualizados"
                                     End If
