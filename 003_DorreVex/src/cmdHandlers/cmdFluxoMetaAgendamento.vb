@@ -38,8 +38,7 @@ Public Class cmdFluxoMetaAgendamento
     ''''''''''''''''''''''''''''''''''''''''Variaveis Privadas''''''''''''''''''''''''''''''''''''''''''''''''
     Private Shared dddPadrao As String
     ''' <summary>
-    ''' Shared for the life of the process. GetRemetentePadrao fills it once, and
-    ''' TrataMensagemComAgendamento may replace it per agenda.
+    ''' Shared for the life of the process. GetRemetentePadrao fills it once.
     ''' </summary>
     Private Shared remetentePadrao As String
     Private NomeFantasiaSMS As String
@@ -105,7 +104,10 @@ Public Class cmdFluxoMetaAgendamento
             End Select
 
         Catch ex As Exception
-
+            LastEventHadError = True
+            LastEventDescription = ex.Message
+            If Globals.IsModoDebug Then _
+                utilLogs.EscreveLogEmArquivo("ChamadasFluxoMETA", DateAndTime.Now.ToString("G") + " - Execução Tarefa DorreVex - " + ex.Message)
         End Try
 
 
@@ -252,13 +254,11 @@ Public Class cmdFluxoMetaAgendamento
 
 
             ' When the event arrived on a business number other than the default account's,
-            ' replies go out from the agenda's BOTUsuarioContaResponsavel. remetentePadrao is
-            ' Shared, and GetRemetentePadrao fills it only while it is empty. This choice
-            ' therefore stays for later messages handled by the same process.
+            ' replies go out from the agenda's BOTUsuarioContaResponsavel. Only this reply uses
+            ' that account; the Shared remetentePadrao is left as it is.
             If Not (phoneNumberID = metaPhoneID) Then
                 Dim contaResponsavel As String = Global.ZenleTro.UIni.INIRead(DiretorioDadosPublico + "\agendas.ini", NomeAgenda, "BOTUsuarioContaResponsavel").ToUpper.Trim
-                remetentePadrao = contaResponsavel
-                remotoContaID = remetentePadrao
+                remotoContaID = contaResponsavel
             End If
 
             ApagaDadosFluxoByFone(Fone)
@@ -686,6 +686,7 @@ Public Class cmdFluxoMetaAgendamento
                 If Not (SendMensagemSimples(Fone, strMsg, msgErro)) Then
                     utilLogs.EscreveLogErroEnvioWPP("cmdFluxoZapAgendamento.vb", "TrataWbhookZAPI", obUltimoFluxoProcessado.getUltimoFluxoCodigo.ToString, "Resposta REINICIAR", cmdEnvioWpps.LastErrorCode, msgErro, "")
                 End If
+                Return False
             End If
 
         End If
@@ -705,6 +706,7 @@ Public Class cmdFluxoMetaAgendamento
                     If Not (SendMensagemSimples(Fone, strMsg, msgErro)) Then
                         utilLogs.EscreveLogErroEnvioWPP("cmdFluxoZapAgendamento.vb", "TrataWbhookZAPI", obUltimoFluxoProcessado.getUltimoFluxoCodigo.ToString, "Resposta NOVO", cmdEnvioWpps.LastErrorCode, msgErro, "")
                     End If
+                    Return False
                 End If
             End If
         End If
@@ -750,6 +752,7 @@ Public Class cmdFluxoMetaAgendamento
                 If Not (SendMensagemSimples(Fone, strMsg, msgErro)) Then
                     utilLogs.EscreveLogErroEnvioWPP("cmdFluxoZapAgendamento.vb", "TrataWbhookZAPI", obUltimoFluxoProcessado.getUltimoFluxoCodigo.ToString, "Resposta VOLTAR", cmdEnvioWpps.LastErrorCode, msgErro, "")
                 End If
+                Return False
             End If
         End If
 
@@ -1327,14 +1330,16 @@ Public Class cmdFluxoMetaAgendamento
                     settedValues = False
                 End If
 
-            ' FIM never sets retValue, so the step returns False: the pass ends here and no state
-            ' is written for it. The extra-booking hint is sent only for "-1", while the NOVO
+            ' FIM succeeds once the closing message is sent, and its code is then stored, so later
+            ' messages resume after it. The extra-booking hint is sent only for "-1", while the NOVO
             ' command in TrataWebhookMETA also accepts "1".
             Case "FIM"
                 Parametros = "✅Tudo OK! Para mais informações entre em contato com: @DADOSCLINICA ."
                 Parametros = utilBots.ReplaceMacros(Parametros, obUltimoAtendimento)
 
                 If SendMensagemSimples(Fone, Parametros, msgErro) Then
+                    retValue = True
+                    settedValues = True
                     Dim Mais_um_agendamento As String = Global.ZenleTro.UIni.INIRead(DiretorioSistema & "\DOCTORS.INI", "Whatsapp", "BOTPermitirMarcarVariosAgendamentos", "").Trim
                     If Mais_um_agendamento = "-1" Then
                         Parametros = "🔁 Deseja agendar outro horário? Digite a palavra 'novo' (sem aspas simples)"
@@ -1681,7 +1686,7 @@ Public Class cmdFluxoMetaAgendamento
                                 vetOpt = OpCpo.Split(":")
                                 keyValue = vetOpt(0) + ":" + vetOpt(1)
 
-                                If Not (opcoes.Contains(keyValue)) Then
+                                If Not (opcoes.Contains("🔸" + keyValue)) Then
                                     opcoes.Add("🔸" + keyValue)
                                     vetListaOpcoes.Add(vetOpt(0) + ":" + vetOpt(1))
                                 End If
@@ -2027,7 +2032,7 @@ Public Class cmdFluxoMetaAgendamento
     End Function
 
     ''' <summary>
-    ''' Sends the free slots. More than 100 go out as plain text, and 100 or fewer go to
+    ''' Sends the free slots. More than 10 go out as plain text, and 10 or fewer go to
     ''' EnviarListaInterativa with a fixed title and button text.
     ''' </summary>
     Public Shared Function SendListaHorariosAgenda(ByVal Destino As String, ByVal MensagemInicial As String, ByVal Opcoes As List(Of String), ByRef ErroMsg As String) As Boolean
@@ -2044,7 +2049,7 @@ Public Class cmdFluxoMetaAgendamento
 
         If Not (Opcoes Is Nothing) AndAlso Opcoes.Count > 0 Then
             For Each md As String In Opcoes
-                strListaOpcoes += md + "\n"
+                strListaOpcoes += md + vbCrLf
             Next
         Else
             ErroMsg = "Lista de horários vazia"
@@ -2055,7 +2060,7 @@ Public Class cmdFluxoMetaAgendamento
         TituloLista = "Agendamento; Horários disponíveis do médico escolhido.; Clique para expandir!"
         btnRodapeLista = "Horários próximos;Agendar"
 
-        If Opcoes.Count > 100 Then
+        If Opcoes.Count > 10 Then
             strRet = cmdMetaOficial.EnviarMensagem_TextoLivre(Destino, msgenvio, GnumRcpt, ErroMsg)
         Else
             strRet = cmdMetaOficial.EnviarListaInterativa(Destino, TituloLista, btnRodapeLista, Opcoes, GnumRcpt, ErroMsg)
@@ -2067,7 +2072,6 @@ Public Class cmdFluxoMetaAgendamento
             Return True
 
         Else
-            ErroMsg = strRet
             Return False
         End If
 
@@ -2136,12 +2140,16 @@ Public Class cmdFluxoMetaAgendamento
             Else
                 Debug.Print("Erro o deletar fluxo status BTrive=" + dbFluxoZap.LastError.ToString)
                 ' Btrieve status 3 means the file is not open. The table is reopened and the whole
-                ' delete runs again.
+                ' delete runs once more.
                 If dbFluxoZap.LastError = 3 Then
                     If AbreArquivos() Then
                         ormFluxoZap = New DoctorsOffice.Util.Orms.ClasseORMFluxoZap
+                        ret = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", "FONE= '" + foneFiltro + "'", "", 0)
+                        While ret
+                            dbFluxoZap.Delete(ormFluxoZap)
+                            ret = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", "FONE= '" + foneFiltro + "'", "", 0)
+                        End While
                     End If
-                    ApagaDadosFluxoByFone(Fone)
                 End If
             End If
 
@@ -2168,7 +2176,7 @@ Public Class cmdFluxoMetaAgendamento
             Dim agenda As String = obUltimoFluxoProcessado.PacienteUltimaAgendaEscolhida.ToUpper
             Dim CodAgendamento As Integer = 0
             Dim TemFicha As Boolean = False
-            NomeFantasiaSMS = Global.ZenleTro.UIni.INIRead(DiretorioDadosPublico + "\agendas.ini", agenda, "WPPEnviarConfirmacaoAgendamento").Trim
+            NomeFantasiaSMS = Global.ZenleTro.UIni.INIRead(DiretorioDadosPublico + "\agendas.ini", agenda.Split(";"c)(0), "WPPEnviarConfirmacaoAgendamento").Trim
 
             Dim vetAgenda As String()
             Dim DescMedico As String
@@ -2293,7 +2301,7 @@ Public Class cmdFluxoMetaAgendamento
 
 
     ''' <summary>
-    ''' Only status "S" is written to the routes table. "failed" is only logged, and any other value
+    ''' Only status "S" is written to the routes table. "F" or "failed" is only logged, and any other value
     ''' is ignored.
     ''' </summary>
     Private Shared Sub GravaRoutesWHK(ByVal WAMID As String, ByVal ChatID As String, ByVal CodFluxo As String, ByVal Status As String)
@@ -2304,7 +2312,7 @@ Public Class cmdFluxoMetaAgendamento
             Else
                 If Globals.IsModoDebug Then utilLogs.EscreveLogEmArquivo("ChamadasFluxoMETA", DateAndTime.Now.ToString("G") + " - Gravar RoutesWHK - " + LastEventDescription)
             End If
-        ElseIf Status = "failed" Then
+        ElseIf Status = "failed" Or Status = "F" Then
             If Globals.IsModoDebug Then utilLogs.EscreveLogEmArquivo("ChamadasFluxoMETA", DateAndTime.Now.ToString("G") + " - Status mensagems FAILED - " + LastEventDescription)
         End If
 
@@ -2400,7 +2408,7 @@ Public Class cmdFluxoMetaAgendamento
                         obUltimoFluxoProcessado.PacienteTipoAtendimentoEscolhido = agenda.Tipo
                         obUltimoFluxoProcessado.PacienteUltimoMedicoEscolhido = NomeAgenda
                         obUltimoFluxoProcessado.PacienteDtNascimento = If(Not (observacao = ""), vetAgenda(0), "")
-                        obUltimoFluxoProcessado.PacienteCPF = If(Not (observacao = ""), vetAgenda(1), "")
+                        obUltimoFluxoProcessado.PacienteCPF = If(Not (observacao = "") AndAlso vetAgenda.Length > 1, vetAgenda(1), "")
 
                         If obUltimoFluxoProcessado Is Nothing Then
                             erroTemp = erroTemp + " - Falha ao desmarcar agendamento para remarcar"
