@@ -318,6 +318,7 @@ Public Class cmdLaudos
             LastEventHadError = True
             Return ex.ToString
         Finally
+            FechaArquivos()
         End Try
 
     End Function
@@ -667,6 +668,7 @@ Public Class cmdLaudos
                 End If
 
             Catch ex As Exception
+                Return "Erro;" & ex.Message
             Finally
                 FechaArquivos()
             End Try
@@ -878,6 +880,7 @@ Public Class cmdLaudos
                 End If
 
             Catch ex As Exception
+                Return "Erro;" & ex.Message
             Finally
                 FechaArquivos()
             End Try
