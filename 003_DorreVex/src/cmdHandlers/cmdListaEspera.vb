@@ -93,9 +93,11 @@ Public Class cmdListaEspera
                 If mDT.Rows.Count > 0 Then
                     For Each mRow As DataRow In mDT.Rows
                         Try
-                            Dim DataRegistro As New DateTime(Convert.ToInt32(mRow("DATA").ToString.Substring(0, 4)),
-                                                          Convert.ToInt32(mRow("DATA").ToString.Substring(4, 2)),
-                                                          Convert.ToInt32(mRow("DATA").ToString.Substring(6, 2)),
+                            Dim strDataRegistro As String = mRow("DATA").ToString
+                            If Globals.VersaoDoctors < "6" Then strDataRegistro = strDataRegistro.Substring(6, 4) & strDataRegistro.Substring(3, 2) & strDataRegistro.Substring(0, 2)
+                            Dim DataRegistro As New DateTime(Convert.ToInt32(strDataRegistro.Substring(0, 4)),
+                                                          Convert.ToInt32(strDataRegistro.Substring(4, 2)),
+                                                          Convert.ToInt32(strDataRegistro.Substring(6, 2)),
                                                           Convert.ToInt32(mRow("HORA").ToString.Substring(0, 2)),
                                                           Convert.ToInt32(mRow("HORA").ToString.Substring(3, 2)), 0)
                             Dim Intervalo As TimeSpan = Now - DataRegistro
@@ -109,7 +111,7 @@ Public Class cmdListaEspera
                             If Not mTempDT Is Nothing Then
                                 If mTempDT.Rows.Count > 0 Then
                                     If mTempDT.Rows(0).Item("CODPACIENTE").ToString.Trim = mRow("CODPACIENTE").ToString.Trim Then
-                                        mRow("DtNascimento") = mTempDT.Rows(0).Item("DTNASCIMENTO").ToString.Trim.Substring(0, 10)
+                                        mRow("DtNascimento") = Left(mTempDT.Rows(0).Item("DTNASCIMENTO").ToString.Trim, 10)
                                         mRow("Profissao") = mTempDT.Rows(0).Item("PROFISSAO").ToString.Trim
                                     End If
                                 End If
