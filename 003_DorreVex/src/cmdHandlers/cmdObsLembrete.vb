@@ -59,8 +59,8 @@ Public Class cmdObsLembrete
 
         Try
             ClasseDataAccess.DataBasePath = DiretorioDadosPublico
-            ' Only this failure sets msgRetorno and the shared error flags; later failures just
-            ' return the error text.
+            ' This failure and the catch below set msgRetorno and the shared error flags; other
+            ' failures just return the error text.
             If Not dataAccess.Init(TabelasDoctors.enumTabelasDoctors.tbObsGeral, ClasseDataAccess.enumDataBaseType.RDB, Nothing) Then
                 msgRetorno = AgendamentoOnline.AgOnlineErros.getErrorFullDescriptionByEnum(AgendamentoOnline.AgOnlineErros.ErrosCodigos.ErroGetCfgInstituicao)
                 LastEventHadError = True
@@ -106,7 +106,10 @@ Public Class cmdObsLembrete
             End If
         Catch ex As Exception
             Dim str As String = ex.ToString
-            Return AgendamentoOnline.AgOnlineErros.getErrorFullDescriptionByEnum(AgendamentoOnline.AgOnlineErros.ErrosCodigos.ErroGetCfgInstituicao)
+            msgRetorno = AgendamentoOnline.AgOnlineErros.getErrorFullDescriptionByEnum(AgendamentoOnline.AgOnlineErros.ErrosCodigos.ErroGetCfgInstituicao)
+            LastEventHadError = True
+            LastEventDescription = msgRetorno
+            Return msgRetorno
         Finally
             ' Runs on every path, including the early return, so the table and converter form are
             ' always released.
