@@ -251,8 +251,8 @@ Namespace cmdHandlers
             Catch ex As Exception
             End Try
 
-            'caso chegue aqui alguma coisa deu errado, retorno vázio
-            Return ""
+            'caso chegue aqui alguma coisa deu errado, retorno -1
+            Return -1
         End Function
 
         Private Shared Function RetiraCaracteresInvalidosCelula(ByVal Valor As String, ByVal Centralizar As Boolean, Optional ByVal IsTH As Boolean = False) As String
@@ -323,7 +323,7 @@ Namespace cmdHandlers
                     maxLinhasMerge = 0
 
                     For i = 1 To Conteudo.Length - 1
-                        If Conteudo(i)(0) = "*" Then
+                        If Conteudo(i) <> "" AndAlso Conteudo(i)(0) = "*" Then
                             usaLinhaMergeAno = i
                             Exit For
                         End If
@@ -364,7 +364,7 @@ Namespace cmdHandlers
                         OriginalComInputs &= "<CRLF>"
 
                         Dim usaMergeLinha As Boolean
-                        If (Conteudo(0) <> "") AndAlso Conteudo(linhaAtual)(0) = "*" Then usaMergeLinha = True Else usaMergeLinha = False
+                        If (Conteudo(0) <> "") AndAlso Conteudo(linhaAtual) <> "" AndAlso Conteudo(linhaAtual)(0) = "*" Then usaMergeLinha = True Else usaMergeLinha = False
 
                         vetLinha = Conteudo(linhaAtual).Split("|")
 
@@ -540,7 +540,7 @@ Namespace cmdHandlers
                     End If
 
                     Dim dtFormato As New DataTable
-                    If MontaFormatoAsDataTable(textoFormato, dtFormato, textoArquivo) = False Then
+                    If MontaFormatoAsDataTable(textoFormato, dtFormato, msgErro) = False Then
                         Return Nothing
                     Else
                         If dtFormato Is Nothing Then
@@ -637,6 +637,8 @@ Namespace cmdHandlers
                 End If
             Catch ex As Exception
 
+            Finally
+                FechaArquivoPreConsulta()
             End Try
 
             Return False
@@ -1018,7 +1020,7 @@ Namespace cmdHandlers
                                     Dim dtFormato As DataTable = ObtemTextoFormatoPreConsultaAgendamento(NomeAgenda, FormatoFixo, False, msgErro)
 
                                     If dtFormato IsNot Nothing Then
-                                        dictFormato.Add(FormatoFixo.Replace(".con", ""), dtFormato)
+                                        dictFormato(FormatoFixo.Replace(".con", "")) = dtFormato
                                     End If
 
                                     dtFormato = Nothing
@@ -1088,6 +1090,7 @@ Namespace cmdHandlers
                         LastEventHadError = True
                         msgErro = LastEventDescription
                     Else
+                        Try
                         If dbPreConsulta.GetByFilter(colPreConsulta, True, 0, "*", SQLWhere, WhereMedico, 0) Then
                             If colPreConsulta.Count > 0 Then
                                 Dim oPreConsulta As DoctorsOffice.Util.Orms.ClasseORMPreConsulta
@@ -1141,13 +1144,17 @@ Namespace cmdHandlers
 
                                 Return System.Text.Encoding.UTF8.GetBytes(Newtonsoft.Json.JsonConvert.SerializeObject(New RetornoComum(Of Integer, String, String)(200, "success.", Newtonsoft.Json.JsonConvert.SerializeObject(dt))))
 
+                            Else
+                                Return System.Text.Encoding.UTF8.GetBytes(Newtonsoft.Json.JsonConvert.SerializeObject(New RetornoComum(Of Integer, String, String)(200, "success.", Newtonsoft.Json.JsonConvert.SerializeObject(New DataTable))))
                             End If
                         Else
                             msgErro = dbPreConsulta.LastErrorDescription
                             Return System.Text.Encoding.UTF8.GetBytes(Newtonsoft.Json.JsonConvert.SerializeObject(New RetornoComum(Of Integer, String)(400, "Erro: " & msgErro)))
                         End If
 
-                        FechaArquivoPreConsulta()
+                        Finally
+                            FechaArquivoPreConsulta()
+                        End Try
                     End If
 
                 End If
