@@ -133,7 +133,9 @@ Public Class cmdReceita
                 Return RceEquivalencia
             End If
         Catch ex As Exception
-            Return ex.Message
+            LastEventHadError = True
+            LastEventDescription = "erro; " & ex.Message
+            Return LastEventDescription
         End Try
 
         Return ""
@@ -182,7 +184,7 @@ Public Class cmdReceita
 
         CaminhoArquivo = CaminhoArquivo.Replace("\\", "\")
 
-        ExtArquivo = Global.ZenleTro.UString.Right(CaminhoArquivo, CaminhoArquivo.Length - (InStr(CaminhoArquivo, ".")))
+        ExtArquivo = Global.ZenleTro.UString.Right(CaminhoArquivo, CaminhoArquivo.Length - (InStrRev(CaminhoArquivo, ".")))
 
         If (ExtArquivo.ToLower() = "txt") Then
             Dim SBTXT As String = My.Computer.FileSystem.ReadAllText(CaminhoArquivo)
@@ -215,7 +217,7 @@ Public Class cmdReceita
     Public Sub AdicionarReceitaTxtPaci(ByVal codigoPaciente As Integer, ByVal dataHistorico As String, ByVal nomeAtributo As String, ByVal numeroHistorico As String, ByVal textoRTF As String)
         Dim ormHistorico As New ClasseORMTextoAnexoHistorico
 
-        DoctorsOffice.Util.Geral.DiretorioDados = "C:\DOC\Doctors\Dados"
+        DoctorsOffice.Util.Geral.DiretorioDados = DiretorioDadosPublico
         Dim dbHistorico As New ClasseDataAccess
 
         ClasseDataAccess.DataBasePath = Geral.DiretorioDados
@@ -322,7 +324,7 @@ Public Class cmdReceita
             med.DoseKg = IIf(r("Medicamentos.DoseKG") IsNot Nothing, r("Medicamentos.DOSEKG").ToString.Trim(), "")
             med.Outros = IIf(r("Medicamentos.Outros") IsNot Nothing, r("Medicamentos.OUTROS").ToString.Trim(), "")
             med.UsarReceituarioEspecial = IIf(r("Medicamentos.UsarReceituarioEspecial") IsNot Nothing, r("Medicamentos.USARRECEITUARIOESPECIAL").ToString.Trim(), "N")
-            med.InfoMedTipo = IIf(r("InfoMedicamento.Tipo") IsNot Nothing, Convert.ToInt16(r("InfoMedicamento.TIPO").ToString.Trim()), ("0"))
+            med.InfoMedTipo = If(Not IsDBNull(r("InfoMedicamento.Tipo")), Convert.ToInt16(r("InfoMedicamento.TIPO").ToString.Trim()), CShort(0))
 
             'Tratamento campos rtf
             tmpDesc = r("Medicamentos.Descricao").ToString().Trim()
@@ -463,6 +465,7 @@ Public Class cmdReceita
         If Not AbreArquivos() Then
             LastEventDescription = "erro; não foi possível abrir a tabela de medicamentos"
             LastEventHadError = True
+            Return colRemedios
         End If
 
         If Not dbRemedios.GetAll(colRemedios, -1) Then
@@ -562,7 +565,7 @@ Public Class cmdReceita
 
     Public Shared Function DefineTipoListaRemedioPortal(ByVal usuario As String, ByVal value As String) As String
         Try
-            Global.ZenleTro.UIni.INIWrite(DiretorioSistema & "\" & usuario & ".INI", "RECEITA", "TipoListaMedicamentosPortal", value)
+            Global.ZenleTro.UIni.INIWrite(DiretorioSistema & "\" & Path.GetFileName(usuario) & ".INI", "RECEITA", "TipoListaMedicamentosPortal", value)
             Return "sucesso"
         Catch ex As Exception
             Return "Erro: " & ex.Message
@@ -580,6 +583,7 @@ Public Class cmdReceita
         If Not AbreArquivos() Then
             LastEventDescription = "erro; não foi possível abrir a tabela de medicamentos"
             LastEventHadError = True
+            Return colInfoRemedios
         End If
 
         If Not dbInfoRemedios.GetByFilter(colInfoRemedios, True, 0, "*", "CODMEDICAMENTO=" & CStr(codRemedio) & " AND TIPO => 0", "", 0) Then
@@ -596,6 +600,7 @@ Public Class cmdReceita
 
     Private Shared Function AbreArquivos() As Boolean
 
+        FechaArquivos()
         dbRemedios = New ClasseDataAccess
         ClasseDataAccess.DataBasePath = DiretorioDadosPublico
         If Not dbRemedios.Init(TabelasDoctors.enumTabelasDoctors.eMEDICAMENTOS, ClasseDataAccess.enumDataBaseType.eDataBaseBtrieve, Nothing) Then Return False
@@ -610,6 +615,7 @@ Public Class cmdReceita
     End Function
 
     Private Shared Function AbreArquivosPastaPessoal(ByVal Diretorio As String) As Boolean
+        FechaArquivos()
         dbRemedios = New ClasseDataAccess
         ClasseDataAccess.DataBasePath = Diretorio
         If Not dbRemedios.Init(TabelasDoctors.enumTabelasDoctors.eMEDICAMENTOS, ClasseDataAccess.enumDataBaseType.eDataBaseBtrieve, Nothing) Then Return False
