@@ -25,6 +25,7 @@ Public Class cmdMensagens
                 FechaArquivos()
                 LastEventHadError = True
                 LastEventDescription = "erro;Não foi possível abrir tabela Mensagens"
+                Return False
 
             End If
         End If
@@ -35,6 +36,8 @@ Public Class cmdMensagens
             ' way.
             LastEventHadError = (dbMensagens.LastError <> 0)
         End If
+
+        Return Not LastEventHadError
     End Function
 
     Public Shared Function AbreArquivos() As Boolean
