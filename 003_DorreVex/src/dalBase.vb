@@ -62,13 +62,17 @@ Public MustInherit Class dalBase
         For x = 0 To p.Length - 1
             Try
                 xName.Append(p(x).Name)
-                xValue = p(x).GetValue(o, Nothing)
+                Try
+                    xValue = p(x).GetValue(o, Nothing)
+                Catch
+                    xValue = Nothing
+                End Try
 
                 If Not xValue Is Nothing Then
                     If p(x).PropertyType Is Type.GetType("System.String") Then
                         xValues.Append("'" & xValue.ToString.Replace("'", "''") & "'")
                     Else
-                        xValues.Append(xValue.ToString())
+                        xValues.Append("'" & xValue.ToString() & "'")
                     End If
                 Else
                     If p(x).PropertyType Is Type.GetType("System.String") Then
@@ -109,9 +113,9 @@ Public MustInherit Class dalBase
                     End If
                 Else
                     If Not xValueTest Is Nothing Then
-                        xIN.Append(p(x).Name & "=" & p(x).GetValue(o, Nothing).ToString())
+                        xIN.Append(p(x).Name & "='" & p(x).GetValue(o, Nothing).ToString() & "'")
                     Else
-                        xIN.Append("0")
+                        xIN.Append(p(x).Name & "=0")
                     End If
                 End If
                 If x < p.Length - 1 Then
