@@ -132,7 +132,7 @@ Public Class frmDebugger
             myresp = myresp & "Saldo atual: """ & saldo & """"
 
         Catch ex As Exception
-            Me.txtDebugger.Text = ex.ToString()
+            myresp = myresp & vbCrLf & ex.ToString()
         Finally
             Me.txtDebugger.Text = myresp
             smsControl.FecharTabelas()
@@ -170,14 +170,16 @@ Public Class frmDebugger
             request.ContentType = "application/json"
             ' The key travels in the auth-key header. This URL has no key placeholder.
             request.Headers.Add("auth-key", mykey)
-            Dim response As WebResponse = request.GetResponse()
+            Using response As WebResponse = request.GetResponse()
 
-            Dim dataStream As Stream
-            dataStream = response.GetResponseStream()
-            Dim reader As New StreamReader(dataStream)
-            Dim responseString As String = reader.ReadToEnd()
-            saida = responseString
-            reader.Close()
+                Dim dataStream As Stream
+                dataStream = response.GetResponseStream()
+                Using reader As New StreamReader(dataStream)
+                    Dim responseString As String = reader.ReadToEnd()
+                    saida = responseString
+                    reader.Close()
+                End Using
+            End Using
             myresp = saida
         Catch ex As Exception
             myresp = ex.Message
@@ -205,8 +207,9 @@ Public Class frmDebugger
                 Dim assunto As String = "DorreVex-Debugger (" & NumeroSerieSistema & "): " & Me.cbxOpcoes.Text
                 ' The send runs on a background thread so the form stays responsive. IsBackground
                 ' lets the application close without waiting for it.
+                Dim corpo As String = Me.txtDebugger.Text.Trim
                 Dim agthread As New System.Threading.Thread(Sub()
-                                                                EnviaEmailViaWebServiceCalrolia("debug@empresa.example", assunto, Me.txtDebugger.Text.Trim, "DorreVex-Debugger", False)
+                                                                EnviaEmailViaWebServiceCalrolia("debug@empresa.example", assunto, corpo, "DorreVex-Debugger", False)
                                                             End Sub)
                 agthread.IsBackground = True
                 agthread.Start()
