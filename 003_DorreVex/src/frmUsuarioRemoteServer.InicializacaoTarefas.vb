@@ -182,7 +182,8 @@ Partial Public Class frmUsuarioRemoteServer
                         _proxy.Credentials = New NetworkCredential(paramProxy(2), paramProxy(3))
                     End If
                     ws.Proxy = _proxy
-                Catch
+                Catch ex As Exception
+                    AnotarEvento("ERRO: Configuração de proxy inválida (DorreVexProxy): " & ex.Message)
                 End Try
             End If
         Else
@@ -191,8 +192,8 @@ Partial Public Class frmUsuarioRemoteServer
                 Dim cred() As String = CredencialProxyIni.Split(","c)
                 Try
                     ws.Credentials = New NetworkCredential(cred(0), cred(1))
-                Catch
-
+                Catch ex As Exception
+                    AnotarEvento("ERRO: Configuração de credenciais inválida (DorreVexCredenciais): " & ex.Message)
                 End Try
 
             End If
@@ -301,6 +302,7 @@ Partial Public Class frmUsuarioRemoteServer
             End If
 
         Catch ex As Exception
+            AnotarEvento("ERRO: " & ex.ToString)
             FalhaConexaoServidor()
 
         End Try
@@ -408,7 +410,7 @@ Partial Public Class frmUsuarioRemoteServer
         If Globals.IsModoDebug Then AnotarEvento(Tarefa.TipoComando & ":" & Tarefa.Comando)
 
         Dim qtdeLinhasResultado, qtdeBytesResultado As Integer
-        Dim T1 As Single = Environment.TickCount 'marca tempo de execução da tarefa
+        Dim T1 As Long = Environment.TickCount 'marca tempo de execução da tarefa
         Dim ArrayByteDados() As Byte = ExecutarComandos(Tarefa, qtdeLinhasResultado, qtdeBytesResultado)
         Dim tempoTask As String = ((Environment.TickCount - T1) / 1000).ToString & " seg. "
         Dim ret As Integer
