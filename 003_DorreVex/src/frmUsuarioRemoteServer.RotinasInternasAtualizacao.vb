@@ -86,7 +86,7 @@ Partial Public Class frmUsuarioRemoteServer
                 Do While Not Imagem = ""
                     'Grava informações
                     FileInfo = My.Computer.FileSystem.GetFileInfo(path & Imagem)
-                    ContadorArquivo = Convert.ToInt32(Imagem.Substring(6, 2))
+                    If Imagem.Length < 8 OrElse Not Integer.TryParse(Imagem.Substring(6, 2), ContadorArquivo) Then ContadorArquivo = -1
 
                     Lista += Imagem + "|" & FileInfo.Length.ToString & "|" & FileInfo.LastWriteTime.ToShortDateString & " " & FileInfo.LastWriteTime.ToShortTimeString & "|" & IIf(ContadorArquivo = ImagemPadrao, "True", "False")
 
@@ -106,7 +106,7 @@ Partial Public Class frmUsuarioRemoteServer
                     'Grava informações
                     FileInfo = My.Computer.FileSystem.GetFileInfo(path & Imagem)
                     Dim PosTracoDig As Integer = Imagem.IndexOf("-")
-                    ContadorArquivo = Convert.ToInt32(Imagem.Substring(PosTracoDig + 1, 3))
+                    If Imagem.Length < PosTracoDig + 4 OrElse Not Integer.TryParse(Imagem.Substring(PosTracoDig + 1, 3), ContadorArquivo) Then ContadorArquivo = -1
 
                     Lista += Imagem + "|" & FileInfo.Length.ToString & "|" & FileInfo.LastWriteTime.ToShortDateString & " " & FileInfo.LastWriteTime.ToShortTimeString & "|" & IIf(ContadorArquivo = ImagemPadrao, "True", "False")
 
