@@ -153,12 +153,11 @@ Partial Public Class frmUsuarioRemoteServer
         If UtilizaAgendaOnline Then
             If Not listReservas Is Nothing AndAlso listReservas.Count > 0 Then
                 qtdeReservas = listReservas.Count
-                ' Any exception ends the sweep where it stands and is swallowed; reservations
-                ' already deleted are then neither removed from the list nor reported in the event
-                ' log.
+                ' Any exception ends the sweep where it stands; reservations already deleted are
+                ' then removed from the list and the error is reported in the event log.
+                Dim listOrfas As New List(Of String)
                 Try
                     Dim now As Date = Date.Now
-                    Dim listOrfas As New List(Of String)
 
                     Dim agenda As mdlAgendaMedica
                     Dim dataHoraUltimaAlteracao As Date
@@ -205,6 +204,12 @@ Partial Public Class frmUsuarioRemoteServer
                         AnotarEvento("Excluídas " & qtdeReservasExcluidas.ToString & " de " & qtdeReservas.ToString & " reservas de agendamento órfãs.")
                     End If
                 Catch ex As Exception
+                    For Each caminhoAgenda As String In listOrfas
+                        If listReservas.ContainsKey(caminhoAgenda) Then
+                            listReservas.Remove(caminhoAgenda)
+                        End If
+                    Next
+                    AnotarEvento("Erro ao excluir reservas de agendamento órfãs (" & listOrfas.Count.ToString & " excluídas): " & ex.Message)
                 End Try
             End If
         End If
@@ -288,7 +293,7 @@ Partial Public Class frmUsuarioRemoteServer
                 localizacao = "0530"
 
                 ' Se Versao Doctors menor que 6, interromper tarefa
-                If Globals.VersaoDoctors < "6" Then
+                If Val(Globals.VersaoDoctors) < 6 Then
                     AnotacaoExtraParaDebug &= "|" & "Versão Doctors (" & Globals.VersaoDoctors.Trim & ") é incompatível com serviço SMS. Necessário versão 6 ou superior. Tarefa foi desativada."
                     ' Once set, ChecarEnviarSMSEmails and ProcessarSMSConfirmacaoAgendamento
                     ' return at once on every later call.
@@ -392,7 +397,7 @@ Partial Public Class frmUsuarioRemoteServer
 
                 localizacao = "0530"
                 ' Se Versao Doctors menor que 6, interromper tarefa
-                If Globals.VersaoDoctors < "6" Then
+                If Val(Globals.VersaoDoctors) < 6 Then
                     AnotacaoExtraParaDebug &= "|" & "Versão Doctors (" & Globals.VersaoDoctors.Trim & ") é incompatível com serviço SMS. Necessário versão 6 ou superior. Tarefa foi desativada."
                     ' Once set, ChecarEnviarWPPEmails and ProcessarWPPConfirmacaoAgendamento
                     ' return at once on every later call.
@@ -489,7 +494,7 @@ Partial Public Class frmUsuarioRemoteServer
 
                 localizacao = "0530"
                 ' Se Versao Doctors menor que 6, interromper tarefa
-                If Globals.VersaoDoctors < "6" Then
+                If Val(Globals.VersaoDoctors) < 6 Then
                     AnotacaoExtraParaDebug &= "|" & "Versão Doctors (" & Globals.VersaoDoctors.Trim & ") é incompatível com serviço Pesquisa. Necessário versão 6 ou superior. Tarefa foi desativada."
                     ' Once set, ChecarEnviarPesquisas and ProcessarPesquisaAgendamento return at
                     ' once on every later call.
@@ -604,7 +609,7 @@ Partial Public Class frmUsuarioRemoteServer
                 AnotacaoExtraParaDebug = result
 
                 ' Se Versao Doctors menor que 6, interromper tarefa
-                If Globals.VersaoDoctors < "6" Then
+                If Val(Globals.VersaoDoctors) < 6 Then
                     AnotacaoExtraParaDebug &= "|" & "Versão Doctors (" & Globals.VersaoDoctors.Trim & ") é incompatível com serviço SMS. Necessário versão 6 ou superior. Tarefa foi desativada."
                     SMSDesativado = True
                 Else
@@ -723,7 +728,7 @@ Partial Public Class frmUsuarioRemoteServer
                 AnotacaoExtraParaDebug = result
 
                 ' Se Versao Doctors menor que 6, interromper tarefa
-                If Globals.VersaoDoctors < "6" Then
+                If Val(Globals.VersaoDoctors) < 6 Then
                     AnotacaoExtraParaDebug &= "|" & "Versão Doctors (" & Globals.VersaoDoctors.Trim & ") é incompatível com serviço WPPs. Necessário versão 6 ou superior. Tarefa foi desativada."
                     WPPDesativado = True
                 Else
