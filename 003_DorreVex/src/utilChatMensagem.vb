@@ -128,6 +128,15 @@ Public Class utilChatMensagem
         btrvMensagem.CloseTable()
     End Sub
 
+    Protected Overrides Sub Finalize()
+        ' Runs on the finalizer thread, where an exception would end the program.
+        Try
+            Call FinalizaBD()
+        Catch
+        End Try
+        MyBase.Finalize()
+    End Sub
+
     Public Function BuscarUsuariosSistema() As Collection
         If dbUsuarios.GetAll(usuariosSistema) Then
             BuscarUsuariosSistema = usuariosSistema
@@ -630,6 +639,7 @@ Public Class utilChatMensagem
         Dim infoMensagem As New Orms.ClasseORMChatInfoMensagemUsuario
         Dim filtro As String
         Dim conversaORM As Orms.ClasseORMChatConversa
+        Dim i As Integer
 
         NMensagensNaoLidas = 0
 
@@ -637,10 +647,10 @@ Public Class utilChatMensagem
             ' A date containing "/" is converted with DataInvertida so it compares in the stored
             ' format.
             If InStr(DataUltimaMensagem, "/") > 0 Then DataUltimaMensagem = ZenleTro.UString.DataInvertida(DataUltimaMensagem)
-            ' Date and hour are tested separately, so a message on a later day but with an earlier
-            ' hour than HoraUltimaMensagem is excluded. The '99999999' and '99:99:99' values are
-            ' the upper bounds of the range.
-            filtro = "IDCHATCONVERSA= " & IDConversa & " AND DATAMENSAGEM>= '" & Replace(DataUltimaMensagem, "'", "''") & "' AND HORAMENSAGEM>= '" & Replace(HoraUltimaMensagem, "'", "''") & "' AND DATAMENSAGEM<= '99999999' AND HORAMENSAGEM<= '99:99:99'"
+            ' The hour applies only on the start date; messages on that date with an earlier hour
+            ' are removed after the query. The '99999999' and '99:99:99' values are the upper
+            ' bounds of the range.
+            filtro = "IDCHATCONVERSA= " & IDConversa & " AND DATAMENSAGEM>= '" & Replace(DataUltimaMensagem, "'", "''") & "' AND DATAMENSAGEM<= '99999999' AND HORAMENSAGEM<= '99:99:99'"
         Else
             filtro = "IDCHATCONVERSA= " & IDConversa & " AND DATAMENSAGEM<= '99999999' AND HORAMENSAGEM<= '99:99:99'"
         End If
@@ -648,6 +658,14 @@ Public Class utilChatMensagem
         ' ContinuarOndeParou is passed inverted as the second argument, the one the other queries
         ' here set to True.
         If dbChatMensagem.GetByFilter(listaMensagens, Not ContinuarOndeParou, MaxMensagens, "*", filtro) Then
+            If DataUltimaMensagem <> "" And HoraUltimaMensagem <> "" Then
+                For i = listaMensagens.Count To 1 Step -1
+                    mensagemORM = listaMensagens.Item(i)
+                    If mensagemORM.DataMensagem = DataUltimaMensagem And mensagemORM.HoraMensagem < HoraUltimaMensagem Then
+                        listaMensagens.Remove(i)
+                    End If
+                Next
+            End If
             For Each mensagemORM In listaMensagens
                 If mensagemORM.CodUsuarioOrigem <> UsuarioAtivoSistema Then
                     If dbChatInfoMsg.GetByFilter(infoMensagem, True, 1, "*", "IDCHATMENSAGEM= " & mensagemORM.IDChatMensagem & " AND CODUSUARIO= " & UsuarioAtivoSistema) Then
