@@ -251,7 +251,7 @@ Public Class utilImagensDoctors
                     ' The collection is created only on the first match, so the result is Nothing
                     ' when no image is found.
                     If iImagem Is Nothing Then iImagem = New Collection
-                    iImagem.Add(oImagem, oImagem.CodImagem)
+                    If Not iImagem.Contains(CStr(oImagem.CodImagem)) Then iImagem.Add(oImagem, oImagem.CodImagem)
                 End If
             Next
 
@@ -367,7 +367,7 @@ Public Class utilImagensDoctors
                 Err.Clear()
                 ' The record and its tags are already gone at this point; True is returned only if
                 ' the file removal raised no error.
-                Kill(Imagem.CaminhoArquivo & "\" & Imagem.NomeArquivo)
+                Kill(GetImageFullPath(Imagem))
                 If Err.Number = 0 Then
                     DeleteImage = True
                 End If
@@ -433,7 +433,7 @@ Public Class utilImagensDoctors
                 oImagem = GetNewImageObject(TipoImagem, Arquivo, Arquivo, , IIf(CodDonoIgualCodPaciente, CodDono, 0), CodDono)
                 oImagem.CodImagem = CodImagem
                 oImagem.Data = UString.DataInvertida(FileDateTime(NomeArquivo))
-                oImagem.Hora = Left(FileDateTime(NomeArquivo), 5)
+                oImagem.Hora = Right(FileDateTime(NomeArquivo).ToString, 8)
                 oImagem.UsuarioDono = Usuario
                 If CreateNewImageFromObject(oImagem) Then
                     RecoverImageFromFile = True
@@ -452,7 +452,7 @@ Public Class utilImagensDoctors
         InicializaDataAccess()
         ' The "*." pattern lists only files whose names have no extension.
         NomeArquivo = Dir(Pasta & "\*.")
-        If NomeArquivo = "" Or Not Err.Number = 0 Then
+        If (NomeArquivo = "" Or Not Err.Number = 0) And Not (TipoImagem = enumTipoImagem.eTipoImagemFotoPaciente And Not Recursao) Then
             ConvertImageFolder = False
         Else
             ' The root of the patient photo folder is not read; only its \0 to \9 subfolders are.
@@ -471,6 +471,7 @@ Public Class utilImagensDoctors
                 Convertido = Convertido Or ConvertImageFolder(Pasta & "\9", TipoImagem, True)
                 ConvertImageFolder = Convertido
             Else
+                ConvertImageFolder = True
                 While Not NomeArquivo = "" And Err.Number = 0
                     Dim ArquivoCompleto As String
                     ArquivoCompleto = Pasta & "\" & NomeArquivo
@@ -585,13 +586,14 @@ Public Class utilImagensDoctors
     Public Sub Dispose()
 
         ' daImagens and oTags are shared, so disposing one instance affects all of them. daImagens
-        ' stays assigned after CloseTable, so InicializaDataAccess will not reopen it.
+        ' is cleared after CloseTable, so InicializaDataAccess reopens it on the next call.
         If Not daImagens Is Nothing Then
             daImagens.CloseTable()
+            daImagens = Nothing
         End If
 
         If Not oTags Is Nothing Then oTags.Dispose()
-        oTags = Nothing
+        oTags = New utilTags()
 
     End Sub
 
