@@ -335,8 +335,8 @@ Public Class utilMacros
         txt = SubstituiTexto(txt, "@HORA", Left(Now.ToString("HH:mm"), 5))
         txt = SubstituiTexto(txt, "@AGORA", Left(Now.ToString("HH:mm"), 5))
         txt = SubstituiTexto(txt, "@USUARIO", usuario)
-        txt = SubstituiTexto(txt, "@HOJE", System.DateTime.Now.ToString("ddMMyyyy"))
-        txt = SubstituiTexto(txt, "@DATAATUAL", System.DateTime.Now.ToString("ddMMyyyy"))
+        txt = SubstituiTexto(txt, "@HOJE", System.DateTime.Now.ToString("dd'/'MM'/'yyyy"))
+        txt = SubstituiTexto(txt, "@DATAATUAL", System.DateTime.Now.ToString("dd'/'MM'/'yyyy"))
 
         ' DateTime.Now.ToString() follows the current culture, so the long date is right only when
         ' that culture writes day/month/year with "/".
@@ -483,7 +483,7 @@ Public Class utilMacros
                 txt = SubstituiTexto(txt, "@PROFISSAO", ormPaciente.Profissao)
                 ' Read from the user's own INI, key = user name. Field 1 is the full name.
                 txt = SubstituiTexto(txt, "@MEDICOCOMPLETO", ObtemCampos(Global.ZenleTro.UIni.INIRead(DiretorioSistema & "\" & usuario & ".ini", "Medicos", usuario, ""), 1))
-                txt = SubstituiTexto(txt, "@INFOMEDICO", ObtemCampos(Global.ZenleTro.UIni.INIRead(DiretorioSistema & "\" & usuario & ".ini", "Medicos", usuario, ""), 3))
+                txt = SubstituiTexto(txt, "@INFOMEDICO", ObtemCampos(Global.ZenleTro.UIni.INIRead(DiretorioSistema & "\" & usuario & ".ini", "Medicos", usuario, ""), 5))
                 txt = SubstituiTexto(txt, "@CRMMEDICO", ObtemCampos(Global.ZenleTro.UIni.INIRead(DiretorioSistema & "\" & usuario & ".ini", "Medicos", usuario, ""), 3))
 
                 txt = SubstituiTexto(txt, "@ESPECIALIDADEMEDICO", ObtemEspecialidadeMedico(usuario))
@@ -603,7 +603,7 @@ Public Class utilMacros
 
             m = Replace(m, "@AGENDAMENTO.ATENDENTE", ULCase(IIf(DadosAgedamentoDTR.Item("USRMARCACAO").ToString().Trim() <> "", DadosAgedamentoDTR.Item("USRMARCACAO").ToString().Trim, DadosAgedamentoDTR.Item("ATENDENTE").ToString().Trim)), , , CompareMethod.Text)
             m = Replace(m, "@AGENDAMENTO.FICHA", IIf(DadosAgedamentoDTR.Item("CODPACIENTE") <> 0, DadosAgedamentoDTR.Item("CODPACIENTE").ToString(), ""), , , CompareMethod.Text)
-            m = Replace(m, "@AGENDAMENTO.OBSERVACAO", DadosAgedamentoDTR.Item("OBSERVACAO").Trim(), , , CompareMethod.Text)
+            m = Replace(m, "@AGENDAMENTO.OBSERVACAO", DadosAgedamentoDTR.Item("OBSERVACAO").ToString().Trim(), , , CompareMethod.Text)
             m = Replace(m, "@AGENDAMENTO.TEMFICHA", IIf(DadosAgedamentoDTR.Item("TEMFICHA") = 0, "NÃO", "SIM"), , , CompareMethod.Text)
 
             If DadosAgedamentoDTR.Item("CONVENIO") <> 0 Then
