@@ -6,6 +6,7 @@ Imports System.Windows.Forms
 Imports System.Net.WebRequestMethods
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
+Imports System.Linq
 
 
 Public Class utilMeta
@@ -74,7 +75,7 @@ Public Class utilMeta
             Dim json_data As JObject = JObject.Parse(msg)
 
             ' "$.." searches at any depth, so the key matches outside "messages" too.
-            Dim json_value As JToken = json_data.SelectToken("$.." & chave)
+            Dim json_value As JToken = json_data.SelectTokens("$.." & chave).FirstOrDefault()
 
             If json_value IsNot Nothing Then
                 ' With a filter, a direct match is ignored and the object scan below decides.
