@@ -13,6 +13,7 @@ Public Class utilTags
 
     Public Function GetTagByID(ByVal IdTag As Long) As DoctorsOffice.Util.Orms.ClasseORMTags
         Dim Tag As New DoctorsOffice.Util.Orms.ClasseORMTags
+        InicializaDataAccess()
         If daTags.GetById(Tag, IdTag) Then
             GetTagByID = Tag
         Else
@@ -35,7 +36,7 @@ Public Class utilTags
                 VetTags(k) = Tags(I)
                 k += 1
             ElseIf isCollection(Tags(I)) Then
-                ReDim Preserve VetTags(UBound(Tags) + Tags(I).Count - 1)
+                ReDim Preserve VetTags(UBound(VetTags) + Tags(I).Count - 1)
                 UltTag = Tags(I).Count
                 For j = 1 To UltTag
                     VetTags(k) = Tags(I)(j)
@@ -150,17 +151,19 @@ Public Class utilTags
         UltTag = UBound(Tags)
         If UltTag <> -1 And Err.Number = 0 Then
             ResultadoTemp = ObtemTags(Tags(0), TipoTag, DonoTag)
+            daTags.CollectionKeyField = "CodDonoTag"
             For I = 1 To UltTag
                 ParcialTemp = ObtemTags(Tags(I), TipoTag, DonoTag)
                 ResultadoTemp = ObtemTagsIguais(ResultadoTemp, ParcialTemp)
             Next
+            daTags.CollectionKeyField = ""
         Else
             ResultadoTemp = ObtemTags("", TipoTag, DonoTag)
         End If
 
         If Not TipoResultado Then
             Resultado = ResultadoTemp(1)
-        ElseIf isCollection(Resultado) Then
+        ElseIf Resultado Is Nothing OrElse isCollection(Resultado) Then
             Resultado = ResultadoTemp
         End If
 
@@ -190,17 +193,19 @@ Public Class utilTags
         UltTag = UBound(Tags)
         If UltTag <> -1 And Err.Number = 0 Then
             ResultadoTemp = ObtemTagsPorPaciente(Tags(0), TipoTag, CodPaciente)
+            daTags.CollectionKeyField = "CodDonoTag"
             For I = 1 To UltTag
                 ParcialTemp = ObtemTagsPorPaciente(Tags(I), TipoTag, CodPaciente)
                 ResultadoTemp = ObtemTagsIguais(ResultadoTemp, ParcialTemp)
             Next
+            daTags.CollectionKeyField = ""
         Else
             ResultadoTemp = ObtemTagsPorPaciente("", TipoTag, CodPaciente)
         End If
 
         If Not TipoResultado Then
             Resultado = ResultadoTemp(1)
-        ElseIf isCollection(Resultado) Then
+        ElseIf Resultado Is Nothing OrElse isCollection(Resultado) Then
             Resultado = ResultadoTemp
         End If
 
@@ -238,6 +243,7 @@ Public Class utilTags
                 ResultadoIntero.Add(OutraTag.CodDonoTag, OutraTag.CodDonoTag)
             Next
         End If
+        Resultado = ResultadoIntero
 
         Err.Clear()
 
@@ -268,7 +274,7 @@ Public Class utilTags
         For I = 1 To VetTags.Count
             If VetTags(I) <> "" Then
                 NovaTag = New DoctorsOffice.Util.Orms.ClasseORMTags
-                If GetTagsByOwner(NovaTag, CodDonoTag, TipoTag, VetTags(I)) Then
+                If GetTagsByOwner(NovaTag, CodDonoTag, TipoTag, IIf(Left(VetTags(I), 1) = "*", Mid(VetTags(I), 2), VetTags(I))) Then
                     UpdateTagScore(NovaTag)
                 Else
                     NovaTag = New DoctorsOffice.Util.Orms.ClasseORMTags
@@ -443,7 +449,7 @@ Public Class utilTags
                 If DonoTag = 0 Then
                     daTags.GetByFilter(Resultado, True, 0, "*", "", FilterMedico, -1)
                 Else
-                    daTags.GetByFilter(Resultado, True, 0, "*", "CodPaciente=" & DonoTag, FilterMedico, -1)
+                    daTags.GetByFilter(Resultado, True, 0, "*", "CodDonoTag=" & DonoTag, FilterMedico, -1)
                 End If
             End If
         End If
@@ -481,7 +487,7 @@ Public Class utilTags
                         End If
                     Else
                         If BuscaFonetica Then
-                            daTags.GetByFilter(Resultado, True, 0, "*", "TipoTag='" & TipoTag & "' AND CodPaciente=" & CodPaciente, FilterMedico & IIf(FilterMedico <> "", " AND ", "") & " AND Tag='" & TagsTemp(I) & "'", -1)
+                            daTags.GetByFilter(Resultado, True, 0, "*", "TipoTag='" & TipoTag & "' AND CodPaciente=" & CodPaciente, FilterMedico & IIf(FilterMedico <> "", " AND ", "") & Campo & "='" & TagsTemp(I) & "'", -1)
                         Else
                             daTags.GetByFilter(Resultado, True, 0, "*", "TipoTag='" & TipoTag & "' AND CodPaciente=" & CodPaciente & " AND Tag='" & TagsTemp(I) & "'", FilterMedico, -1)
                         End If
