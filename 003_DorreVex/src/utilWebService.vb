@@ -70,7 +70,7 @@ Module utilWebService
                                 ' Append(Object) writes ToString in the current culture, so dates
                                 ' and decimals follow the server's regional settings. A DBNull
                                 ' value writes nothing, leaving an empty field between pipes.
-                                s.Append(Ds.Tables(0).Rows(iLin).Item(iCol))
+                                s.Append(LimpaValorCampo(Ds.Tables(0).Rows(iLin).Item(iCol)))
 
                                 'Se não for a ultima coluna, adiciona o separador
                                 If iCol < Ds.Tables(0).Columns.Count - 1 Then
@@ -150,7 +150,7 @@ Module utilWebService
                     'Pega os dados do dataset
                     For iLin As Integer = 0 To ds.Tables(0).Rows.Count - 1
                         For iCol As Integer = 0 To ds.Tables(0).Columns.Count - 1
-                            s.Append(ds.Tables(0).Rows(iLin).Item(iCol))
+                            s.Append(LimpaValorCampo(ds.Tables(0).Rows(iLin).Item(iCol)))
 
                             'Se não for a ultima coluna, adiciona o separador
                             If iCol < ds.Tables(0).Columns.Count - 1 Then
@@ -176,6 +176,14 @@ Module utilWebService
         Return bResultado
     End Function
 
+
+    Private Function LimpaValorCampo(Valor As Object) As Object
+        'Troca os separadores de campo e de linha nos textos por <LF>, <CR> e <PI>, como o receptor espera
+        If TypeOf Valor Is String Then
+            Return CStr(Valor).Replace(vbLf, "<LF>").Replace(vbCr, "<CR>").Replace("|", "<PI>")
+        End If
+        Return Valor
+    End Function
 
     Private Function ObtemNomeTipoColuna(Field As DataColumn) As String
         ObtemNomeTipoColuna = ObtemNomeTipoColuna(Field.DataType, Field.MaxLength)
