@@ -178,9 +178,8 @@ Public Class CfgGlobal
             ParamsOficial.DiretorioVideos = CfgGlobal.GetConfigValue(EnumConfigKeys.eDiretorioVideos)
 
             ParamsOficial.TemplateAtual = CfgGlobal.GetConfigValue(EnumConfigKeys.eTemplateHTMEmUso)
-            ' A non-numeric value throws here. The Catch then skips every assignment below,
-            ' leaving those fields at their defaults.
-            ParamsOficial.TemplateMaxSlots = CInt(CfgGlobal.GetConfigValue(EnumConfigKeys.eTemplateMaxSlots))
+            ' A missing or non-numeric value leaves TemplateMaxSlots at 0 and loading continues.
+            Integer.TryParse(CfgGlobal.GetConfigValue(EnumConfigKeys.eTemplateMaxSlots), ParamsOficial.TemplateMaxSlots)
             ParamsOficial.CaminhoLogo = CfgGlobal.GetConfigValue(EnumConfigKeys.eCaminhoLogo)
             ParamsOficial.BackgroundImagemPainel = CfgGlobal.GetConfigValue(EnumConfigKeys.eBackgroundImagemPainel)
             ParamsOficial.ResolucaoTV = CfgGlobal.GetConfigValue(EnumConfigKeys.eResolucaoTV)
@@ -384,7 +383,10 @@ Public Class CfgGlobal
     Public Shared Function SetConfigPreview(params() As String, Optional SalvarConfig As Boolean = False, Optional AnimarPainel As Boolean = False, Optional EmitirSom As Boolean = False) As Boolean
         Try
             Dim config() As String
-            CfgGlobal.ParamsPreview = CfgGlobal.ParamsOficial
+            CfgGlobal.ParamsPreview = New ParametrosConfig
+            For Each campo As Reflection.FieldInfo In GetType(ParametrosConfig).GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+                campo.SetValue(CfgGlobal.ParamsPreview, campo.GetValue(CfgGlobal.ParamsOficial))
+            Next
             'Preenche o objeto de parâmetros com os respectivos valores presentes no array de configuração
             Dim propriedades() As Reflection.PropertyInfo = GetType(ParametrosConfig).GetProperties
             For Each parametro As String In params
