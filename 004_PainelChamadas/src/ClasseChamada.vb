@@ -124,8 +124,8 @@ Public Class ClasseChamada
         Case "HORACHAMOU"
           utilGeral.getDateTimeParseFromString(valor, DataHoraOriginal)
         Case "CODESPERA"
-          ' Unlike CODPACIENTE, non-numeric text here throws instead of giving 0.
-          CodEspera = Convert.ToInt32(valor)
+          ' Like CODPACIENTE, non-numeric text here gives 0.
+          Integer.TryParse(valor, CodEspera)
         Case Else
 
       End Select
