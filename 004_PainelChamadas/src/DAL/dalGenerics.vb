@@ -106,6 +106,7 @@ Public Class dalGenerics
             If conexao Is Nothing Then conexao = New BtrvConnection
             conexao.AddDataBase(DoctorsOffice.Util.TabelasDoctors.DataBaseDoctorsOffice(DirSistema))
             conexao.Open()
+            Return True
         Catch ex As Exception
             Throw New Exception(ex.ToString)
         End Try
