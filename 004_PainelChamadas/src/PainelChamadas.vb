@@ -59,6 +59,11 @@ Public Class utilArquivos
       ' The marker is matched without brackets, so "[@PanelType]" in a template would become
       ' "[Paciente]".
       textoHtmlOriginal = textoHtmlOriginal.Replace("@PanelType", "Paciente")
+      textoHtmlOriginal = textoHtmlOriginal.Replace("[@slotMacro0]", cSlotParaMacro0Paciente)
+      textoHtmlOriginal = textoHtmlOriginal.Replace("[@slotMacro1]", cSlotParaMacro1Paciente)
+      textoHtmlOriginal = textoHtmlOriginal.Replace("[@slotMacro2]", cSlotParaMacro2Paciente)
+      textoHtmlOriginal = textoHtmlOriginal.Replace("[@slotMacro3]", cSlotParaMacro3Paciente)
+      textoHtmlOriginal = textoHtmlOriginal.Replace("[@slotMacro4]", cSlotParaMacro4Paciente)
     ElseIf TipoPainel = CfgGlobal.EnumTipoPainel.ePainelSenhas Then
       textoHtmlOriginal = textoHtmlOriginal.Replace("@PanelType", "Senha")
       textoHtmlOriginal = textoHtmlOriginal.Replace("[@slotMacro0]", cSlotParaMacro0Senha)
