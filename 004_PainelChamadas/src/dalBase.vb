@@ -87,7 +87,7 @@ Public MustInherit Class dalBase
                     If props(i).PropertyType Is Type.GetType("System.String") Then
                         strSQLParams.Append("'" & val.ToString.Replace("'", "''") & "'")
                     Else
-                        strSQLParams.Append(val.ToString)
+                        strSQLParams.Append(Convert.ToString(val, System.Globalization.CultureInfo.InvariantCulture))
                     End If
                 Else
                     If props(i).PropertyType Is Type.GetType("System.String") Then
@@ -135,9 +135,9 @@ Public MustInherit Class dalBase
 
                 Else
                     If Not val Is Nothing Then
-                        strSQL.Append(props(i).Name & "=" & props(i).GetValue(o, Nothing).ToString)
+                        strSQL.Append(props(i).Name & "=" & Convert.ToString(val, System.Globalization.CultureInfo.InvariantCulture))
                     Else
-                        strSQL.Append("0")
+                        strSQL.Append(props(i).Name & "=0")
                     End If
 
                 End If
