@@ -215,7 +215,7 @@ Public Class frmConfigGeral
 
     Private Function getBackgroundsFromDir(DirTemplates As String) As ReadOnlyCollection(Of String)
         Dim DirBGS As String = DirTemplates + "\assets\bgs"
-        Dim imgs As ReadOnlyCollection(Of String)
+        Dim imgs As ReadOnlyCollection(Of String) = New ReadOnlyCollection(Of String)(New String() {})
         If Directory.Exists(DirBGS) Then
             Dim fis() As FileInfo
             Dim Formatos() As String = {"*.jpg", "*.jpeg", "*.gif", "*.png"}
@@ -311,9 +311,9 @@ Public Class frmConfigGeral
             For i = 0 To cbxNomePainel.Items.Count - 1
                 nodecbx = cbxNomePainel.Items(i)
 
-                ' This is a substring match, and the first item that contains the saved name wins.
-                ' A saved "P1" would select "P10 ; ..." if that item is listed before "P1 ; ...".
-                If nodecbx.Contains(NomeProcurado) Then
+                ' The code field before the first ";" must equal the saved name, so a saved "P1"
+                ' selects "P1 ; ..." and never "P10 ; ...".
+                If CStr(nodecbx).Split(";"c)(0).Trim = NomeProcurado Then
                     ' Setting SelectedIndex raises cbxNomePainel_SelectedIndexChanged, which
                     ' rewrites txtNomeEstacao and cbxTipoPainel from the INI.
                     cbxNomePainel.SelectedIndex = i
@@ -441,7 +441,11 @@ Public Class frmConfigGeral
                 Picture = Drawing.Bitmap.FromFile(arquivo)
                 pictureLogo.Dock = DockStyle.Fill
                 pictureLogo.SizeMode = PictureBoxSizeMode.Zoom
+                Dim anterior As Image = pictureLogo.Image
                 pictureLogo.Image = Picture
+                If anterior IsNot Nothing Then
+                    anterior.Dispose()
+                End If
                 pictureLogo.BackColor = Color.White
 
             End If
@@ -541,7 +545,9 @@ Public Class frmConfigGeral
         Dim tipoPainel As String = cbxTipoPainel.SelectedItem
         ' The type comes from the item text. Any item containing "senha" gives ePainelSenhas, and
         ' every other item gives ePainelPaciente.
-        If tipoPainel.ToLower.Contains("senha") Then
+        ' With no item selected, the type loaded from the configuration is kept.
+        If tipoPainel Is Nothing Then
+        ElseIf tipoPainel.ToLower.Contains("senha") Then
             cfgTipoPainel = CfgGlobal.EnumTipoPainel.ePainelSenhas
         Else
             cfgTipoPainel = CfgGlobal.EnumTipoPainel.ePainelPaciente
