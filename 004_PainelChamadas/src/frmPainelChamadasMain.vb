@@ -163,6 +163,8 @@ SaltaAbertura:
         'Reinicia página atual
         Dim textoFinal As String = TextoHtmlOriginal
         textoFinal = setHtmlHiddenParameters(textoFinal)
+        textoFinal = textoFinal.Replace("[@pAnimarPainel]", True.ToString.ToLower)
+        textoFinal = textoFinal.Replace("[@pEmitirSom]", True.ToString.ToLower)
         textoFinal = FillPanelPaciente(ListaChamadas, textoFinal)
 
         'Verifica se o painel permite lançar notícias da ClinicaAPI
@@ -430,7 +432,7 @@ SaltaAbertura:
 
             BlocoHTMLOriginal = "<customcss />"
             BlocoHTMLPreview = "<style type=""text/css"">" &
-                ".body{background-image:url('assets/bgs/[@pCaminhoBackground]');}" &
+                ".body{background-image:url('[@pCaminhoBackground]');}" &
                 ".quadroLimitadorPacAtual{background-color:[@pFundoColorCallAtual];}" &
                 ".TextoSenhaAtual{color:[@pFontColorCallAtual];}" &
                 ".TextoGuicheAtual{color:[@pFontColorGuicheAtual];}" &
@@ -447,11 +449,20 @@ SaltaAbertura:
             chHtmlFinal = chHtmlFinal.Replace(BlocoHTMLOriginal, BlocoHTMLPreview)
 
 
-            CaminhoBackgroundWeb = "/assets/bgs/" & CfgGlobal.ParamsPreview.BackgroundImagemPainel
+            CaminhoBackgroundWeb = "assets/bgs/" & CfgGlobal.ParamsPreview.BackgroundImagemPainel
             CaminhoAudioOficial = CfgGlobal.ParamsPreview.DiretorioTemplates & "\assets\sounds\" & CfgGlobal.ParamsPreview.SomEmUso
+            CaminhoAudioWeb = "assets/sounds/" & CfgGlobal.ParamsPreview.SomEmUso
 
             chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoBackground]", CaminhoBackgroundWeb)
             chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoSomAtual]", CaminhoAudioOficial)
+            chHtmlFinal = chHtmlFinal.Replace("[@CaminhoLogo]", CfgGlobal.ParamsPreview.CaminhoLogo)
+            chHtmlFinal = chHtmlFinal.Replace("[@CaminhoAudio]", CaminhoAudioWeb)
+            chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoLogo]", CfgGlobal.ParamsPreview.CaminhoLogo)
+            chHtmlFinal = chHtmlFinal.Replace("[@pDiretorioTemplates]", CfgGlobal.ParamsPreview.DiretorioTemplates)
+            chHtmlFinal = chHtmlFinal.Replace("[@pSomQtdeToquesPorChamada]", CfgGlobal.ParamsPreview.SomQtdeToquesPorChamada)
+            chHtmlFinal = chHtmlFinal.Replace("[@pSomIntervaloEntreRepeticao]", CfgGlobal.ParamsPreview.SomIntervaloEntreRepeticao)
+            chHtmlFinal = chHtmlFinal.Replace("[@pAnimarPainel]", AnimarPainel.ToString.ToLower)
+            chHtmlFinal = chHtmlFinal.Replace("[@pEmitirSom]", EmitirSom.ToString.ToLower)
 
             chHtmlFinal = chHtmlFinal.Replace("[@pFundoColorCallAtual]", CfgGlobal.ParamsPreview.FundoColorChamadaAtual)
             chHtmlFinal = chHtmlFinal.Replace("[@pFontColorCallAtual]", CfgGlobal.ParamsPreview.FontColorChamadaAtual)
@@ -533,8 +544,8 @@ SaltaAbertura:
                     Dim ArrayPaineis() As String = SecoesPaineis.Split("" & vbNullChar)
 
                     For Each painel In ArrayPaineis
-                        ' A name counts as registered when any entry contains it as a substring.
-                        If painel.Contains(NomeEstacao) Then
+                        ' A name counts as registered when it matches an entry exactly.
+                        If painel.Trim = NomeEstacao Then
                             NomeEstacaoOK = True
                             Exit For
                         End If
