@@ -97,6 +97,7 @@ Public Class frmTesteLixo
     End Sub
 
     Private Sub btRefresh_Click(sender As Object, e As EventArgs) Handles btRefresh.Click
+        If browser1 Is Nothing Then Return
         browser1.Stop()
         ' True reloads without using the cache.
         browser1.Reload(True)
@@ -109,7 +110,11 @@ Public Class frmTesteLixo
     Private Sub AtualizaPosicaoJanelaVideo(Optional ByVal Altura As Integer = 0, Optional ByVal Largura As Integer = 0, Optional ByVal Top As Integer = 0, Optional ByVal Left As Integer = 0)
 
         ' IIf evaluates both branches, so each text box is always parsed, even when an argument is
-        ' passed. Empty or non-numeric text makes Convert.ToInt32 throw.
+        ' passed. Empty or non-numeric text in any box leaves the position and size unchanged.
+        Dim valor As Integer
+        If Not (Integer.TryParse(Me.txtTamVideoAltura.Text, valor) AndAlso Integer.TryParse(Me.txtTamVideoLargura.Text, valor) AndAlso Integer.TryParse(Me.txtPosVideoTop.Text, valor) AndAlso Integer.TryParse(Me.txtPosVideoLeft.Text, valor)) Then
+            Exit Sub
+        End If
         tamAlt = IIf(Altura = 0, Convert.ToInt32(Me.txtTamVideoAltura.Text), Altura)
         tamLarg = IIf(Largura = 0, Convert.ToInt32(Me.txtTamVideoLargura.Text), Largura)
         posTop = IIf(Top = 0, Convert.ToInt32(Me.txtPosVideoTop.Text), Top)
@@ -119,6 +124,9 @@ Public Class frmTesteLixo
         pnVideo.Left = posLeft
         pnVideo.Width = tamLarg
         pnVideo.Height = tamAlt
+        If videoFile1 IsNot Nothing Then
+            videoFile1.Size = New Size(tamLarg, tamAlt)
+        End If
     End Sub
     Private Sub txtPosVideoTop_KeyUp(sender As Object, e As KeyEventArgs) Handles txtPosVideoTop.KeyUp
         ' Only text of two or more characters is applied while typing. A single-digit value takes
