@@ -102,7 +102,7 @@ Public Class utilNews
                 Dim tituloTexto As String = If(minhaNoticia.Titulo IsNot Nothing, minhaNoticia.Titulo, "")
                 Dim descricaoTexto As String = If(minhaNoticia.Texto IsNot Nothing, minhaNoticia.Texto, "")
 
-                textoHtml = textoHtml.Replace("[@LinkImage0" & i.ToString() & "]", linkImagem)
+                textoHtml = textoHtml.Replace("[@LinkImage0" & i.ToString() & "]", System.Net.WebUtility.HtmlEncode(linkImagem))
                 textoHtml = textoHtml.Replace("[@Fonte0" & i.ToString() & "]", utilArquivos.getInternationalCharsEncoded(fonteTexto))
                 textoHtml = textoHtml.Replace("[@TituloNews0" & i.ToString() & "]", utilArquivos.getInternationalCharsEncoded(tituloTexto))
                 textoHtml = textoHtml.Replace("[@DescricaoNews0" & i.ToString() & "]", utilArquivos.getInternationalCharsEncoded(descricaoTexto))
@@ -115,7 +115,7 @@ Public Class utilNews
 
         Dim minhaNoticia As ClasseNoticiasClinica = Nothing
         If TrocarNoticia Then
-            minhaNoticia = getProximaNoticia(slot)
+            minhaNoticia = getProximaNoticia(slot = 1 OrElse listaNoticiasFixas.Count > 1)
         Else
             If slot = 1 Then
                 minhaNoticia = UltimaNewsGerada
@@ -131,7 +131,7 @@ Public Class utilNews
             Dim tituloTexto As String = If(minhaNoticia.Titulo IsNot Nothing, minhaNoticia.Titulo, "")
             Dim descricaoTexto As String = If(minhaNoticia.Texto IsNot Nothing, minhaNoticia.Texto, "")
 
-            textoHtml = textoHtml.Replace("[@LinkImage0" & slot.ToString() & "]", linkImagem)
+            textoHtml = textoHtml.Replace("[@LinkImage0" & slot.ToString() & "]", System.Net.WebUtility.HtmlEncode(linkImagem))
             textoHtml = textoHtml.Replace("[@Fonte0" & slot.ToString() & "]", utilArquivos.getInternationalCharsEncoded(fonteTexto))
             textoHtml = textoHtml.Replace("[@TituloNews0" & slot.ToString() & "]", utilArquivos.getInternationalCharsEncoded(tituloTexto))
             textoHtml = textoHtml.Replace("[@DescricaoNews0" & slot.ToString() & "]", utilArquivos.getInternationalCharsEncoded(descricaoTexto))
@@ -194,10 +194,10 @@ Public Class utilNews
                             If Not FonteNaListaNegra(obj.Author) Then
                                 Dim KeyDic As String = index.ToString & "_" & obj.UrlToImage.Replace("_", "-")
                                 If Not dicNews.ContainsKey(KeyDic) Then
-                                    Dim newDesc() As String = obj.Description.Split(".")
+                                    Dim newDesc() As String = obj.Description.Split(New String() {". "}, StringSplitOptions.None)
 
                                     obj.Description = newDesc(0)
-                                    If newDesc.Count > 1 Then obj.Description &= newDesc(1)
+                                    If newDesc.Count > 1 Then obj.Description &= ". " & newDesc(1) & If(newDesc.Count > 2, ".", "")
 
                                     dicNews.Add(KeyDic, ConverteArticleToClasseNoticiaClinica(obj))
                                     index += 1
@@ -354,7 +354,7 @@ Public Class utilNews
                     Else
                         textoPaineisLista = ZenleTro.UIni.INIRead(PathPaineisNewsINI, textoIniFim, "Paineis")
 
-                        If textoPaineisLista.Contains(IDPainel) Then
+                        If System.Text.RegularExpressions.Regex.IsMatch(textoPaineisLista, "(?<!\w)" & System.Text.RegularExpressions.Regex.Escape(IDPainel) & "(?!\w)") Then
                             novaLista.Add(textoIniFim)
                         End If
 
@@ -365,7 +365,8 @@ Public Class utilNews
             Return novaLista
 
         Catch ex As Exception
-            MsgBox(ex.ToString)
+            Debug.Print(ex.ToString)
+            Return New List(Of String)
         End Try
 
     End Function
@@ -395,6 +396,7 @@ Public Class utilNews
 
         If sDataLimite = "" Then
             sDataLimite = Now.AddYears(1).ToString("yyyyMMdd")
+            dtDataLimite = Now.AddYears(1)
         Else
             If utilGeral.getDateTimeParseFromString(sDataLimite & " 23:59", dtDataLimite) Then
                 If Now > dtDataLimite Then
