@@ -8,6 +8,7 @@ Module Principal
     Dim vreader As XmlValidatingReader = Nothing
     Private m_success As Boolean = True
     Dim ListaErros As ArrayList
+    Dim ErrosSchema As New ArrayList
 
     Sub Main()
 
@@ -54,6 +55,9 @@ Module Principal
         ' files are each checked.
         If CaminhoXML.IndexOf(".") <> -1 then
             ListaErros = New ArrayList()
+            If File.Exists(CaminhoXML.Substring(0, CaminhoXML.LastIndexOf(".")) & ".ERR") Then
+                File.Delete(CaminhoXML.Substring(0, CaminhoXML.LastIndexOf(".")) & ".ERR")
+            End If
             ValidarXML(CaminhoXML, xsc)
             If ListaErros.Count > 0 Then
                 GravaArquivoErros(CaminhoXML, "")
@@ -126,7 +130,7 @@ Module Principal
             End If
 
         Catch e As Exception
-
+            ErrosSchema.Add(CaminhoXSD & ": " & e.Message & Chr(9) & "0" & Chr(9) & "0")
         End Try
     End Sub
 
@@ -159,23 +163,32 @@ Module Principal
                 PrintLine(arquivoSaida, ListaErros(i).ToString().Replace("http://www.ans.gov.br/padroes/tiss/schemas:", ""))
             Next
 
-            FileClose(arquivoSaida)
         Catch e As Exception
+            Console.Error.WriteLine(e.Message)
+        Finally
+            FileClose(arquivoSaida)
         End Try
 
     End Sub
 
     Private Sub ValidarXML(ByVal filename As String, ByVal xsc As System.Xml.Schema.XmlSchemaCollection)
         m_success = True
+        ListaErros.AddRange(ErrosSchema)
         reader = New XmlTextReader(filename)
         vreader = New XmlValidatingReader(reader)
         vreader.Schemas.Add(xsc)
         ' With a handler attached, validation errors are collected here instead of thrown, so
         ' reading goes on past them and every problem in the document is reported.
         AddHandler vreader.ValidationEventHandler, AddressOf ValidationCallBack
-        Do
-        Loop While vreader.Read()
-        vreader.Close()
+        Try
+            Do
+            Loop While vreader.Read()
+        Catch e As XmlException
+            m_success = False
+            ListaErros.Add(e.Message & Chr(9) & e.LineNumber.ToString() & Chr(9) & e.LinePosition.ToString())
+        Finally
+            vreader.Close()
+        End Try
     End Sub
 
     Private Sub ValidationCallBack(ByVal sender As Object, ByVal args As ValidationEventArgs)
