@@ -386,6 +386,7 @@ Public Class ClasseDataAccess
         Dim ObjResult As Object
         Dim GetCancel As Boolean
         Dim TmpKeyNumber As Integer
+        Dim NRows As Long
         Dim op As String
         Dim ResSeek As Integer
 
@@ -436,6 +437,7 @@ Public Class ClasseDataAccess
                         If Not ObjResult Is Nothing Then
                             Table.ExportToObject(ObjResult, VetFieldsToFetch)
                             InsereObjColecaoResposta(CType(result, Collection), ObjResult)
+                            NRows = NRows + 1
                             RaiseEvent AfterGetData(ObjResult, GetCancel)
                         Else
                             ' Rows already added stay in the collection. The search stops and
@@ -454,7 +456,7 @@ Public Class ClasseDataAccess
 
                     ' An error is reported only when no object was collected. Otherwise the
                     ' end-of-range status is replaced by 0.
-                    RaiseEvent Finish(enumDataAccessOperation.eDAOGetData, False, result, result.Count, IIf(result.Count = 0, ResSeek, 0), GetCancel)
+                    RaiseEvent Finish(enumDataAccessOperation.eDAOGetData, False, result, NRows, IIf(NRows = 0, ResSeek, 0), GetCancel)
                 Else
                     ObjResult = result
                     GetData(ObjResult)
@@ -512,8 +514,8 @@ Public Class ClasseDataAccess
     Public Function GetByObject(ByVal Obj As Object, ByVal GreatOrEqual As Boolean, ByVal result As Object, Optional ByVal KeyNumber As Integer = -1) As Boolean
         Dim i As Integer
         Dim Members As Object
-        ' The fixed arrays hold at most eleven filled members and are trimmed to the real count
-        ' before the search.
+        ' The arrays are sized to the object's members and trimmed to the real count before the
+        ' search.
         Dim ValuesArray(10) As Object
         Dim ValueAtual As Object
         Dim FieldsArray(10) As String
@@ -528,6 +530,8 @@ Public Class ClasseDataAccess
             ' for an empty string or for zero cannot be expressed here. At least one such member
             ' is needed.
             Members = Obj.ObtemMembros()
+            ReDim FieldsArray(UBound(Members))
+            ReDim ValuesArray(UBound(Members))
             For i = 0 To UBound(Members)
                 ValueAtual = CallByName(Obj, Members(i), VbGet)
 
@@ -839,13 +843,13 @@ Public Class ClasseDataAccess
     End Sub
 
     Private Sub UpdateObject(ByVal ClasseORM As IClasseORM, Optional ByVal RowState As DataRowState = DataRowState.Unchanged)
-        ' Any exception raised in this routine is skipped and the next statement runs, including
-        ' one from a BeforeSave, BeforeDelete, AfterSave or Finish handler. The outcome is read
-        ' only from Table.LastError at the end.
-        On Error Resume Next
+        ' Any exception raised in this routine, including one from a BeforeSave, BeforeDelete,
+        ' AfterSave or Finish handler, ends the operation with eErroDAOutrosErros in LastError.
+        On Error GoTo ErroUpdateObject
         Dim Cancel As Boolean
         Dim ObjResult As Object
         Dim KeyIndex As Integer
+        Dim NaoLocalizado As Boolean
 
         Cancel = False
 
@@ -896,10 +900,9 @@ Public Class ClasseDataAccess
 
                     If Table.UniqueFieldIndex <> -1 Then
                         RowsReaded = RowsReaded + 1
-                        ' The key value comes from the table's current record buffer, not from the
-                        ' object. The table must already be positioned on the record to delete,
-                        ' for example by the read that produced the object.
-                        ObjResult = Table.FieldValueByIndex(Table.UniqueFieldIndex)
+                        ' The key value is read from the object, so the record is found by the
+                        ' object's unique field wherever the table was left.
+                        ObjResult = CallByName(ClasseORM, Table.UniqueFieldName, VbGet)
                         KeyIndex = Table.UniqueKeyIndex
                         If KeyIndex <> -1 Then
                             'seta a chave da tabela, para poder excluir,
@@ -909,11 +912,13 @@ Public Class ClasseDataAccess
                         Atualizou = Table.SeekRecord("=", ObjResult) = Ok
                     Else
                         ' A Position of 0 means the record was never located. Nothing is deleted,
-                        ' and the final status is whatever the table last reported.
+                        ' and LastError reports eErroDAOutrosErros.
                         If ClasseORM.Position <> 0 Then
                             RowsReaded = RowsReaded + 1
                             Table.Position = ClasseORM.Position
                             Atualizou = Table.LastError = Ok
+                        Else
+                            NaoLocalizado = True
                         End If
                     End If
                     If Atualizou Then
@@ -935,7 +940,7 @@ Public Class ClasseDataAccess
                     Atualizou = False
 
                     If Table.UniqueFieldIndex <> -1 Then
-                        ' Unlike Delete, the key value is read from the object itself, so an
+                        ' As in Delete, the key value is read from the object itself, so an
                         ' update finds the record by the object's unique field wherever the table
                         ' was left.
                         ObjResult = CallByName(ClasseORM, Table.UniqueFieldName, VbGet)
@@ -971,6 +976,10 @@ Public Class ClasseDataAccess
 
         'status do último erro
         LastError = Table.LastError
+        If NaoLocalizado Then
+            LastError = enumErrosDataAccess.eErroDAOutrosErros
+            LastErrorDescription = "Registro não localizado"
+        End If
 
         'Status da ação
         ClasseORM.LastError = CInt(LastError)
@@ -984,6 +993,12 @@ Public Class ClasseDataAccess
             'para que possa ser reeditado,
             ClasseORM.RowState = DataRowState.Unchanged
         End If
+        Exit Sub
+
+ErroUpdateObject:
+        LastError = enumErrosDataAccess.eErroDAOutrosErros
+        LastErrorDescription = Err.Description
+        ClasseORM.LastError = CInt(LastError)
     End Sub
 
     Private Sub Class_Terminate()
@@ -1041,7 +1056,7 @@ Public Class ClasseDataAccess
         Else
             If GetNextRow(Obj) Then
                 If Not ResultadoGet Is Nothing Then
-                    ResultadoGet.Add(Obj)
+                    InsereObjColecaoResposta(CType(ResultadoGet, Collection), Obj)
                 End If
             Else
                 'Não tem próximo. Sai fora
@@ -1090,8 +1105,10 @@ ByeTimerGet:
         Dim TmpFields(UBound(FIELDS)) As String
         Dim TmpValues(UBound(Values)) As Object
         Dim achou As Boolean
+        Dim Pos As Integer
 
         achou = False
+        Pos = 0
 
         For i As Integer = 1 To TableDef.Indexes.Count
             If TableDef.Indexes.Item(i).KeyNumber = KeyNumber Then
@@ -1101,8 +1118,9 @@ ByeTimerGet:
                 For j As Integer = 1 To TableDef.Indexes.Item(i).FIELDS.Count
                     For k As Integer = 0 To UBound(FIELDS)
                         If UCase(FIELDS(k)) = UCase(TableDef.Indexes.Item(i).FIELDS(j)) Then
-                            TmpFields(j - 1) = FIELDS(k)
-                            TmpValues(j - 1) = Values(k)
+                            TmpFields(Pos) = FIELDS(k)
+                            TmpValues(Pos) = Values(k)
+                            Pos = Pos + 1
                             achou = True
                             Exit For
                         End If
