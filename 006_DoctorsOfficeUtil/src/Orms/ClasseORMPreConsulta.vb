@@ -116,6 +116,8 @@ Public Class ClasseORMPreConsulta
         Me.PosLinha = obj.PosLinha
         Me.PosicaoPreConsultaDia = obj.PosicaoPreConsultaDia
         Me.CodMedico = obj.CodMedico
+        Me.CodLinhaPreCons = obj.CodLinhaPreCons
+        Me.CodPreConsDia = obj.CodPreConsDia
         Me.PreCons = obj.PreCons
     End Sub
 
