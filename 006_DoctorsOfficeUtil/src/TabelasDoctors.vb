@@ -192,9 +192,9 @@ Partial Public Class TabelasDoctors
 
         Dim dataBase As New PribeVio.ListaBtrieveTableInfo
 
-        ' Trims backslashes at both ends and then appends exactly one. For example, "C:\Sys\" and
+        ' Trims trailing backslashes and then appends exactly one. For example, "C:\Sys\" and
         ' "C:\Sys" both become "C:\Sys\".
-        Path = PastaSistema.Trim("\"c) & "\"
+        Path = PastaSistema.TrimEnd("\"c) & "\"
 
         If VetTabelas.Length = 0 Then
             dataBase.Add("PACIENTE", New PribeVio.BtrieveTableInfo(Path & "DADOS\PACIENTE.DAT", Pacientes))
