@@ -30,27 +30,30 @@ Public Class UsuariosBase
 	Public Sub CarregaUsuarios()
 
 		Dim sr As New System.IO.StreamReader(Path)
+		Try
 		Dim Linha As String
 		Dim Temp As Usuario
 		Dim temp2() As String
         Dim temp3() As String
         Dim S1 As String
+        Dim Tam As Integer
 
-        S1 = New String(" ", 50)
+        S1 = New String(" ", 255)
 
 		Linha = sr.ReadLine
-		Do While Linha <> Nothing
+		Do While Linha IsNot Nothing
 			Linha = Crypt(Linha, "PASSWORD")
 
-			If Linha.Chars(0) <> "[" Then
+			If Linha.Length > 0 AndAlso Linha.Chars(0) <> "[" Then
 				temp2 = Linha.Split(",")
 				Temp = New Usuario
 				With Temp
 					.Nome = temp2(0).ToString
 					.Medico = CInt(temp2(2))
 					.SuperUsuario = CInt(temp2(3))
-					If GetPrivateProfileString("Medicos", .Nome, "", S1, 50, "c:\doctors\doctors.ini") > 0 Then
-                        temp3 = S1.Split(",")
+					Tam = GetPrivateProfileString("Medicos", .Nome, "", S1, 255, "c:\doctors\doctors.ini")
+					If Tam > 0 Then
+                        temp3 = S1.Substring(0, Tam).Split(",")
 						.NomeCompleto = temp3(0)
 						.CodMedico = temp3(1)
 						.Sexo = temp3(2)
@@ -62,7 +65,9 @@ Public Class UsuariosBase
 			End If
 			Linha = sr.ReadLine
 		Loop
-		sr.Close()
+		Finally
+			sr.Close()
+		End Try
 
 	End Sub
 
