@@ -15,7 +15,7 @@ Public Class utilPIX
     ''' with "ERRO;", so callers must test for that prefix.
     ''' </summary>
     Public Shared Function GerarStrPIX(Nome_Recebedor As String, TipoChave As eTipoChavePix, _
-                                        ChavePIX_Recebedor As String, Cidade_Recebedor As String, Optional Valor As Single = 0, _
+                                        ChavePIX_Recebedor As String, Cidade_Recebedor As String, Optional Valor As Double = 0, _
                                         Optional Identificacao_Transacao As String = "", _
                                         Optional Descricao_Transacao As String = "") As String
 
@@ -121,13 +121,13 @@ Public Class utilPIX
         End If
 
         If Valor > 0 Then
-            ' The String conversion follows the current culture. The replacements expect a comma
-            ' decimal separator and turn it into the dot the payload carries.
-            Dim Valor_Verificata As String = Valor
+            ' The value is written with two decimals and a comma decimal separator. The replacements
+            ' turn it into the dot the payload carries.
+            Dim Valor_Verificata As String = CDbl(Valor).ToString("0.00", New System.Globalization.NumberFormatInfo() With {.NumberDecimalSeparator = ","})
             Valor_Verificata = Replace(Valor_Verificata, ".", "")
             Valor_Verificata = Replace(Valor_Verificata, ",", ".")
 
-            ' Example: 150 becomes "150.00", and 150.5 becomes "150,5", then "150.5", then
+            ' Example: 150 becomes "150,00", then "150.00", and 150.5 becomes "150,50", then
             ' "150.50".
             If InStr(1, Valor_Verificata, ".") <= 0 Then
                 Valor_Verificata = Valor_Verificata + ".00"
@@ -148,11 +148,11 @@ Public Class utilPIX
             StrPix = Replace(StrPix, "@VL_TRANSAC", "")
         End If
 
-        Tam = Len(Nome_Recebedor)
+        Tam = Len(Trim(Nome_Recebedor))
         StrPix = Replace(StrPix, "@T_RECEBEDOR", Format(Tam, "00"))
         StrPix = Replace(StrPix, "@RECEBEDOR", Trim(Nome_Recebedor))
 
-        Tam = Len(Cidade_Recebedor)
+        Tam = Len(Trim(Cidade_Recebedor))
         StrPix = Replace(StrPix, "@T_CITY", Format(Tam, "00"))
         StrPix = Replace(StrPix, "@CITY", Trim(Cidade_Recebedor))
 
