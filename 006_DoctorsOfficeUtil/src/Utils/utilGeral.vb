@@ -107,7 +107,7 @@ Public Class utilGeral
    Public Shared Function getDataNormalAsString(ByVal data As String) As String
       Dim retorno As String
       Dim dataSomenteNumeros As String = getSomenteNumerosFromString(data)
-      If data.Length = 8 Then
+      If dataSomenteNumeros.Length = 8 Then
          retorno = dataSomenteNumeros.Substring(6, 2) + "/" + dataSomenteNumeros.Substring(4, 2) + "/" + dataSomenteNumeros.Substring(0, 4)
          Return (retorno)
       Else
@@ -121,7 +121,7 @@ Public Class utilGeral
       Dim st As String = ""
       If s.Length >= 11 Then
          st = getSomenteNumerosFromString(s)
-         If s.Length = 11 Then
+         If st.Length = 11 Then
             Try
                st = st.Substring(0, 3) & "." & st.Substring(3, 3) & "." & _
                     st.Substring(6, 3) & "-" & st.Substring(9)
