@@ -127,6 +127,8 @@ Module Program
             ' Salva erros se existirem
             If errors.Count > 0 Then
                 File.WriteAllLines(errFile, errors.ToArray(), System.Text.Encoding.Default)
+            Else
+                File.Delete(errFile)
             End If
         Catch ex As Exception
             WriteSingleError("Erro inesperado ao validar '" & xmlPath & "': " & ex.Message, errFile)
