@@ -71,6 +71,7 @@ Public Class frmPlay
     ''' After the end of the file only restart stays available.
     ''' </summary>
     Private Sub OnPlaybackStopped(sender As Object, e As StoppedEventArgs)
+        If waveOut.PlaybackState = PlaybackState.Playing Then Exit Sub
         tmrPosicao.Enabled = False
         btnIniciar.Enabled = False
         btnPausar.Enabled = False
@@ -187,7 +188,9 @@ Public Class frmPlay
 
         waveOut.Stop()           ' Para o áudio se estiver tocando
         tmrPosicao.Enabled = False
-        volumeHistory.Clear()    ' Limpa o histórico gráfico
+        SyncLock volumeHistory
+            volumeHistory.Clear()    ' Limpa o histórico gráfico
+        End SyncLock
         pnlHistorico.Invalidate()
         lblPosicao.Text = "00:00"
         reader.Position = 0      ' Volta para o início
