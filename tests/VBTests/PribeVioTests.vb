@@ -94,6 +94,12 @@ Public Class PribeVioTests
     Assert.Equal("BRUNO ALVES", T.FieldValue("Nome"))
     Assert.Equal(0, T.Delete())
     Assert.Equal(BtrvTable.cBtrieveErroFimArquivo, T.Seek("=", 2))
+    ' A value that will not convert: nothing is inserted.
+    T.AddNew()
+    T.FieldValue("Codigo") = 9
+    T.FieldValue("Valor") = "muito"
+    Assert.Equal(-1, T.Insert())
+    Assert.Equal(BtrvTable.cBtrieveErroFimArquivo, T.Seek("=", 9))
     ' Range on the key (names as the definition stores them, upper case): 2..4 leaves 3 and 4.
     T.SetRange("CODIGO", 2, 4)
     Lidos.Clear()
@@ -102,6 +108,10 @@ Public Class PribeVioTests
       Lidos.Add(T.FieldValue("Codigo"))
     Loop While T.MoveNext() = 0
     Assert.Equal({3, 4}, Lidos.ToArray())
+    ' Only a maximum, below every record: MoveFirst finds none.
+    T.SetRangeOff()
+    T.SetMaxRange("CODIGO", 0)
+    Assert.Equal(BtrvTable.cBtrieveErroChaveNaoEncontrada, T.MoveFirst())
     T.Close()
   End Sub
 
@@ -208,6 +218,8 @@ Public Class PribeVioTests
     <dbAttribute("Codigo", "Código", True)> Public Property Codigo As Integer
     Public Property Nome As String
     Public Property Medico As Short
+    Public Property Valor As Double
+    Public Property Nascimento As Date
     <dbRelation("Medico", "CodMedico", "MEDICO")> Public Property DadosMedico As MedicoEntidade
   End Class
 
@@ -221,13 +233,17 @@ Public Class PribeVioTests
   Public Sub EntidadeComRelacaoPeloDataLayer()
     Using Cn As BtrvConnection = Conexao()
       DataLayer.Connection = Cn
-      Dim Novo As New PacienteEntidade With {.Codigo = 6, .Nome = "FABIO", .Medico = 1}
+      ' Under pt-BR the decimal is written with a comma.
+      Dim Novo As New PacienteEntidade With {.Codigo = 6, .Nome = "FABIO", .Medico = 1, .Valor = 20.25, .Nascimento = New Date(1980, 5, 10)}
       Novo.Save("PACIENTE")
       Novo.Nome = "FABIO LIMA"
       Novo.Medico = 2
+      Novo.Valor = 30.5
       DataLayer.Update(Novo, "PACIENTE")
       Dim Lido As PacienteEntidade = DataLayer.ExecuteQuery("CODIGO = 6", "PACIENTE", GetType(PacienteEntidade))(0)
       Assert.Equal("FABIO LIMA", Lido.Nome)
+      Assert.Equal(30.5, Lido.Valor)
+      Assert.Equal(New Date(1980, 5, 10), Lido.Nascimento)
       Assert.True(Lido.GetChieldObject("DadosMedico"))
       Assert.Equal("DR DOIS", Lido.DadosMedico.NomeMedico)
     End Using

@@ -41,6 +41,7 @@ Public Class ZenleTroTests
         Dim calc As New ClasseAnalisaExpressao
         Assert.Equal(7.0, CDbl(calc.CalculaValorExpressao("1+2*3")))
         Assert.Equal(9.0, CDbl(calc.CalculaValorExpressao("(1+2)*3")))
+        Assert.Equal(2.0, CDbl(calc.CalculaValorExpressao("5-2-1")))
         AddHandler calc.Identificador, Sub(nome As String, ByRef valor As Object, tipo As ClasseAnalisaExpressao.enumTipoToken)
                                             If nome.ToUpper() = "IDADE" Then valor = 40
                                         End Sub
