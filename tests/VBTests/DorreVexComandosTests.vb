@@ -99,10 +99,13 @@ Public Class DorreVexComandosTests
         Assert.EndsWith(vbLf & "S|1" & vbLf, Texto("SQL", "select TemFoto,FotoFicha from PACIENTE where CodPaciente=3", , "RECEPCAO"))
     End Sub
 
-    ' USUARIO is a table in memory, filled from USUARIOS.INF before it is read
+    ' USUARIO is a table in memory, filled from USUARIOS.INF before it is read; so is a patient's
+    ' list of histories, also with no client logged in (local use)
     <Fact>
     Public Sub Tabela_EmMemoria_NomeInvalido()
         Assert.Contains(vbLf & "Drasouza|Usuarios|Maria Souza|", Texto("TABELA", "USUARIO", , "RECEPCAO"))
+        GetType(DorreVex.Principal).Assembly.GetType("DorreVex.MemoryTableDoctors").GetField("Cliente", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+        Assert.EndsWith(vbLf & Today.ToString("dd/MM/yyyy") & " 00:00:00||Drsilva|1||N" & vbLf, Texto("TABELA", "LISTAHISTORICOSPACIENTE", "1", "RECEPCAO"))
         Assert.Null(Rodar("TABELA", "USUARIO; delete from PACIENTE", , "RECEPCAO"))
         Assert.StartsWith("Nome de tabela inválido", Erro)
     End Sub
