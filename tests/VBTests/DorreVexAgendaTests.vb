@@ -51,6 +51,10 @@ Public Class DorreVexAgendaTests
                      Agenda("AGENDAR_HORARIO", "WEB;x;DRSILVA;" & Dia3 & ";10:00;123.456.789-09;Ana P;11999990001;;ana@exemplo.com;15/03/1980;123456;" & Cod & ";0;1"))
         Dim Row As DataRow = Linha("10:00")
         Assert.Equal({Cod, "ANA PEREIRA", "1", "2"}, {Row("CODAGENDAMENTO").ToString, Row("NOMEPACIENTE").ToString, Row("CODPACIENTE").ToString, Row("CONVENIO").ToString})
+        ' Ana's CPF sent for her child, born on another date: the booking is tied to no patient
+        Dim Cod2 As String = Agenda("RESERVAR_HORARIO", "WEB;x;DRSILVA;" & Dia3 & ";10:30").Split(";"c)(1)
+        Agenda("AGENDAR_HORARIO", "WEB;x;DRSILVA;" & Dia3 & ";10:30;123.456.789-09;Lia Pereira;11999990001;;;20/05/2015;123456;" & Cod2 & ";0;1")
+        Assert.Equal({"LIA PEREIRA", "0"}, {Linha("10:30")("NOMEPACIENTE").ToString, Linha("10:30")("CODPACIENTE").ToString})
 
         Assert.Equal("sucesso;Horário excluído com sucesso", Agenda("EXCLUIR_AGENDAMENTO", "RECEPCAO;x;DRSILVA;" & Dia3 & ";10:00;" & Cod))
         Assert.Null(Linha("10:00"))
@@ -103,6 +107,13 @@ Public Class DorreVexAgendaTests
         Assert.Contains("""Data"":""" & Dia1.ToString("yyyy-MM-dd") & "T00:00:00"",""HorasLivres"":""08:00;", Online)
         Assert.DoesNotContain(Feriado.ToString("yyyy-MM-dd"), Online)
         Assert.Contains("""AgendaNome"":""DRSILVA""", Agenda("GET_AGENDAS_ONLINE_UNICA", "RECEPCAO;x;" & Today.ToString("dd/MM/yyyy") & ";DRSILVA"))
+
+        ' A booking off the grid (14:10) does not take the next slot from the booking made there
+        Agenda("AGENDAR_HORARIO_MEUDOC", "APP;x;DRSILVA;" & Dia3 & ";14:10;;Davi Lima;11999990005;;;;1;0;0;CONSULTA;;")
+        Agenda("AGENDAR_HORARIO_MEUDOC", "APP;x;DRSILVA;" & Dia3 & ";14:30;;Eva Rocha;11999990006;;;;1;0;0;CONSULTA;;")
+        Grade = Agenda("GET_AGENDA_DIA", "X;DRSILVA;" & Dia3 & ";1")
+        Assert.Contains("|14:30|EVA ROCHA|", Grade)
+        Assert.DoesNotContain("|14:30||", Grade)
     End Sub
 
     ' SMS lists of a day (one date or a range), an appointment's data and its confirmation by the
