@@ -189,7 +189,7 @@ Public Module ClinicaExemplo
         Insere(Path.Combine(Dados, "ESTOQUE.DAT"), TabelasDoctors.Estoque, {"CodMaterial", 77, "ProdutoEstoque", "LUVA DE PROCEDIMENTO", "Quantidade", 20, "Unidade", "CX"})
         Insere(Path.Combine(Dados, "FORNECED.DAT"), TabelasDoctors.Fornecedores, {"CodFornecedor", 5, "NomeFornecedor", "DISTRIBUIDORA SAUDE", "Email1", "vendas@exemplo.com"})
         Insere(Path.Combine(Dados, "COTACAO.DAT"), TabelasDoctors.Cotacao,
-            {"IdSeq", 901, "Guid", "COT-901", "DataAbriu", DataBase.ToString("yyyyMMdd"), "UserAbriu", AgendaMedico, "DataLimite", "20991231", "Status", "2"})
+            {"IdSeq", 901, "Guid", "COT-901", "DataAbriu", DataBase.ToString("yyyyMMdd"), "UserAbriu", AgendaMedico, "DataLimite", "20991231", "Status", "1"})
         Insere(Path.Combine(Dados, "COTACAOITENS.DAT"), TabelasDoctors.CotacaoItens,
             {"IdSeq", 902, "Guid", "{ITEM-902}", "CodCotacao", 901, "CodFornecedor", 5, "CodMaterial", 77, "QtdSolicitada", 10, "Unidade", "CX", "CodObsGeral", 502})
 

@@ -25,13 +25,16 @@ Public Class DorreVexTextosTests
     End Sub
 
     ' OBSGERAL GET_OBSGERAL_BYID: the note 501 (RTF) comes back in JSON as text (2), or as RTF (1);
-    ' without the format parameter the exception text comes back and the task is marked as failed.
+    ' without the format parameter the exception text comes back and the task is marked as failed,
+    ' as it is for a format outside 1-4.
     <Fact>
     Public Sub ObsGeral_ObtemNotaComoTexto()
         Dim Nota = Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("OBSGERAL", "GET_OBSGERAL_BYID", "501;2"))
         Assert.Equal("Retorno em trinta dias", Nota("Obs").ToString().Trim())
         Assert.StartsWith("{\rtf1", Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("OBSGERAL", "GET_OBSGERAL_BYID", "501;1"))("Obs").ToString())
         Assert.Contains("IndexOutOfRange", Clinica.ExecutarTexto("OBSGERAL", "GET_OBSGERAL_BYID", "501"))
+        Assert.True(DorreVex.cmdHandlers.cmdObsLembrete.LastEventHadError)
+        Clinica.Executar("OBSGERAL", "GET_OBSGERAL_BYID", "501;9")
         Assert.True(DorreVex.cmdHandlers.cmdObsLembrete.LastEventHadError)
         Assert.Null(Clinica.Executar("OBSGERAL", "GET_OBS"))
     End Sub
@@ -147,8 +150,8 @@ Public Class DorreVexTextosTests
     End Sub
 
     ' ESTOQUE: a supplier's quotation by its item's GUID (header, supplier, items with their note and
-    ' the stock item's name), the supplier's offer and contact data updated; a bad offer, an unknown
-    ' supplier and an unknown code.
+    ' the stock item's name), the supplier's offer and contact data updated; an offer with an unknown
+    ' item, a bad offer, an unknown supplier and an unknown code.
     <Fact>
     Public Sub Estoque_CotacaoOfertaEFornecedor()
         Dim Cotacao = Clinica.ExecutarTexto("ESTOQUE", "COTACAO_GET_BY_GUID", "{ITEM-902}")
@@ -157,6 +160,7 @@ Public Class DorreVexTextosTests
         Assert.Contains("""ListMaterial"":{""77"":""LUVA DE PROCEDIMENTO""}", Cotacao)
         Dim Oferta = "[{""IDSeq"":902,""QtdOfertada"":10,""VlPorUnidade"":2.5,""Frete"":5,""Prazo"":3,""Observacoes"":""Entrega em 3 dias""}]"
         Assert.Equal("sucesso;Oferta feita com sucesso", Clinica.ExecutarTexto("ESTOQUE", "COTACAO_UPDATE_OFERTAS", Oferta))
+        Assert.Equal("erro;Nem todos os produtos foram ser atualizados", Clinica.ExecutarTexto("ESTOQUE", "COTACAO_UPDATE_OFERTAS", Oferta.Replace("}]", "},{""IDSeq"":999,""QtdOfertada"":1}]")))
         Cotacao = Clinica.ExecutarTexto("ESTOQUE", "COTACAO_GET_BY_GUID", "{ITEM-902}")
         Assert.Contains("""ValorFinal"":30.0", Cotacao)
         Assert.Contains("""Observacoes"":""Entrega em 3 dias""", Cotacao)
