@@ -144,6 +144,10 @@ Public Class DorreVexAgendaTests
         Dim Lista As String = Clinica.ExecutarTexto("LISTAESPERA", "LISTA_POR_MEDICO", "RECEPCAO;x;DRSILVA")
         Assert.Contains("|ANA PEREIRA|", Lista)
         Assert.Contains("|15/03/1980|", Lista)
+        ' A pipe inside a text value goes escaped as <PI>, so the row keeps its fields
+        Clinica.Comando("update PACIENTE set Profissao='Professora|Aposentada' where CodPaciente=1")
+        Assert.Contains("|15/03/1980|Professora<PI>Aposentada|", Clinica.ExecutarTexto("LISTAESPERA", "LISTA_POR_MEDICO", "RECEPCAO;x;DRSILVA"))
+        Clinica.Comando("update PACIENTE set Profissao='' where CodPaciente=1")
         Assert.Contains("|BRUNO COSTA|", Clinica.ExecutarTexto("LISTAESPERA", "LISTA_POR_MEDICO", "RECEPCAO;x"))
         Assert.DoesNotContain("ANA PEREIRA", Clinica.ExecutarTexto("LISTAESPERA", "LISTA_POR_MEDICO", "RECEPCAO;x;DRASOUZA"))
         Assert.Equal("Index was outside the bounds of the array.", Clinica.ExecutarTexto("LISTAESPERA", "LISTA_POR_MEDICO", "RECEPCAO"))

@@ -153,6 +153,16 @@ Public Class DorreVexComandosTests
         Assert.Null(Rodar("IMAGEMFICHA_PRINCIPAL", "1"))
         Assert.Null(Rodar("IMAGEMFICHA", ""))
         Assert.Contains(vbLf & "00000301.JPG|", Texto("LISTA_IMAGENS_FICHA", "3"))
+        ' A file whose name breaks the counter format is listed too, and the list goes on
+        Dim Avulsa As String = IO.Path.Combine(Clinica.Pasta, "DADOS", "FOTOS", "3", "000003AB.JPG")
+        IO.File.Copy(IO.Path.Combine(Clinica.Pasta, "DADOS", "FOTOS", "3", "00000301.JPG"), Avulsa)
+        Try
+            Dim Lista As String = Texto("LISTA_IMAGENS_FICHA", "3")
+            Assert.Contains("000003AB.JPG|", Lista)
+            Assert.Contains("00000301.JPG|", Lista)
+        Finally
+            IO.File.Delete(Avulsa)
+        End Try
     End Sub
 
     ' ENVIAR_MENSAGEM_USUARIO takes "A,B" and the text; the message is then B's (Destino), as the
