@@ -29,7 +29,8 @@ Public Class PainelChamadasTests
         Dim html As String = utilArquivos.getHtmlFromTemplate("Template01.html", CfgGlobal.ParamsOficial.DiretorioTemplates)
         frmPainelChamadasMain.ListaChamadas = New List(Of ClasseChamada) From {
             Chamada(1, "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=JOAO LIMA;CONSULTORIO=Sala 1"),
-            Chamada(2, "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=MARIA & FILHA;CONSULTORIO=Sala 3")}
+            Chamada(2, "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=MARIA & FILHA;CONSULTORIO=Sala 3"),
+            Chamada(0, "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=CARLOS;CONSULTORIO=Sala 5;CODESPERA=")}
 
         Dim frm As Object = Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(frmPainelChamadasMain))
         GC.SuppressFinalize(frm)
@@ -40,6 +41,15 @@ Public Class PainelChamadasTests
         Assert.Contains("<b>Sala 3</b>", pagina)
         Assert.Contains(">JOAO LIMA<", pagina)
         Assert.DoesNotContain("[@NOME PACIENTE RECENTE 01]", pagina)
+        Assert.Contains(">CARLOS<", pagina)
+
+        ' A template that places the calls through the slot markers
+        Dim pasta As String = NovaPasta()
+        File.WriteAllText(Path.Combine(pasta, "Slots.html"), "<body>[@slotMacro0][@slotMacro1]</body>")
+        pagina = GetType(frmPainelChamadasMain).GetMethod("FillPanelPaciente", Todos).Invoke(frm, {frmPainelChamadasMain.ListaChamadas, utilArquivos.getHtmlFromTemplate("Slots.html", pasta)})
+        Assert.Contains("<b>MARIA &amp; FILHA</b></span><br/><span class='TextoGuicheAtual TextoGuicheAtualPaciente'><b>Sala 3</b>", pagina)
+        Assert.Contains("<b>JOAO LIMA</b>", pagina)
+        Directory.Delete(pasta, True)
     End Sub
 
     <Fact>
@@ -68,7 +78,8 @@ Public Class PainelChamadasTests
         File.WriteAllText(Path.Combine(clinica, "DADOS", "PaineisNoticias.INI"),
             "[N1]" & vbCrLf & "Paineis=P01,P02" & vbCrLf & "Titulo=Campanha de vacinas" & vbCrLf & "Ativada=true" & vbCrLf &
             "[N2]" & vbCrLf & "Paineis=P01" & vbCrLf & "Titulo=Novo horario" & vbCrLf & "Ativada=true" & vbCrLf &
-            "[N3]" & vbCrLf & "Paineis=P02" & vbCrLf & "Titulo=So no outro painel" & vbCrLf & "Ativada=true" & vbCrLf)
+            "[N3]" & vbCrLf & "Paineis=P02" & vbCrLf & "Titulo=So no outro painel" & vbCrLf & "Ativada=true" & vbCrLf &
+            "[N4]" & vbCrLf & "Paineis=P010" & vbCrLf & "Titulo=So no painel P010" & vbCrLf & "Ativada=true" & vbCrLf)
 
         ' The news service's stand-in is not started: its address answers nothing, the internet check fails.
         Dim paginas As String() = PaginasDoPainel(clinica, "troca", "troca").Select(AddressOf TitulosDasNoticias).ToArray
@@ -153,6 +164,8 @@ Public Class PainelChamadasTests
         Assert.DoesNotContain("color:#FF0000", paginas(2))
         Assert.Contains(".NewsTitulo{color:#FF0000;}", paginas(3))
         Assert.Contains(".quadroLimitadorPacAtual{background-color:#008000;}", paginas(3))
+        Assert.DoesNotContain("[@", paginas(3))
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(paginas(3), "url\('assets/bgs/'\)").Count)
         Assert.Equal({"S", "S"}, LidasDaEstacao(clinica))
         Directory.Delete(clinica, True)
     End Sub
@@ -161,13 +174,16 @@ Public Class PainelChamadasTests
     Public Sub OpcoesRefreshMostraDeNovoAPaginaComAsChamadas()
         Dim clinica As String = ClinicaComMensagens(
             "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=ANA PEREIRA;CONSULTORIO=Consultorio 2",
-            "TIPO=PAINEL_CONFIG_VISUAL;ANIMAR=false;SOM=false;SALVAR=false;FontColorTituloNews=#FF0000")
+            "TIPO=PAINEL_CONFIG_VISUAL;ANIMAR=false;SOM=false;SALVAR=false;FontColorTituloNews=#FF0000,CaminhoLogo=outro.png")
 
         Dim paginas As String() = PaginasDoPainel(clinica, "chamadas", "chamadas", "Refresh")
 
         ' The look a config message previews lasts until the page is refreshed from the template.
         Assert.Contains("color:#FF0000", paginas(2))
+        Assert.Contains("<img src=""outro.png""", paginas(2))
         Assert.DoesNotContain("color:#FF0000", paginas(3))
+        Assert.DoesNotContain("outro.png", paginas(3))
+        Assert.DoesNotContain("[@", paginas(3))
         Assert.Contains("<customcss />", paginas(3))
         Assert.Contains("<b>ANA PEREIRA</b>", paginas(3))
         Directory.Delete(clinica, True)
