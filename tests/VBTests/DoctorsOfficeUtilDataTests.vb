@@ -44,6 +44,18 @@ Public Class DoctorsOfficeUtilDataTests
         Assert.True(da.GetAll(Todas))
         Assert.Equal({1}, Todas.Cast(Of ClasseORMMensagens).Select(Function(m) m.IDSeq))
         da.CloseTable()
+
+        ' A table with a unique field (ESPERA, IDSeq): the first of the rows read is the one deleted
+        Dim Fila As New ClasseDataAccess
+        AddHandler Fila.CreateNewObject, Sub(ByRef Obj As Object) Obj = New ClasseORMEspera
+        Assert.True(Fila.Init(TabelasDoctors.enumTabelasDoctors.Espera), Fila.LastErrorDescription)
+        Dim Espera As New Collection
+        Assert.True(Fila.GetAll(Espera))
+        Assert.True(Fila.Delete(Espera(1)))
+        Espera = New Collection
+        Assert.True(Fila.GetAll(Espera))
+        Assert.Equal({2}, Espera.Cast(Of ClasseORMEspera).Select(Function(m) m.IDSeq))
+        Fila.CloseTable()
         IO.Directory.Delete(Pasta, True)
     End Sub
 

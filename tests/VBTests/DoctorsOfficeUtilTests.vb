@@ -19,6 +19,9 @@ Public Class DoctorsOfficeUtilTests
         Dim pix = utilPIX.GerarStrPIX("CLINICA TESTE", utilPIX.eTipoChavePix.eChaveCPF, "12345678909", "SAO PAULO", 150.5, "ABC123")
         Assert.Equal("00020126330014br.gov.bcb.pix0111123456789095204000053039865406150.505802BR5913CLINICA TESTE6009SAO PAULO62100506ABC12363049CFC", pix)
         Assert.StartsWith("ERRO;", utilPIX.GerarStrPIX("CLINICA TESTE", utilPIX.eTipoChavePix.eChaveCPF, "123", "SAO PAULO"))
+        ' A dot decimal separator in the culture, and cents on an amount above 131072
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Assert.Contains("5409150000.01", utilPIX.GerarStrPIX("CLINICA TESTE", utilPIX.eTipoChavePix.eChaveCPF, "12345678909", "SAO PAULO", 150000.01, "ABC123"))
     End Sub
 
     <Fact>

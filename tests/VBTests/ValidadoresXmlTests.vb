@@ -27,8 +27,10 @@ Public Class ValidadoresXmlTests
     <Fact>
     Public Sub ValidarXML_WritesErrOnlyBesideTheInvalidXml()
         Dim d = Pastas()
+        File.WriteAllText(Path.Combine(d(2), "quebrado.xml"), "<guia xmlns=""http://www.ans.gov.br/padroes/tiss/schemas""><numero>12</numero>")
         Rodar(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ValidarXML.exe"), d(0), d(1), d(2), "3_02_00")
         Assert.False(File.Exists(Path.Combine(d(2), "ok.ERR")))
+        Assert.True(File.Exists(Path.Combine(d(2), "quebrado.ERR")))
         Dim erros = File.ReadAllText(Path.Combine(d(2), "ruim.ERR"))
         Assert.Contains("numero", erros)
         Assert.Contains("paciente", erros)
@@ -41,6 +43,10 @@ Public Class ValidadoresXmlTests
         Rodar(exe, d(0), d(1), d(2))
         Assert.False(File.Exists(Path.Combine(d(2), "ok.ERR")))
         Assert.Contains("numero", File.ReadAllText(Path.Combine(d(2), "ruim.ERR")))
+        ' Fixed and validated again: its old error file goes
+        File.Copy(Path.Combine(d(2), "ok.xml"), Path.Combine(d(2), "ruim.xml"), True)
+        Rodar(exe, d(0), d(1), d(2))
+        Assert.False(File.Exists(Path.Combine(d(2), "ruim.ERR")))
         Rodar(exe, d(0), Path.Combine(d(0), "semxsd"), d(2))
         Assert.Contains("Pasta de XSD", File.ReadAllText(Path.Combine(d(0), "VALIDACAO.ERR")))
         File.Delete(Path.Combine(d(0), "VALIDACAO.ERR"))
