@@ -82,7 +82,7 @@ Public Class DorreVexTextosTests
 
     ' RECEITA: the drugs as JSON (description from RTF) and as a table, one drug, the header file,
     ' the portal's list type written and read, the prescription settings and the RCE texts as HTML;
-    ' a missing parameter, an unknown drug and an unknown code.
+    ' a bad patient code for the RCE, a missing parameter, an unknown drug and an unknown code.
     <Fact>
     Public Sub Receita_MedicamentosCabecalhoConfiguracaoERce()
         Dim Todos = Clinica.ExecutarTexto("RECEITA", "GET_ALL_MEDICAMENTOS", "0;DRSILVA;DRSILVA")
@@ -96,6 +96,7 @@ Public Class DorreVexTextosTests
         Assert.StartsWith(";;S;;S;;;Municipio=;DataLocal=", Clinica.ExecutarTexto("RECEITA", "GET_CONFIG_RECEITA", "DRSILVA"))
         Dim Rce = Clinica.ExecutarTexto("RECEITA", "GET_RCE", "DRSILVA;1")
         Assert.Matches("<p>Receita de controle especial</p>[\s\S]*§§[\s\S]*<p>Segunda via</p>", Rce)
+        Assert.StartsWith("erro; ", Clinica.ExecutarTexto("RECEITA", "GET_RCE", "DRSILVA;x"))
         Assert.StartsWith("erro; Exception no comando SET_TIPO_LISTA_REMEDIO", Clinica.ExecutarTexto("RECEITA", "SET_TIPO_LISTA_REMEDIO", "DRSILVA"))
         Assert.True(DorreVex.cmdHandlers.cmdReceita.LastEventHadError)
         Assert.Equal("", Clinica.ExecutarTexto("RECEITA", "GET_MEDICAMENTO", "999;DRSILVA;DRSILVA"))
