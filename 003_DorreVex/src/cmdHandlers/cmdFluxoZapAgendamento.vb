@@ -2389,9 +2389,12 @@ Public Class cmdFluxoZapAgendamento
                 If dbFluxoZap.LastError = 3 Then
                     If AbreArquivos() Then
                         ormFluxoZap = New ClasseORMFluxoZap
+                        achou = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", filtroFone, "", 0)
+                        Do While achou = True
+                            dbFluxoZap.Delete(ormFluxoZap)
+                            achou = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", filtroFone, "", 0)
+                        Loop
                     End If
-
-                    ApagaDadosFluxoByFone(Fone)
 
                 End If
 
