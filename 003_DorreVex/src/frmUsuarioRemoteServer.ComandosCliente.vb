@@ -139,20 +139,20 @@ Partial Public Class frmUsuarioRemoteServer
         Campos = Campos.ToUpper
         If Campos = "*" Then
             Campos = "PACIENTE.*,@CAMPOS_GUIA@,NOMECONVENIO,OBSERVACAO,LEMBRETE"
-            If Globals.VersaoDoctors >= "6" Then
+            If Val(Globals.VersaoDoctors) >= 6 Then
                 Campos = Campos.Replace("@CAMPOS_GUIA@", "NomeSegurado,Matricula,Validade,Documento,CPF,Email,AlteracaoPaciente,Plano,CartaoNacionalSaude,ProfissaoPai,ProfissaoMae,PaiPaciente,IndicacaoPaciente,MaePaciente,ParentesCoIndicacao,FoneAdicional2,TipoFoneAdicional2,ZapFone1,ZapFone2,ZapFone3,FoneSMS,OperadoraFone1,OperadoraFone2,OperadoraFone3,NomeSocial")
             Else
                 Campos = Campos.Replace("@CAMPOS_GUIA@", "MATRICULA,EMAIL,CPF,Documento,Validade,AlteracaoPaciente,Plano,NomeSegurado")
             End If
 
-            If Globals.VersaoDoctors >= "6" Then
+            If Val(Globals.VersaoDoctors) >= 6 Then
                 Join = "Join GUIA on PACIENTE.CODPACIENTE=GUIA.CODPACIENTE "
             Else
                 Join = "Join GUIAOLD on PACIENTE.CODPACIENTE=GUIAOLD.CODPACIENTE "
             End If
             Join += "Join CONVENIO on PACIENTE.CODCONVENIO=CONVENIO.CODCONVENIO "
             Join += "Join OBSPACIENTE on PACIENTE.CODPACIENTE=OBSPACIENTE.CODPACIENTE "
-            If Globals.VersaoDoctors >= "5" Then
+            If Val(Globals.VersaoDoctors) >= 5 Then
                 Join += "Join LEMBRETE on PACIENTE.CODPACIENTE=LEMBRETE.CODPACIENTE"
             Else
                 Join += "Join LEMBRETEOLD on PACIENTE.CODPACIENTE=LEMBRETEOLD.CODPACIENTE"
@@ -160,7 +160,7 @@ Partial Public Class frmUsuarioRemoteServer
 
         Else
             If (Campos.IndexOf("EMAIL") <> -1) Or (Campos.IndexOf("CPF") <> -1) Or (Campos.IndexOf("MATRICULA") <> -1) Then
-                If Globals.VersaoDoctors > "5" Then
+                If Val(Globals.VersaoDoctors) > 5 Then
                     Join = "Join GUIA on PACIENTE.CODPACIENTE=GUIA.CODPACIENTE"
                 Else
                     Join = "Join GUIAOLD on PACIENTE.CODPACIENTE=GUIAOLD.CODPACIENTE"
@@ -173,7 +173,7 @@ Partial Public Class frmUsuarioRemoteServer
                 Join += IIf(Join <> "", " ", "") + "Join OBSPACIENTE on PACIENTE.CODPACIENTE=OBSPACIENTE.CODPACIENTE"
             End If
             If Campos.IndexOf("LEMBRETE") <> -1 Then
-                If Globals.VersaoDoctors >= "5" Then
+                If Val(Globals.VersaoDoctors) >= 5 Then
                     Join += IIf(Join <> "", " ", "") + "Join LEMBRETE on PACIENTE.CODPACIENTE=LEMBRETE.CODPACIENTE"
                 Else
                     Join += IIf(Join <> "", " ", "") + "Join LEMBRETEOLD on PACIENTE.CODPACIENTE=LEMBRETEOLD.CODPACIENTE"
@@ -227,7 +227,7 @@ Partial Public Class frmUsuarioRemoteServer
 
     Private Function EliminarMensagemUsuario(ByVal Usuario As String, ByVal DataMensagem As String, ByVal HoraMensagem As String) As Byte()
         Dim cmd As BtrvCommand
-        Dim TabelaMensagem As String = IIf(Globals.VersaoDoctors < "6", "MENSAGEMOLD", "MENSAGEM")
+        Dim TabelaMensagem As String = IIf(Val(Globals.VersaoDoctors) < 6, "MENSAGEMOLD", "MENSAGEM")
 
         If (DataMensagem <> "") And (HoraMensagem <> "") Then
             cmd = New BtrvCommand("delete from " + TabelaMensagem + " where Destino='" + Replace(Usuario.ToUpper, "'", "''") + "' and DataEnvio='" + Replace(DataMensagem, "'", "''") + "' and HoraEnvio='" + Replace(HoraMensagem, "'", "''") + "'", Cn)

@@ -321,7 +321,7 @@ Partial Public Class frmUsuarioRemoteServer
             Case "OBTER_ELIMINAR_MENSAGENS_USUARIO"
                 Dim sql As String : sql = "SELECT Destino,TipoDestino,Origem,DataEnvio,HoraEnvio,Mensagem FROM @NOMETABELA@ WHERE Destino='@DESTINO@'"
                 Dim res() As Byte
-                If VersaoDoctors < "6" Then
+                If Val(VersaoDoctors) < 6 Then
                     res = ExecutaSQL(sql.Replace("@NOMETABELA@", "MENSAGEMOLD").Replace("@DESTINO@", Tarefa.Comando.ToUpper.Replace("'", "''")), Linhas, Tamanho)
                 Else
                     res = ExecutaSQL(sql.Replace("@NOMETABELA@", "MENSAGEM").Replace("@DESTINO@", Tarefa.Comando.ToUpper.Replace("'", "''")), Linhas, Tamanho)

@@ -157,7 +157,7 @@ Partial Public Class frmUsuarioRemoteServer
         Mensagem = "'" & Mensagem.Replace("'", """") & "'"
 
         Dim Comand As BtrvCommand
-        If VersaoDoctors < "6" Then
+        If Val(VersaoDoctors) < 6 Then
             Dim Campos As String
             Campos = Remetente & "," & Modo & "," & Destinatario & "," & Hora & ",''," & Data & ",'N','N','N',0," & Prioridade & ",'','','','N'," & "''," & Mensagem
             Comand = New BtrvCommand("INSERT INTO MENSAGEMOLD VALUES (" & Campos & ")", Cn)

@@ -72,7 +72,7 @@ Partial Public Class frmUsuarioRemoteServer
                 AnotacaoExtra = errPesquisa
                 AnotacaoExtraParaDebug = AnotacaoExtra
 
-                If Globals.VersaoDoctors < "6" Then
+                If Val(Globals.VersaoDoctors) < 6 Then
                     AnotacaoExtraParaDebug = AnotacaoExtraParaDebug & "|Versão Doctors (" & Globals.VersaoDoctors.Trim() & ") é incompatível com serviço Pesquisa. Necessário versão 6 ou superior. Tarefa foi desativada."
                     Globals.PesquisaDesativado = True
                     Exit Try

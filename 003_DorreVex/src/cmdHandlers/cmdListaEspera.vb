@@ -69,7 +69,7 @@ Public Class cmdListaEspera
             Dim strSQLEsperaPaciNaoCadastrado = "select CodPaciente, Nome, DtNascimento, AnoNascimento, MesDiaNascimento, Profissao from paciente where codpaciente=@codpaci"
             Dim mDS As New DataSet
             Dim mDT As New DataTable
-            If Globals.VersaoDoctors < "6" Then
+            If Val(Globals.VersaoDoctors) < 6 Then
                 strSQLEspera = SQLEsperaDoDiaOLD
                 If CodigoMedico <> "" Then strSQLEspera = strSQLEspera & " and ESPERAOLD.Medico='" & CodigoMedico.ToUpper & "'"
             Else
@@ -94,7 +94,7 @@ Public Class cmdListaEspera
                     For Each mRow As DataRow In mDT.Rows
                         Try
                             Dim strDataRegistro As String = mRow("DATA").ToString
-                            If Globals.VersaoDoctors < "6" Then strDataRegistro = strDataRegistro.Substring(6, 4) & strDataRegistro.Substring(3, 2) & strDataRegistro.Substring(0, 2)
+                            If Val(Globals.VersaoDoctors) < 6 Then strDataRegistro = strDataRegistro.Substring(6, 4) & strDataRegistro.Substring(3, 2) & strDataRegistro.Substring(0, 2)
                             Dim DataRegistro As New DateTime(Convert.ToInt32(strDataRegistro.Substring(0, 4)),
                                                           Convert.ToInt32(strDataRegistro.Substring(4, 2)),
                                                           Convert.ToInt32(strDataRegistro.Substring(6, 2)),
