@@ -77,7 +77,7 @@ Public Class utilPIX
                 End If
             Case eTipoChavePix.eChaveEmail
                 If Len(ChavePIX_Recebedor) > 5 And InStr(1, ChavePIX_Recebedor, "@") > 0 Then
-                    Tam = Len(ChavePIX_Recebedor)
+                    Tam = Len(Trim(ChavePIX_Recebedor))
                 Else
                     Tam = 0
                     ErroMsg = "CHAVE INVALIDA"
@@ -96,6 +96,7 @@ Public Class utilPIX
         StrPix = Replace(StrPix, "@T_MAI_KEY", Format(Tam, "00"))
         StrPix = Replace(StrPix, "@KEY_PIX", Trim(ChavePIX_Recebedor))
 
+        Descricao_Transacao = Trim(Descricao_Transacao)
         If Descricao_Transacao <> "" Then
             ' Lengths are written with two digits, so the outer field cannot exceed 99.
             If Len(Descricao_Transacao) + Tam + 26 > 99 Then
@@ -158,6 +159,7 @@ Public Class utilPIX
 
         ' The reference is cut to 25 characters. The enclosing field's length adds 4 for the inner
         ' "05NN" header. Example: "ABC123" gives "6210" followed by "0506ABC123".
+        Identificacao_Transacao = Trim(Identificacao_Transacao)
         If Identificacao_Transacao <> "" Then
             If Len(Identificacao_Transacao) > 25 Then
                 Identificacao_Transacao = Left(Identificacao_Transacao, 25)
