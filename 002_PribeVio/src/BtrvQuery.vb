@@ -596,7 +596,7 @@ Public Class BtrvQuery
             ' Copiando todos os campos das tabelas envolvidas nestes casos
             Dim Retorno As New SQLFieldCollection
             For I As Integer = 0 To ListFields.Count - 1
-                If ListFields(I).FieldName.IndexOf("*") <> -1 Then
+                If ListFields(I).FieldName = "*" OrElse ListFields(I).FieldName.EndsWith(".*") Then
                     ' Determinando tabela caso exista campos com "tabela.*"
                     PosPonto = ListFields(I).FieldName.IndexOf(".")
                     If PosPonto <> -1 Then
@@ -664,6 +664,10 @@ Public Class BtrvQuery
                                 mvarErrorMessage = "Parametro '" & ListFields.Item(J).Parameter & "' não é um campo válido da tabela '" & ListTables(0).ToString & "'."
                                 Return False
                             End If
+                        ElseIf NomeCampoPesq = "COUNT" Then
+                            ' COUNT(*) has no field to take its type from.
+                            ListFields.Item(J).FieldType = GetType(Integer)
+                            ListFields.Item(J).BtrieveFieldType = TBtrieveFieldType.TInt32
                         End If
                     End If
                 Next
