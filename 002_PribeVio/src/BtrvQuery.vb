@@ -677,7 +677,7 @@ Public Class BtrvQuery
 
             ' Validando Campos
             ' 1. Verifica se é texto, função ou número
-            If "(+-*/".IndexOf(ListFields(I).FieldName) <> -1 Or ListFields(I).FieldName.Substring(0, 1) = "'" Then
+            If ListFields(I).FieldName.IndexOfAny("(+-*/".ToCharArray) <> -1 Or ListFields(I).FieldName.Substring(0, 1) = "'" Then
                 ListFields(I).IsCalculated = True
             ElseIf InternalFunctions(ListFields(I).FieldName) <> Nothing Then
                 ListFields(I).IsCalculated = True
