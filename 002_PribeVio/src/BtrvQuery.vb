@@ -679,7 +679,7 @@ Public Class BtrvQuery
             ' 1. Verifica se é texto, função ou número
             If ListFields(I).FieldName.IndexOfAny("(+-*/".ToCharArray) <> -1 Or ListFields(I).FieldName.Substring(0, 1) = "'" Then
                 ListFields(I).IsCalculated = True
-            ElseIf InternalFunctions(ListFields(I).FieldName) <> Nothing Then
+            ElseIf InternalFunctions.ContainsKey(ListFields(I).FieldName) Then
                 ListFields(I).IsCalculated = True
             Else
                 Encontrado = False
