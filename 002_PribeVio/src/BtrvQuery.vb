@@ -986,6 +986,8 @@ Public Class BtrvQuery
                     ' IN always counts as a constant, so its right side is never looked up as a
                     ' field.
                     .IsConstantExp2 = True
+                Else
+                    .IsConstantExp2 = False
                 End If
                 .Exp2 = sExp2.ToString.Trim("'")
                 '  Criando ListaValores caso exista operador IN
