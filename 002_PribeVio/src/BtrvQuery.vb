@@ -1083,7 +1083,7 @@ Public Class BtrvQuery
     ''' <summary>
     ''' Collects main-table fields compared with a constant by a compatible operator, and returns
     ''' the number of a key built from them, or -1. A field counts when it is unqualified, qualified
-    ''' with the main table's name, or qualified with an alias of it. "=" accepts =, &gt;= and &lt;=
+    ''' with the main table's name, or qualified with an alias of it. "=" accepts = and &gt;=
     ''' criteria, "&gt;=" and "&lt;=" also accept "=", and "&gt;" and "&lt;" accept only themselves.
     ''' Each field is taken once, in WHERE order, and VetValores receives the matching constants at
     ''' the same positions.
@@ -1124,7 +1124,6 @@ Public Class BtrvQuery
             If VetCriterios(I).Op = Operador OrElse
                (Operador = Operadores.opMaiorIgual AndAlso VetCriterios(I).Op = Operadores.opIgual) OrElse
                (Operador = Operadores.opIgual AndAlso VetCriterios(I).Op = Operadores.opMaiorIgual) OrElse
-               (Operador = Operadores.opIgual AndAlso VetCriterios(I).Op = Operadores.opMenorIgual) OrElse
                (Operador = Operadores.opMenorIgual AndAlso VetCriterios(I).Op = Operadores.opIgual) Then
 
                 If VetCriterios(I).IsConstantExp1 = False AndAlso
