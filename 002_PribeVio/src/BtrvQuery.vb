@@ -2195,12 +2195,12 @@ Loop1:
     Private Function ExecutaSelectFuncaoAgregada(ByVal Row() As Object) As Boolean
         ' Static Resp makes this a two-call cycle per instance. The first call scans every
         ' matching main-table record and returns one row; the next call returns False and resets
-        ' the flag, so the following statement scans again. Criteria are checked with the main
-        ' table's index.
+        ' the flag. A new ExecuteSQL (NewQuery set) scans again even when that call never came, as
+        ' after ExecuteScalar. Criteria are checked with the main table's index.
         Static Resp As Boolean = False
         Dim I As Integer, IndexParen As Integer, NomeCampo As String, BtrvTmp As IBtrvTable
         '   Verifica se já encontrou todos os dados na primeira iteração
-        If Resp Then
+        If Resp AndAlso Not NewQuery Then
             '   Resultado é uma linha com todos os valores
             Resp = False
             Return False
