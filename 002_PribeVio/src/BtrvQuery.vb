@@ -2415,9 +2415,11 @@ Loop1:
     ''' right, with no operator precedence and no grouping, because OtimizaCriterios has already
     ''' dropped the parentheses. For A = 1 OR B = 2 AND C = 3 the result is ((A = 1) Or (B = 2)) And
     ''' (C = 3). A criterion whose first operand belongs to another table is skipped: it sets Resp
-    ''' to True and takes no part in the AND/OR chain.
+    ''' to True and takes no part in the AND/OR chain. The chain of this table's own criteria is
+    ''' returned, True when it has none.
     ''' </summary>
     Private Function AvaliaExpressaoLogica(ByVal TableIndex As Integer) As Boolean
+        RespAnterior = True
         For I = 0 To NCriterios - 1
             ' Retornar true caso a expressão ja tenha sido processada (não trata o <Tabela2.Campo> = nulo
             If VetCriterios(I).Exp1TableIndex <> TableIndex Then
@@ -2523,7 +2525,7 @@ Loop1:
                 RespAnterior = Resp
             End If
         Next
-        Return Resp
+        Return RespAnterior
     End Function
 
     ''' <summary>
