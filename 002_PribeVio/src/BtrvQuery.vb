@@ -2150,14 +2150,15 @@ Loop1:
             '   Linha de saída contém o mesmo conjunto de campos da Primeira tabela, depois da segunda tabela 
             If MostrarTodosCampos Then
                 ' With "*", the row holds every field of the first table, then every field of the
-                ' next, in ListTables order. Row must have room for all of them, and a field whose
-                ' read throws becomes Nothing.
+                ' next, in ListTables order, as far as Row has room (a filled table has columns for
+                ' the first table only). A field whose read throws becomes Nothing.
                 Dim idx As Integer = 0
                 For I As Integer = 0 To ListTables.Count - 1
                     Dim IdxTmp As Integer = Tables.Find(ListTables(I))
                     For J = 0 To Tables.Item(IdxTmp).FieldCount - 1
+                        If idx > Row.Length - 1 Then Exit For
                         Try
-                            Row(idx) = Tables(I).FieldValue(J)
+                            Row(idx) = Tables(IdxTmp).FieldValue(J)
                         Catch ex As Exception
                             Row(idx) = Nothing
                         End Try
