@@ -2668,7 +2668,7 @@ Loop1:
                         Valor = Tables(VetNomeTabelaCampo(0)).FieldValue(VetNomeTabelaCampo(1))
                     Else
                         For I As Integer = 0 To ListTables.Count - 1
-                            If CType(Tables(ListTables(I).ToString), BtrvTable).IsField(Variavel) Then
+                            If Tables(ListTables(I).ToString).IsField(Variavel) Then
                                 Valor = Tables(ListTables(I).ToString).FieldValue(Variavel)
                                 Exit Sub
                             End If
