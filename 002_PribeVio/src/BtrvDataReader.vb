@@ -174,10 +174,10 @@ Public Class BtrvDataReader
 
 
     Public Function GetValues(ByVal values() As Object) As Integer Implements System.Data.IDataRecord.GetValues
-        ' Copies the shorter of the two lengths. With 4 slots in Rows and 10 in values, 4 are
-        ' copied, and values.Length, 10, is returned.
+        ' Copies the shorter of the two lengths and returns that count. With 4 slots in Rows and
+        ' 10 in values, 4 are copied and 4 is returned.
         Array.Copy(Me.Rows, values, IIf(Rows.Length < values.Length, Rows.Length, values.Length))
-        Return values.Length
+        Return IIf(Rows.Length < values.Length, Rows.Length, values.Length)
     End Function
 
 
