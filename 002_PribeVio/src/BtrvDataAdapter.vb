@@ -11,7 +11,7 @@ Public Class BtrvDataAdapter
 
     ''' <summary>
     ''' Set only by the constructors that take command text. With the other constructors it stays
-    ''' Nothing, so the select command must already hold a query before Fill or FillSchema.
+    ''' Nothing; Fill and FillSchema take the query from the select command's own connection.
     ''' </summary>
     Private m_Connection As BtrvConnection
 
@@ -57,7 +57,7 @@ Public Class BtrvDataAdapter
     Public Function Fill(ByVal dataSet As System.Data.DataSet) As Integer Implements System.Data.IDataAdapter.Fill
         ' The connection's query is borrowed only if the command has none. If there is still none,
         ' nothing is read and the counts from the previous Fill are returned.
-        If mvarSelectCommand.SQL Is Nothing Then mvarSelectCommand.sql = m_Connection.SQL
+        If mvarSelectCommand.SQL Is Nothing AndAlso mvarSelectCommand.Connection IsNot Nothing Then mvarSelectCommand.SQL = CType(mvarSelectCommand.Connection, BtrvConnection).SQL
         If mvarSelectCommand.SQL IsNot Nothing Then
             mvarSelectCommand.SQL.Fill(mvarSelectCommand.CommandText, dataSet)
             mvarRowsAffected = mvarSelectCommand.SQL.RowsAffected
@@ -69,7 +69,7 @@ Public Class BtrvDataAdapter
     End Function
 
     Public Function Fill(ByVal dataSet As System.Data.DataSet, ByVal srcTable As String) As Integer
-        If mvarSelectCommand.SQL Is Nothing Then mvarSelectCommand.sql = m_Connection.SQL
+        If mvarSelectCommand.SQL Is Nothing AndAlso mvarSelectCommand.Connection IsNot Nothing Then mvarSelectCommand.SQL = CType(mvarSelectCommand.Connection, BtrvConnection).SQL
         If mvarSelectCommand.SQL IsNot Nothing Then
             mvarSelectCommand.SQL.Fill(mvarSelectCommand.CommandText, dataSet, srcTable)
             mvarRowsAffected = mvarSelectCommand.SQL.RowsAffected
@@ -79,7 +79,7 @@ Public Class BtrvDataAdapter
     End Function
 
     Public Function Fill(ByVal dt As DataTable) As Integer
-        If mvarSelectCommand.SQL Is Nothing Then mvarSelectCommand.Sql = m_Connection.SQL
+        If mvarSelectCommand.SQL Is Nothing AndAlso mvarSelectCommand.Connection IsNot Nothing Then mvarSelectCommand.SQL = CType(mvarSelectCommand.Connection, BtrvConnection).SQL
         If mvarSelectCommand.SQL IsNot Nothing Then
             mvarSelectCommand.SQL.Fill(mvarSelectCommand.CommandText, dt)
             mvarRowsAffected = mvarSelectCommand.SQL.RowsAffected
@@ -89,7 +89,7 @@ Public Class BtrvDataAdapter
     End Function
 
     Public Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType) As DataTable() Implements System.Data.IDataAdapter.FillSchema
-        If mvarSelectCommand.SQL Is Nothing Then mvarSelectCommand.Sql = m_Connection.SQL
+        If mvarSelectCommand.SQL Is Nothing AndAlso mvarSelectCommand.Connection IsNot Nothing Then mvarSelectCommand.SQL = CType(mvarSelectCommand.Connection, BtrvConnection).SQL
         If mvarSelectCommand.SQL IsNot Nothing Then
             ' The schema is written into dataSet. Read it from dataSet.Tables, since no array of
             ' tables is returned.
