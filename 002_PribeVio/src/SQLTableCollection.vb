@@ -66,6 +66,8 @@ Public Class SQLTableCollection
             End If
         End Get
         Set(ByVal Value As PribeVio.IBtrvTable)
+            ' An unregistered name would give Nothing, read as slot 0, overwriting the first table.
+            If Names.Item(TableName.ToUpper) Is Nothing Then Throw New ArgumentException("Tabela não registrada: " & TableName, "TableName")
             Tables(CInt(Names.Item(TableName.ToUpper))) = Value
         End Set
     End Property
