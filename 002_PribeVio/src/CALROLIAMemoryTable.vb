@@ -306,7 +306,7 @@ Public Class CALROLIAMemoryTable
 
     ''' <summary>
     ''' Requested names are joined up to the first empty one and compared with each index's joined
-    ''' field names. Stored names are upper-case and the comparison is case-sensitive. Example:
+    ''' field names. Stored names are upper-case, and requested ones are upper-cased. Example:
     ''' index (CODIGO, NOME) gives "CODIGONOME", and a request for CODIGO alone is a prefix match.
     ''' With no names, every index is a prefix match.
     ''' </summary>
@@ -321,7 +321,7 @@ Public Class CALROLIAMemoryTable
             Dim fDesejado As String = ""
             For pos = 0 To FieldName.Length - 1
                 If FieldName(pos) <> "" Then
-                    fDesejado += FieldName(pos)
+                    fDesejado += CStr(FieldName(pos)).ToUpper
                 Else
                     Exit For
                 End If
