@@ -494,6 +494,7 @@ Public Class CALROLIAMemoryTable
             ' VetValues must be at least as long as VetField.
             str += "[" & VetField(I) & "]" & IIf(Inclusive, ">=", ">") & s & IIf(I < VetField.Length - 1, " AND ", "")
         Next
+        RangeMin = str
     End Sub
     Public Sub SetMinRangeCompositeKey(ByVal Fields As String, ByVal Inclusive As Boolean, ByVal ParamArray Values() As Object) Implements IBtrvTable.SetMinRangeCompositeKey
         ' Spaces around commas stay part of the field names.
