@@ -313,7 +313,7 @@ Public Class BtrvTable
     mvarRecordSize = BufferLength
 
     If Not Me.ListaOrdenada Is Nothing Then
-      Me.PosicaoLista = Me.ListaOrdenada.Count - 1
+      Me.PosicaoLista = 0
     Else
       If Not RangeMin Then
         mvarLastError = BtrCall(B_GET_FIRST, PBlock, Buffer, mvarRecordSize, KeyBuffer, 255, mvarIndexNumber)
