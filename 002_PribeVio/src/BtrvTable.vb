@@ -527,12 +527,13 @@ Public Class BtrvTable
         If CheckRange() Then
           strKey = ""
           For i = 0 To vetFields.Length - 1
-            ' The position is appended after each field value, which keeps keys unique;
-            ' SortedDictionary.Add throws on a duplicate. Example: Codigo 7 and Data "01/02/2020"
-            ' at position 4096 give "7|409601/02/2020|4096". Keys sort as text, so "10" comes
-            ' before "9".
-            strKey &= Me.FieldValue(vetFields(i)) & "|" & Me.Position
+            ' Each field value is followed by "|", and the position ends the key, which keeps keys
+            ' unique; SortedDictionary.Add throws on a duplicate. Example: Codigo 7 and Data
+            ' "01/02/2020" at position 4096 give "7|01/02/2020|4096". Keys sort as text, so "10"
+            ' comes before "9".
+            strKey &= Me.FieldValue(vetFields(i)) & "|"
           Next
+          strKey &= Me.Position
           NovaLista.Add(strKey, Me.Position)
         End If
         Me.MoveNext()
