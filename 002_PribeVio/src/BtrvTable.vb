@@ -879,7 +879,7 @@ Public Class BtrvTable
   End Sub
 
   Public Sub AddIndex(ByVal IndexName As String, ByVal KeyNumber As Integer, ByVal ParamArray FieldNames() As String)
-    TableDef.Indexes.Add(New BtrieveIndex(IndexName, FieldNames, -1))
+    TableDef.Indexes.Add(New BtrieveIndex(IndexName, FieldNames, KeyNumber))
   End Sub
   Public Sub AddIndex(ByVal IndexName As String, ByVal ParamArray FieldNames() As String)
     AddIndex(IndexName, TableDef.Indexes.Count, FieldNames)
