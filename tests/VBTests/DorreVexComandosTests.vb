@@ -90,6 +90,7 @@ Public Class DorreVexComandosTests
         Assert.Equal("CODPACIENTE,Integer,0|NOME,String,50" & vbLf & "1|ANA PEREIRA" & vbLf, Texto("SQL", "select CodPaciente,Nome from PACIENTE where CodPaciente=1", , "RECEPCAO"))
         Dim Dois As String = Texto("SQL", "select CodPaciente from PACIENTE where CodPaciente=2;select NomeConvenio from CONVENIO where CodConvenio=2", , "RECEPCAO")
         Assert.StartsWith("CODPACIENTE,Integer,0" & vbLf & "2" & vbLf & "<DATASET>NOMECONVENIO,String,29" & vbLf & "UNIMED", Dois)
+        Assert.EndsWith(",Integer,0" & vbLf & "2" & vbLf, Texto("SQL", "select count(*) from PACIENTE where CodPaciente<=2", , "RECEPCAO"))
     End Sub
 
     <Fact>

@@ -163,8 +163,16 @@ Public Class PribeVioTests
       Assert.Equal("4,40,10,25.1875,100.75", Sel(Cn, "SELECT COUNT(CODIGO), MAX(VALOR), MIN(VALOR), AVG(VALOR), SUM(VALOR) FROM PACIENTE"))
       ' Criteria on a main table that is not the connection's first table (MEDICO came first).
       Assert.Equal("2,50.75", Sel(Cn, "SELECT COUNT(CODIGO), SUM(VALOR) FROM PACIENTE WHERE MEDICO = 1"))
+      Assert.Equal("4", Sel(Cn, "SELECT COUNT(*) FROM PACIENTE"))
+      ' The same aggregate twice through ExecuteScalar.
+      Dim Contagem As New BtrvCommand("SELECT COUNT(CODIGO) FROM PACIENTE WHERE MEDICO = 1", Cn)
+      Assert.Equal(2, CInt(Contagem.ExecuteScalar()))
+      Assert.Equal(2, CInt(Contagem.ExecuteScalar()))
       Assert.Equal("DANIELA;CARLOS;BRUNO;ANA", Sel(Cn, "SELECT NOME FROM PACIENTE ORDER BY NOME DESC"))
       Assert.Equal("ANA,DR DOIS;BRUNO,DR UM", Sel(Cn, "SELECT PACIENTE.NOME, MEDICO.NOMEMEDICO FROM PACIENTE JOIN MEDICO ON PACIENTE.MEDICO = MEDICO.CODMEDICO WHERE PACIENTE.CODIGO <= 2"))
+      ' Criteria on both tables of a join; "*" gives the main table's fields.
+      Assert.Equal("BRUNO", Sel(Cn, "SELECT PACIENTE.NOME FROM PACIENTE JOIN MEDICO ON PACIENTE.MEDICO = MEDICO.CODMEDICO WHERE MEDICO.NOMEMEDICO = 'DR UM' AND PACIENTE.VALOR < 25"))
+      Assert.Equal("2,BRUNO,11/20/1975 00:00:00,20.25,1", Sel(Cn, "SELECT * FROM PACIENTE JOIN MEDICO ON PACIENTE.MEDICO = MEDICO.CODMEDICO WHERE PACIENTE.CODIGO = 2"))
       Dim Nomes As New List(Of String)
       Using Leitor As IDataReader = New BtrvCommand("SELECT NOME FROM PACIENTE WHERE VALOR >= 20", Cn).ExecuteReader()
         While Leitor.Read()
