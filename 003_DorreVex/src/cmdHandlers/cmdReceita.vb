@@ -487,18 +487,18 @@ Public Class cmdReceita
 
         objRemedio = New mdlMedicamento
 
-        Dim CodMedicamento As String = ""
-        Dim Usuario As String = ""
         Dim CodigoUsuario As String = ""
+        Dim Usuario As String = ""
+        Dim CodMedicamento As String = ""
 
         If (params IsNot Nothing AndAlso params.Length > 0) Then
-            CodigoUsuario = params(0)
+            CodMedicamento = params(0)
             Usuario = params(1)
-            CodMedicamento = params(2)
+            CodigoUsuario = params(2)
         End If
 
-        If (CodigoUsuario <> "") And (Usuario <> "") And (CodMedicamento <> "") Then
-            If VerificaCompartilhamentoRemedio(CodMedicamento) Then
+        If (CodMedicamento <> "") And (Usuario <> "") And (CodigoUsuario <> "") Then
+            If VerificaCompartilhamentoRemedio(CodigoUsuario) Then
                 If Not AbreArquivos() Then
                     LastEventDescription = "erro; não foi possível abrir a tabela de medicamentos"
                     LastEventHadError = True
@@ -512,7 +512,7 @@ Public Class cmdReceita
                 End If
             End If
 
-            If Not dbRemedios.GetByFilter(ormRemedio, True, 0, "*", "CODMEDICAMENTO=" & CodigoUsuario, "", 1) Then
+            If Not dbRemedios.GetByFilter(ormRemedio, True, 0, "*", "CODMEDICAMENTO=" & CodMedicamento, "", 1) Then
                 LastEventDescription = "erro; " & dbRemedios.LastErrorDescription
                 LastEventHadError = True
                 LastErrorCode = 0
