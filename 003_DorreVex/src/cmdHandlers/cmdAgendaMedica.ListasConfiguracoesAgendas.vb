@@ -192,7 +192,7 @@ Partial Public Class cmdAgendaMedica
     ''' Null or empty names are rejected. Char.IsLetterOrDigit accepts any Unicode letter or digit,
     ''' not only ASCII.
     ''' </summary>
-    Private Shared Function NomeAgendaValido(NomeAgenda As String) As Boolean
+    Friend Shared Function NomeAgendaValido(NomeAgenda As String) As Boolean
         If String.IsNullOrEmpty(NomeAgenda) Then Return False
         For Each c As Char In NomeAgenda
             If Not (Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return False

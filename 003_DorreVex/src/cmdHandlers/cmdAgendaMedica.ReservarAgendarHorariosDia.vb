@@ -27,7 +27,7 @@ Partial Public Class cmdAgendaMedica
             Dim nomeAgenda As String = "AGENDA_" & regAgenda.NomeAgenda
             Dim data As String = regAgenda.Data
             Dim hora As String = regAgenda.Hora
-            If Not NomeTabelaValido(nomeAgenda) Then
+            If Not NomeAgendaValido(nomeAgenda) Then
                 Throw New ArgumentException("Nome de agenda inválido!")
             End If
 
@@ -292,7 +292,7 @@ Partial Public Class cmdAgendaMedica
         If Len(NomeAgenda) = 0 Then
             Throw New ArgumentException("Parâmetro NomeAgenda é obrigatório!")
         End If
-        If Not NomeTabelaValido("AGENDA_" & NomeAgenda.ToUpper.Replace("AGENDA_", "")) Then
+        If Not NomeAgendaValido("AGENDA_" & NomeAgenda.ToUpper.Replace("AGENDA_", "")) Then
             Throw New ArgumentException("Nome de agenda inválido!")
         End If
 
@@ -352,14 +352,6 @@ Partial Public Class cmdAgendaMedica
         cmd.CommandText = sql
         Return Convert.ToInt32(cmd.ExecuteScalar) + 1
 
-    End Function
-
-    Private Shared Function NomeTabelaValido(nome As String) As Boolean
-        If String.IsNullOrEmpty(nome) Then Return False
-        For Each c As Char In nome
-            If Not (Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return False
-        Next
-        Return True
     End Function
 
     Private Shared Function SetUpdateModelAgendaMedica(ByVal reg As CALROLIA.Model.mdlAgendaMedica) As Boolean
@@ -649,7 +641,7 @@ Partial Public Class cmdAgendaMedica
 
         Try
             Dim LOCALNOMEAGENDA As String = "AGENDA_" & NomeAgenda.ToUpper
-            If Not NomeTabelaValido(LOCALNOMEAGENDA) Then
+            If Not NomeAgendaValido(LOCALNOMEAGENDA) Then
                 Throw New ArgumentException("Nome de agenda inválido!")
             End If
             Dim LOCALWDATA As String = CStr(Dia)

@@ -18,7 +18,7 @@ Namespace CALROLIA.DAL
             If (cmd Is Nothing) Or (cmd.Connection Is Nothing) Then Return 0
             Try
                 RemoveApostrofoObjAgendaMedica(modelo)
-                If Not modelo.NomeAgenda.All(Function(c) Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return 0
+                If Not cmdHandlers.cmdAgendaMedica.NomeAgendaValido("AGENDA_" & modelo.NomeAgenda) Then Return 0
                 cmd.CommandText = getSQLInsert(modelo, "AGENDA_" & modelo.NomeAgenda.ToUpper)
                 Debug.Print(cmd.CommandText)
                 Dim result = cmd.ExecuteNonQuery()
@@ -34,7 +34,7 @@ Namespace CALROLIA.DAL
             If (cmd Is Nothing) Or (cmd.Connection Is Nothing) Then Return 0
             Try
                 RemoveApostrofoObjAgendaMedica(modelo)
-                If Not modelo.NomeAgenda.All(Function(c) Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return 0
+                If Not cmdHandlers.cmdAgendaMedica.NomeAgendaValido("AGENDA_" & modelo.NomeAgenda) Then Return 0
                 cmd.CommandText = getSQLUpdate(modelo, "AGENDA_" & modelo.NomeAgenda.ToUpper, "CODAGENDAMENTO", modelo.CodAgendamento.ToString)
                 Return cmd.ExecuteNonQuery()
             Catch ex As Exception
@@ -46,7 +46,7 @@ Namespace CALROLIA.DAL
             If modelo Is Nothing Then Return 0
             If (cmd Is Nothing) Or (cmd.Connection Is Nothing) Then Return 0
             Try
-                If Not modelo.NomeAgenda.All(Function(c) Char.IsLetterOrDigit(c) OrElse c = "_"c) Then Return 0
+                If Not cmdHandlers.cmdAgendaMedica.NomeAgendaValido("AGENDA_" & modelo.NomeAgenda) Then Return 0
                 cmd.CommandText = getSQLDelete("AGENDA_" & modelo.NomeAgenda.ToUpper, "CODAGENDAMENTO", CStr(modelo.CodAgendamento))
                 Return cmd.ExecuteNonQuery()
             Catch ex As Exception
