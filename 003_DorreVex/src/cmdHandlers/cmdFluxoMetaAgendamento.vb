@@ -2132,26 +2132,21 @@ Public Class cmdFluxoMetaAgendamento
                 End If
             End If
             Dim ret As Boolean = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", "FONE= '" + foneFiltro + "'", "", 0)
-            If ret Then
-                While ret
-                    dbFluxoZap.Delete(ormFluxoZap)
-                    ret = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", "FONE= '" + foneFiltro + "'", "", 0)
-                End While
-            Else
+            If Not ret Then
                 Debug.Print("Erro o deletar fluxo status BTrive=" + dbFluxoZap.LastError.ToString)
-                ' Btrieve status 3 means the file is not open. The table is reopened and the whole
-                ' delete runs once more.
+                ' Btrieve status 3 means the file is not open. The table is reopened and the search
+                ' runs once more.
                 If dbFluxoZap.LastError = 3 Then
                     If AbreArquivos() Then
                         ormFluxoZap = New DoctorsOffice.Util.Orms.ClasseORMFluxoZap
                         ret = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", "FONE= '" + foneFiltro + "'", "", 0)
-                        While ret
-                            dbFluxoZap.Delete(ormFluxoZap)
-                            ret = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", "FONE= '" + foneFiltro + "'", "", 0)
-                        End While
                     End If
                 End If
             End If
+            While ret
+                dbFluxoZap.Delete(ormFluxoZap)
+                ret = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", "FONE= '" + foneFiltro + "'", "", 0)
+            End While
 
         Catch ex As Exception
             Dim msgErro As String = ex.Message + " Erro ao apagar FLUXO"

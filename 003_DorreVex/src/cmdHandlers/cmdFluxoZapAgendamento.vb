@@ -2376,29 +2376,24 @@ Public Class cmdFluxoZapAgendamento
             Dim filtroFone As String = "FONE= '" & If(Fone, "").Replace("'", "''") & "'"
             Dim achou As Boolean = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", filtroFone, "", 0)
 
-            If achou = True Then
-                ' Rows are deleted one at a time, re-querying after each, until none match the
-                ' phone.
-                Do While achou = True
-                    dbFluxoZap.Delete(ormFluxoZap)
-                    achou = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", filtroFone, "", 0)
-                Loop
-            Else
+            If achou = False Then
                 Debug.Print("Erro o deletar fluxo status BTrive=" & dbFluxoZap.LastError.ToString)
-                ' With status 3 the files are reopened and the deletion retried.
+                ' With status 3 the files are reopened and the search retried once.
                 If dbFluxoZap.LastError = 3 Then
                     If AbreArquivos() Then
                         ormFluxoZap = New ClasseORMFluxoZap
                         achou = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", filtroFone, "", 0)
-                        Do While achou = True
-                            dbFluxoZap.Delete(ormFluxoZap)
-                            achou = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", filtroFone, "", 0)
-                        Loop
                     End If
 
                 End If
 
             End If
+            ' Rows are deleted one at a time, re-querying after each, until none match the
+            ' phone.
+            Do While achou = True
+                dbFluxoZap.Delete(ormFluxoZap)
+                achou = dbFluxoZap.GetByFilter(ormFluxoZap, True, 0, "*", filtroFone, "", 0)
+            Loop
 
         Catch ex As Exception
             Dim erro As String = ex.Message & " Erro ao apagar FLUXO"
