@@ -402,29 +402,12 @@ SaltaAbertura:
         Dim chHtmlFinal As String
         Dim CaminhoBackgroundOficial, CaminhoBackgroundWeb As String
         Dim CaminhoAudioOficial, CaminhoAudioWeb As String
+        ' While a previewed page is built, the preview settings stand in for the saved ones.
+        Dim Params As ParametrosConfig = If(ObterFromPreviewConfig, CfgGlobal.ParamsPreview, CfgGlobal.ParamsOficial)
 
         chHtmlFinal = TextoHtml
 
-        If Not ObterFromPreviewConfig Then
-
-            ' Web paths are relative to the template's base URL. CaminhoAudioOficial is a
-            ' file-system path used for [@pCaminhoSomAtual].
-            CaminhoBackgroundWeb = "assets/bgs/" & CfgGlobal.ParamsOficial.BackgroundImagemPainel
-            CaminhoBackgroundOficial = CfgGlobal.ParamsOficial.DiretorioTemplates & "\assets\bgs\" & CfgGlobal.ParamsOficial.BackgroundImagemPainel
-            CaminhoAudioOficial = CfgGlobal.ParamsOficial.DiretorioTemplates & "\assets\sounds\" & CfgGlobal.ParamsOficial.SomEmUso
-            CaminhoAudioWeb = "assets/sounds/" & CfgGlobal.ParamsOficial.SomEmUso
-
-            chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoBackground]", CaminhoBackgroundWeb)
-            chHtmlFinal = chHtmlFinal.Replace("[@CaminhoLogo]", CfgGlobal.ParamsOficial.CaminhoLogo)
-            chHtmlFinal = chHtmlFinal.Replace("[@CaminhoAudio]", CaminhoAudioWeb)
-
-            chHtmlFinal = chHtmlFinal.Replace("[@pDiretorioTemplates]", CfgGlobal.ParamsOficial.DiretorioTemplates)
-            chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoLogo]", CfgGlobal.ParamsOficial.CaminhoLogo)
-            chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoSomAtual]", CaminhoAudioOficial)
-            chHtmlFinal = chHtmlFinal.Replace("[@pSomQtdeToquesPorChamada]", CfgGlobal.ParamsOficial.SomQtdeToquesPorChamada)
-            chHtmlFinal = chHtmlFinal.Replace("[@pSomIntervaloEntreRepeticao]", CfgGlobal.ParamsOficial.SomIntervaloEntreRepeticao)
-
-        Else
+        If ObterFromPreviewConfig Then
             'Atualiza o bloco <customcss /> do código original com 
             'os valores setados no Preview
 
@@ -444,26 +427,31 @@ SaltaAbertura:
                 ".NewsDescription{color:[@pFontColorTextoNews];}" &
                 "</style>"
 
-            ' The style block must be inserted before the color replacements below, because its
+            ' The style block must be inserted before the replacements below, because its
             ' own placeholders are filled by them.
             chHtmlFinal = chHtmlFinal.Replace(BlocoHTMLOriginal, BlocoHTMLPreview)
+        End If
 
+        ' Web paths are relative to the template's base URL. CaminhoAudioOficial is a
+        ' file-system path used for [@pCaminhoSomAtual].
+        CaminhoBackgroundWeb = "assets/bgs/" & Params.BackgroundImagemPainel
+        CaminhoBackgroundOficial = Params.DiretorioTemplates & "\assets\bgs\" & Params.BackgroundImagemPainel
+        CaminhoAudioOficial = Params.DiretorioTemplates & "\assets\sounds\" & Params.SomEmUso
+        CaminhoAudioWeb = "assets/sounds/" & Params.SomEmUso
 
-            CaminhoBackgroundWeb = "assets/bgs/" & CfgGlobal.ParamsPreview.BackgroundImagemPainel
-            CaminhoAudioOficial = CfgGlobal.ParamsPreview.DiretorioTemplates & "\assets\sounds\" & CfgGlobal.ParamsPreview.SomEmUso
-            CaminhoAudioWeb = "assets/sounds/" & CfgGlobal.ParamsPreview.SomEmUso
+        chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoBackground]", CaminhoBackgroundWeb)
+        chHtmlFinal = chHtmlFinal.Replace("[@CaminhoLogo]", Params.CaminhoLogo)
+        chHtmlFinal = chHtmlFinal.Replace("[@CaminhoAudio]", CaminhoAudioWeb)
 
-            chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoBackground]", CaminhoBackgroundWeb)
-            chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoSomAtual]", CaminhoAudioOficial)
-            chHtmlFinal = chHtmlFinal.Replace("[@CaminhoLogo]", CfgGlobal.ParamsPreview.CaminhoLogo)
-            chHtmlFinal = chHtmlFinal.Replace("[@CaminhoAudio]", CaminhoAudioWeb)
-            chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoLogo]", CfgGlobal.ParamsPreview.CaminhoLogo)
-            chHtmlFinal = chHtmlFinal.Replace("[@pDiretorioTemplates]", CfgGlobal.ParamsPreview.DiretorioTemplates)
-            chHtmlFinal = chHtmlFinal.Replace("[@pSomQtdeToquesPorChamada]", CfgGlobal.ParamsPreview.SomQtdeToquesPorChamada)
-            chHtmlFinal = chHtmlFinal.Replace("[@pSomIntervaloEntreRepeticao]", CfgGlobal.ParamsPreview.SomIntervaloEntreRepeticao)
+        chHtmlFinal = chHtmlFinal.Replace("[@pDiretorioTemplates]", Params.DiretorioTemplates)
+        chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoLogo]", Params.CaminhoLogo)
+        chHtmlFinal = chHtmlFinal.Replace("[@pCaminhoSomAtual]", CaminhoAudioOficial)
+        chHtmlFinal = chHtmlFinal.Replace("[@pSomQtdeToquesPorChamada]", Params.SomQtdeToquesPorChamada)
+        chHtmlFinal = chHtmlFinal.Replace("[@pSomIntervaloEntreRepeticao]", Params.SomIntervaloEntreRepeticao)
+
+        If ObterFromPreviewConfig Then
             chHtmlFinal = chHtmlFinal.Replace("[@pAnimarPainel]", AnimarPainel.ToString.ToLower)
             chHtmlFinal = chHtmlFinal.Replace("[@pEmitirSom]", EmitirSom.ToString.ToLower)
-
             chHtmlFinal = chHtmlFinal.Replace("[@pFundoColorCallAtual]", CfgGlobal.ParamsPreview.FundoColorChamadaAtual)
             chHtmlFinal = chHtmlFinal.Replace("[@pFontColorCallAtual]", CfgGlobal.ParamsPreview.FontColorChamadaAtual)
             chHtmlFinal = chHtmlFinal.Replace("[@pFontColorGuicheAtual]", CfgGlobal.ParamsPreview.FontColorGuicheAtual)
@@ -473,7 +461,6 @@ SaltaAbertura:
             chHtmlFinal = chHtmlFinal.Replace("[@pFontColorHoraAnterior]", CfgGlobal.ParamsPreview.FontColorHoraChamadaAnterior)
             chHtmlFinal = chHtmlFinal.Replace("[@pFontColorTituloNews]", CfgGlobal.ParamsPreview.FontColorTituloNews)
             chHtmlFinal = chHtmlFinal.Replace("[@pFontColorTextoNews]", CfgGlobal.ParamsPreview.FontColorTextoNews)
-
         End If
 
         Return chHtmlFinal
