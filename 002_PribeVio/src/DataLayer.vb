@@ -37,14 +37,10 @@ Public Class DataLayer
                     vKey = ValorSQL(Props(I), o)
                 End If
             Next
-            Try
-                Atr.Append(Props(I).Name & "=" & ValorSQL(Props(I), o))
-                If I < Props.Length - 1 Then
-                    Atr.Append(",")
-                End If
-            Catch
-                Throw
-            End Try
+            Atr.Append(Props(I).Name & "=" & ValorSQL(Props(I), o))
+            If I < Props.Length - 1 Then
+                Atr.Append(",")
+            End If
         Next
         Dim cm As IDbCommand = GenericDataAccess.GetCommand("UPDATE " & Tabela & " SET " & Atr.ToString & " WHERE " & sKey & "=" & vKey, Connection)
         cm.ExecuteNonQuery()
