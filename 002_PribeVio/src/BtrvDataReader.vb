@@ -176,8 +176,9 @@ Public Class BtrvDataReader
     Public Function GetValues(ByVal values() As Object) As Integer Implements System.Data.IDataRecord.GetValues
         ' Copies the shorter of the two lengths and returns that count. With 4 slots in Rows and
         ' 10 in values, 4 are copied and 4 is returned.
-        Array.Copy(Me.Rows, values, IIf(Rows.Length < values.Length, Rows.Length, values.Length))
-        Return IIf(Rows.Length < values.Length, Rows.Length, values.Length)
+        Dim Copiados As Integer = Math.Min(Rows.Length, values.Length)
+        Array.Copy(Me.Rows, values, Copiados)
+        Return Copiados
     End Function
 
 

@@ -163,8 +163,9 @@ Public Class BtrvDataReader
     Public Function GetValues(ByVal values() As Object) As Integer Implements System.Data.IDataReader.GetValues
         ' Copies the smaller of the two lengths and returns that count. For example, 5 fields
         ' (6 slots) into a 10-element array copies 6 and returns 6.
-        Array.Copy(Rows, values, IIf(Rows.Length < values.Length, Rows.Length, values.Length))
-        Return CInt(IIf(Rows.Length < values.Length, Rows.Length, values.Length))
+        Dim Copiados As Integer = Math.Min(Rows.Length, values.Length)
+        Array.Copy(Rows, values, Copiados)
+        Return Copiados
     End Function
 
     Public Function IsDBNull(ByVal i As Integer) As Boolean Implements System.Data.IDataReader.IsDBNull
