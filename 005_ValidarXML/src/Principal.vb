@@ -55,9 +55,8 @@ Module Principal
         ' files are each checked.
         If CaminhoXML.IndexOf(".") <> -1 then
             ListaErros = New ArrayList()
-            If File.Exists(CaminhoXML.Substring(0, CaminhoXML.LastIndexOf(".")) & ".ERR") Then
-                File.Delete(CaminhoXML.Substring(0, CaminhoXML.LastIndexOf(".")) & ".ERR")
-            End If
+            ' File.Delete does nothing when the file is not there.
+            File.Delete(CaminhoXML.Substring(0, CaminhoXML.LastIndexOf(".")) & ".ERR")
             ValidarXML(CaminhoXML, xsc)
             If ListaErros.Count > 0 Then
                 GravaArquivoErros(CaminhoXML, "")
