@@ -1151,7 +1151,7 @@ Public Class TabelasDoctors
         Definicao.AddIndex("DataConsultaTipoDespesa", 1, "DataConsulta", "TipoDespesa")
         Definicao.AddIndex("CodPaciente", 2, "DataConsulta")
         Definicao.AddIndex("CodCabDesp", 3, "CodCabDesp")
-        Definicao.AddIndex("CodUnicoDespesas", 3, "CodUnicoDespesas")
+        Definicao.AddIndex("CodUnicoDespesas", 4, "CodUnicoDespesas")
         Return Definicao
     End Function
 

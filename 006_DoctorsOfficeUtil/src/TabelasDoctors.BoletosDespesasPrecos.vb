@@ -154,7 +154,7 @@ Partial Public Class TabelasDoctors
       .AddIndex("DataConsultaTipoDespesa", 1, "DataConsulta", "TipoDespesa")
       .AddIndex("CodPaciente", 2, "DataConsulta")
       .AddIndex("CodCabDesp", 3, "CodCabDesp")
-      .AddIndex("CodUnicoDespesas", 3, "CodUnicoDespesas")
+      .AddIndex("CodUnicoDespesas", 4, "CodUnicoDespesas")
     End With
 
     Return ReturnTable

@@ -98,6 +98,10 @@ Public Class DorreVexComandosTests
         Assert.Null(Texto("SQL", "update PACIENTE set TemFoto='S', FotoFicha=1 where CodPaciente=3", , "RECEPCAO"))
         Assert.Null(Erro)
         Assert.EndsWith(vbLf & "S|1" & vbLf, Texto("SQL", "select TemFoto,FotoFicha from PACIENTE where CodPaciente=3", , "RECEPCAO"))
+        ' DESPESA's keys CodCabDesp and CodUnicoDespesas: a select by the one finds the row by it, not by the other
+        Assert.Null(Texto("SQL", "insert into DESPESA (CodPaciente,DataConsulta,TipoDespesa,CodDespesa,CodCabDesp,CodUnicoDespesas) values (1,'" & Today.ToString("dd/MM/yyyy") & "','C',1,810,820)", , "RECEPCAO"))
+        Assert.Null(Texto("SQL", "insert into DESPESA (CodPaciente,DataConsulta,TipoDespesa,CodDespesa,CodCabDesp,CodUnicoDespesas) values (2,'" & Today.ToString("dd/MM/yyyy") & "','C',2,820,810)", , "RECEPCAO"))
+        Assert.EndsWith(vbLf & "2" & vbLf, Texto("SQL", "select CodPaciente from DESPESA where CodUnicoDespesas=810", , "RECEPCAO"))
     End Sub
 
     ' USUARIO is a table in memory, filled from USUARIOS.INF before it is read; so is a patient's
