@@ -2356,12 +2356,12 @@ Proximo:
                         If Left(UsuarioAtual, 1) <> "[" Then
                             CamposUsuario = UsuarioAtual.Split(",")
                             UsuarioAtual = UCase(Trim(CamposUsuario(0)))
-                            ' Field 3 is the doctor flag and field 4 the super-user flag, both
-                            ' converted from text to Boolean. Text that does not convert
-                            ' throws and ends the read with False.
-                            UsuarioMedico = CamposUsuario(3).Trim
-                            SuperUsuario = CamposUsuario(4).Trim
                             If UsuarioAtual = ULCaseNomeUsuario Then
+                                ' Field 2 is the doctor flag and field 3 the super-user flag, both
+                                ' converted from text to Boolean. Text that does not convert
+                                ' throws and ends the read with False.
+                                UsuarioMedico = CamposUsuario(2).Trim
+                                SuperUsuario = CamposUsuario(3).Trim
                                 GrupoUsuario = GrupoAtual
                                 Return True
                             End If

@@ -96,6 +96,23 @@ Public Class DoctorsOfficeUtilDataTests
         IO.Directory.Delete(Pasta, True)
     End Sub
 
+    ' An agenda hidden from all (AgendaParticular=6) is listed only for its owner and a super user:
+    ' RECEPCAO is one; DRASOUZA is not, nor is a user missing from USUARIOS.INF
+    <Fact>
+    Public Sub AgendasDoUsuario_SoSuperUsuarioVeAgendaOculta()
+        Dim Dia As Date
+        Dim Pasta = NovaClinica(Dia)
+        Dim Ini = IO.Path.Combine(Pasta, SampleClinic.ClinicaExemplo.AgendaMedico & ".ini")
+        IO.File.WriteAllText(Ini, IO.File.ReadAllText(Ini).Replace("[Agenda]", "[Agenda]" & vbCrLf & "AgendaParticular=6"))
+        For Each Caso In {("RECEPCAO", True), ("DRASOUZA", False), ("VISITANTE", False)}
+            Dim Agenda As New ClasseAgendaMedica With {.DiretorioSistema = Pasta, .DiretorioDados = Pasta & "\DADOS"}
+            Agenda.Init(SampleClinic.ClinicaExemplo.AgendaMedico, Caso.Item1)
+            Assert.Equal(Caso.Item2, Agenda.ObterColecaoAgendas().Cast(Of String).Contains("DRSILVA", StringComparer.OrdinalIgnoreCase))
+            Agenda.Finalizar()
+        Next
+        IO.Directory.Delete(Pasta, True)
+    End Sub
+
     <Fact>
     Public Sub UsuariosDoSistema()
         Dim Dia As Date
