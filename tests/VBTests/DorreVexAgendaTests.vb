@@ -45,6 +45,8 @@ Public Class DorreVexAgendaTests
         Assert.Equal("sucesso;Horário renovado com sucesso", Agenda("RENOVAR_RESERVA", "WEB;x;DRSILVA;" & Dia3 & ";10:00;" & Cod))
         ' The renewed reservation's clock restarts now, for the sweep of abandoned reservations
         Assert.Equal(Today, DorreVex.Principal.listReservas("DRSILVA_" & Cod).getDataHoraUltimaAlteracao.Date)
+        ' Its date (dd/MM/yyyy) in year/month/day order
+        Assert.Equal(ProximoDiaUtil(Feriado).ToString("yyyy/MM/dd"), DorreVex.Principal.listReservas("DRSILVA_" & Cod).getDataInvertida)
         Assert.Contains("DRA_8103", Agenda("RENOVAR_RESERVA", "WEB;x;DRSILVA;" & Dia3 & ";10:00;9999"))
 
         Assert.Equal("sucesso;Horário agendado com sucesso",

@@ -169,9 +169,9 @@ Public Class mdlAgendaMedica
         End If
     End Function
     Public Function getDataInvertida() As String
-        ' Only text longer than 8 characters without a slash is converted. The row constructor
-        ' always stores dd/MM/yyyy or "", so those values come back unchanged.
-        If Data.Length > 8 And Data.Contains("/") = False Then
+        ' Only text longer than 8 characters with a slash is converted, such as the dd/MM/yyyy
+        ' that the row constructor stores. "" and an 8-character yyyyMMdd come back unchanged.
+        If Data.Length > 8 And Data.Contains("/") = True Then
             Return Convert.ToDateTime(Data).ToString("yyyy/MM/dd")
         Else
             Return Data

@@ -153,12 +153,12 @@ Namespace CALROLIA.Model
         End Function
 
         ''' <summary>
-        ''' Only values longer than 8 characters without "/" are reparsed, so "2024-03-15" gives
-        ''' "2024/03/15". The "/" in the format is the culture's date separator. Values already in
-        ''' "dd/MM/yyyy" come back unchanged.
+        ''' Only values longer than 8 characters with "/" are reparsed, so "15/03/2024" gives
+        ''' "2024/03/15". The "/" in the format is the culture's date separator. Other values, such
+        ''' as "" or "20240315", come back unchanged.
         ''' </summary>
         Public Function getDataInvertida() As String
-            If Data.Length > 8 And Not Data.Contains("/") Then
+            If Data.Length > 8 And Data.Contains("/") Then
                 Return Convert.ToDateTime(Data).ToString("yyyy/MM/dd")
             Else
                 Return Data
