@@ -84,10 +84,16 @@ Public Class UString
                 Case " "
                     Exit For
                 Case "("
-                    If Token.Length = 0 Then Token.Append(Frase(I))
+                    If Token.Length = 0 Then
+                        Token.Append(Frase(I))
+                        I += 1
+                    End If
                     Exit For
                 Case ","
-                    If Token.Length = 0 Then Token.Append(Frase(I))
+                    If Token.Length = 0 Then
+                        Token.Append(Frase(I))
+                        I += 1
+                    End If
                     Exit For
                 Case Else
                     If Frase(I) = "'" Then
