@@ -16,7 +16,7 @@ Public Class utilArquivos
     ''' names cannot step out. The added trailing separator keeps a sibling such as "DADOS2" from
     ''' matching base "DADOS". Case is ignored.
     ''' </summary>
-    Private Shared Function CaminhoDentroDe(baseDir As String, caminho As String) As Boolean
+    Friend Shared Function CaminhoDentroDe(baseDir As String, caminho As String) As Boolean
         Dim baseFull As String = Path.GetFullPath(baseDir).TrimEnd("\"c, "/"c) & Path.DirectorySeparatorChar
         Dim caminhoFull As String = Path.GetFullPath(caminho)
         Return caminhoFull.StartsWith(baseFull, StringComparison.OrdinalIgnoreCase)

@@ -78,6 +78,15 @@ Public Class DorreVexTextosTests
         Assert.StartsWith("Data de histórico inválida", Clinica.ExecutarTexto("HISTORICO", "OBTER_ANEXO_HISTORICO", "1"))
         Assert.Null(Clinica.Executar("HISTORICO", "LISTAR_FORMATOS_HISTORICO"))
         Assert.Null(Clinica.Executar("HISTORICO", "APAGAR"))
+        ' An attachment in a folder of DADOS\ANEXOS is read; one whose name leads out of it is not
+        Dim Ontem = Today.AddDays(-1).ToString("dd/MM/yyyy")
+        IO.Directory.CreateDirectory(IO.Path.Combine(Clinica.Pasta, "DADOS", "ANEXOS", "2026"))
+        IO.File.WriteAllText(IO.Path.Combine(Clinica.Pasta, "DADOS", "ANEXOS", "2026", "dentro.txt"), "dentro")
+        IO.File.WriteAllText(IO.Path.Combine(Clinica.Pasta, "DADOS", "fora.txt"), "fora")
+        Clinica.Comando("insert into HISTORICO (CodPaciente,DataConsulta,Atributo,Observacao,CodMedico,PosicaoAtributoHistorico,PosicaoHistoricoDia,Historico) values (9,'" & Ontem & "','EXAMES','A',1,1,1,'Dentro%%\2026\dentro.txt%%')")
+        Clinica.Comando("insert into HISTORICO (CodPaciente,DataConsulta,Atributo,Observacao,CodMedico,PosicaoAtributoHistorico,PosicaoHistoricoDia,Historico) values (9,'" & Ontem & "','EXAMES','A',1,2,2,'Fora%%\..\fora.txt%%')")
+        Assert.Equal("dentro", UTF8.GetString(System.Convert.FromBase64String(Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("HISTORICO", "OBTER_ANEXO_HISTORICO", "9;" & Ontem & ";1;EXAMES"))("TextoAnexo").ToString())))
+        Assert.Equal("", Clinica.ExecutarTexto("HISTORICO", "OBTER_ANEXO_HISTORICO", "9;" & Ontem & ";2;EXAMES"))
     End Sub
 
     ' RECEITA: the drugs as JSON (description from RTF) and as a table, one drug, the header file,

@@ -208,7 +208,7 @@ Namespace cmdHandlers
                         Catch ex As Exception
                             Debug.Print(ex.Message)
                         End Try
-                        If arquivoNome <> "" Then
+                        If arquivoNome <> "" AndAlso utilArquivos.CaminhoDentroDe(DiretorioSistema & "\DADOS\ANEXOS", DiretorioSistema & "\DADOS\ANEXOS" & arquivoNome) Then
                             If arquivoNome.Contains(".pdf") Then
                                 Dim caminhoArquivo As String = ""
                                 caminhoArquivo = DiretorioSistema & "\DADOS\ANEXOS" & arquivoNome
