@@ -157,6 +157,8 @@ Public Class DorreVexTextosTests
         Assert.StartsWith("erro; Exception no comando GET_ATESTADO", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_ATESTADO", "DRSILVA"))
         Assert.Equal("Erro;Usuario inválido", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_CONFIG_IMPRESSOS", "..\..\FORA;Atestado"))
         Assert.Null(Clinica.Executar("IMPRESSOSGERAIS", "GET_RECEITA"))
+        ' The exams of a group are those of its code alone
+        Assert.StartsWith("erro; Exception no comando GET_EXAMES_FROM_GRUPO", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_EXAMES_FROM_GRUPO", "DRSILVA;DRSILVA;0 AND CODATRIBUTO<=1"))
     End Sub
 
     ' ESTOQUE: a supplier's quotation by its item's GUID (header, supplier, items with their note and

@@ -418,7 +418,7 @@ erro:
 
         CodOrigem = vetParams(0)
         CodDestino = vetParams(1)
-        codAtributo = vetParams(2)
+        codAtributo = Convert.ToInt32(vetParams(2)).ToString
 
         If CodOrigem <> "" Then
             Try
