@@ -159,6 +159,20 @@ Public Class DorreVexTextosTests
         Assert.Null(Clinica.Executar("IMPRESSOSGERAIS", "GET_RECEITA"))
         ' The exams of a group are those of its code alone
         Assert.StartsWith("erro; Exception no comando GET_EXAMES_FROM_GRUPO", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_EXAMES_FROM_GRUPO", "DRSILVA;DRSILVA;0 AND CODATRIBUTO<=1"))
+        ' A user's certificate and routines are read from his folder of DADOS (DRASOUZA does not share
+        ' her exams), never from outside DADOS
+        Dim Share As String = IO.Path.Combine(Clinica.Pasta, "share.inf"), Compartilha As String = IO.File.ReadAllText(Share)
+        IO.File.AppendAllText(Share, "DRASOUZA,1,1,1,1,1,0" & vbCrLf)
+        IO.File.WriteAllText(IO.Path.Combine(Clinica.Pasta, "DADOS", "DRSILVA", "exames.001"), "ROTINA DO MEDICO")
+        IO.File.WriteAllText(IO.Path.Combine(Clinica.Pasta, "exames.001"), "FORA")
+        IO.File.WriteAllText(IO.Path.Combine(Clinica.Pasta, "atestado.001"), "FORA")
+        Try
+            Assert.Equal("ROTINA DO MEDICO;", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_EXAMES_ROTINAS", "DRSILVA;DRASOUZA;1"))
+            Assert.Equal("", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_EXAMES_ROTINAS", "..;DRASOUZA;1"))
+            Assert.Equal("erro;Arquivo não encontrado", Clinica.ExecutarTexto("IMPRESSOSGERAIS", "GET_ATESTADO", "..;1;1"))
+        Finally
+            IO.File.WriteAllText(Share, Compartilha)
+        End Try
     End Sub
 
     ' ESTOQUE: a supplier's quotation by its item's GUID (header, supplier, items with their note and

@@ -126,7 +126,7 @@ Public Class cmdImpressosGerais
         Dim caminhoArquivoAtestado As String
 
         caminhoArquivoAtestado = DiretorioDadosPublico & "\" & usuario & "\atestado." & numeroFormulario
-        If CaminhoDentroDe(DiretorioDadosPublico & "\" & usuario, caminhoArquivoAtestado) AndAlso File.Exists(caminhoArquivoAtestado) Then
+        If CaminhoDentroDe(DiretorioDadosPublico, caminhoArquivoAtestado) AndAlso File.Exists(caminhoArquivoAtestado) Then
             'leio e retorno o arquivo
             vetConteudoRetorno = My.Computer.FileSystem.ReadAllText(caminhoArquivoAtestado, System.Text.Encoding.UTF8)
             If vetConteudoRetorno <> "" Then
@@ -530,7 +530,7 @@ erro:
                 Dim sr2 As StreamReader = Nothing
                 Dim retorno2 As String = ""
                 Try
-                    If CaminhoDentroDe(DiretorioDadosPublico & "\" & CodOrigem, arquivoRotinas) Then
+                    If CaminhoDentroDe(DiretorioDadosPublico, arquivoRotinas) Then
                         sr2 = New StreamReader(arquivoRotinas, System.Text.Encoding.Default)
                         ' Leio até encontrar o fim do arquivo
                         Do While Not sr2.EndOfStream
