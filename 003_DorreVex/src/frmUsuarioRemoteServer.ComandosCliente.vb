@@ -358,6 +358,9 @@ Partial Public Class frmUsuarioRemoteServer
 
         End Select
 
+        'O arquivo informado fica na pasta de imagens (IMAGENS ou FOTOS da ficha)
+        If Not utilArquivos.CaminhoDentroDe(DiretorioSistema + If(Tipo = "ENVIAR_IMAGEM_PACIENTE", "\DADOS\IMAGENS", "\DADOS\FOTOS"), Arquivo) Then Return Nothing
+
         Buffer = ws.UsuarioObterBuffer(NS, Usuario, cSenhaAcessoManutencao, CodArquivo)
 
         If Not Buffer Is Nothing Then

@@ -226,6 +226,12 @@ Public Class DorreVexComandosTests
             Assert.EndsWith("\DADOS\FOTOS\2\00000201.JPG", Caminho)
             Assert.EndsWith(vbLf & "1" & vbLf, Texto("SQL", "select FotoFicha from PACIENTE where CodPaciente=2", , "RECEPCAO"))
             Assert.Null(Rodar("ENVIAR_ARQUIVO", "999", "NADA.TXT", "DRSILVA"))
+            ' A path given stays in its folder: a picture named inside DADOS\IMAGENS is written, one
+            ' outside it is not
+            Caminho = Texto("ENVIAR_IMAGEM_PACIENTE", "2,902", Clinica.Pasta & "\DADOS\IMAGENS\00000209.JPG", "DRSILVA").Split(CChar(vbLf))(1).Split("|"c)(0)
+            Assert.Equal(Foto, IO.File.ReadAllBytes(Caminho))
+            Assert.Null(Rodar("ENVIAR_IMAGEM_PACIENTE", "2,902", Clinica.Pasta & "\DADOS\FORA.JPG", "DRSILVA"))
+            Assert.False(IO.File.Exists(IO.Path.Combine(Clinica.Pasta, "DADOS", "FORA.JPG")))
         Finally
             Servico.Kill()
             Servico.WaitForExit()
