@@ -277,6 +277,7 @@ Partial Public Class frmUsuarioRemoteServer
                     Catch
                     End Try
                     Arquivo = DiretorioSistema + "\DADOS\" + Usuario.ToUpper + "\DOWNLOAD\" + Arquivo
+                    If Not utilArquivos.CaminhoDentroDe(DiretorioSistema + "\DADOS\" + Usuario.ToUpper + "\DOWNLOAD", Arquivo) Then Return Nothing
                 Else
                     'Verifica se tem o diretório DOWNLOAD, se não existir, cria
                     Try
@@ -289,6 +290,7 @@ Partial Public Class frmUsuarioRemoteServer
                     Catch
                     End Try
                     Arquivo = DiretorioSistema + "\DADOS\DOWNLOAD\" + Usuario.ToUpper + "\" + Arquivo
+                    If Not utilArquivos.CaminhoDentroDe(DiretorioSistema + "\DADOS\DOWNLOAD\" + Usuario.ToUpper, Arquivo) Then Return Nothing
                 End If
             End If
 

@@ -232,6 +232,9 @@ Public Class DorreVexComandosTests
             Assert.Equal(Foto, IO.File.ReadAllBytes(Caminho))
             Assert.Null(Rodar("ENVIAR_IMAGEM_PACIENTE", "2,902", Clinica.Pasta & "\DADOS\FORA.JPG", "DRSILVA"))
             Assert.False(IO.File.Exists(IO.Path.Combine(Clinica.Pasta, "DADOS", "FORA.JPG")))
+            ' Nor does a file name with forward slashes leave the user's download folder
+            Assert.Null(Rodar("ENVIAR_ARQUIVO", "901", "../FORA.TXT", "drsilva"))
+            Assert.False(IO.File.Exists(IO.Path.Combine(Clinica.Pasta, "DADOS", "DOWNLOAD", "FORA.TXT")))
         Finally
             Servico.Kill()
             Servico.WaitForExit()
