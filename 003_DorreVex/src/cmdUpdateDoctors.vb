@@ -123,6 +123,12 @@ Public Class cmdUpdateDoctors
                                         End If
                                     End If
                                     diretorioSalvar = objArquivosUpdate.DiretorioSalvar
+                                    'o arquivo baixado (e executado) fica dentro da pasta do seu destino
+                                    If Not utilArquivos.CaminhoDentroDe(GetPastaSalvar(objArquivosUpdate.Destino, ""), Path.Combine(diretorioSalvar, objArquivosUpdate.NomeArquivoNovo)) Then
+                                        Erro = True
+                                        RegistraDiarioUpdate("Atualizacao Autom ERRO no arquivo [" & objArquivosUpdate.NomeArquivoNovo & "] fora da pasta do destino.")
+                                        Continue For
+                                    End If
 
                                     If utilArquivos.DownloadFile(objArquivosUpdate.UrlDownload, diretorioSalvar, objArquivosUpdate.NomeArquivoNovo, msgError, True, "", "") Then
                                         RegistraDiarioUpdate("Atualizacao Autom SUCESSO no DOWNLOAD do arquivo [" & objArquivosUpdate.NomeArquivoNovo & "]")

@@ -38,8 +38,8 @@ Partial Public Class DorreVexServicoTests
 
     ' VERIFICAR_UPDATE_DOCTORS reads the version (6) and its list: with no user logged in the critical
     ' automatic file lands where the list says and the administrator is told of the manual one in
-    ' AVISOS; with RECEPCAO logged in the file marked CHECKUSERS is refused; a list with nothing newer
-    ' than the clinic's files does nothing.
+    ' AVISOS; with RECEPCAO logged in the file marked CHECKUSERS is refused; a folder outside the
+    ' system folder gets nothing; a list with nothing newer than the clinic's files does nothing.
     <Fact>
     Public Sub UpdateDoctors_BaixaRecusaComUsuariosENadaFazSemNovidade()
         Environment.SetEnvironmentVariable("DORREVEX_URL_UPDATE_DOCTORS", "http://localhost:23788")
@@ -64,6 +64,12 @@ Partial Public Class DorreVexServicoTests
                 VerificarUpdate()
                 Assert.False(File.Exists(Leiame))
                 Assert.Contains("[LEIAME.TXT] não pode ser atualizado com usuários ativos", File.ReadAllText(Log))
+
+                ' A folder outside the system folder gets nothing
+                Dim Fora As String = Clinica.Pasta & "-fora"
+                File.WriteAllText(Lista, "LEIAME.TXT,DOCS\NOTAS\LEIAME.TXT,01/01/2099,15,doctors,http://localhost:23788/arquivos,AUTO CRITICO,,Notas,,..\" & Path.GetFileName(Fora) & vbCrLf)
+                VerificarUpdate()
+                Assert.False(File.Exists(Path.Combine(Fora, "LEIAME.TXT")))
 
                 File.WriteAllText(Leiame, "local")
                 File.WriteAllText(Lista, "LEIAME.TXT,DOCS\NOTAS\LEIAME.TXT,01/01/2020,15,doctors,http://localhost:23788/arquivos,AUTO CRITICO,,Notas,,DOCS\NOTAS" & vbCrLf)
