@@ -314,7 +314,7 @@ Public Class cmdUpdateDoctors
                 CodUltimaVersaoNaWeb = myUpdate(0)
                 DescUltimaVersaoNaWeb = myUpdate(1)
 
-                If UltimaVersaoWeb > myVersaoDoctors(0) Then
+                If Val(UltimaVersaoWeb) > Val(myVersaoDoctors(0)) Then
                     If IsModoDebug Then RegistraDiarioUpdate("Encontrou MajorUpdate, nova versão: " & UltimaVersaoWeb)
                     Return True
                 Else

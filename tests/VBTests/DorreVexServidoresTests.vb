@@ -39,7 +39,8 @@ Partial Public Class DorreVexServicoTests
     ' VERIFICAR_UPDATE_DOCTORS reads the version (6) and its list: with no user logged in the critical
     ' automatic file lands where the list says and the administrator is told of the manual one in
     ' AVISOS; with RECEPCAO logged in the file marked CHECKUSERS is refused; a folder outside the
-    ' system folder gets nothing; a list with nothing newer than the clinic's files does nothing.
+    ' system folder gets nothing; a list with nothing newer than the clinic's files does nothing; a
+    ' version 10 on the site is a new version.
     <Fact>
     Public Sub UpdateDoctors_BaixaRecusaComUsuariosENadaFazSemNovidade()
         Environment.SetEnvironmentVariable("DORREVEX_URL_UPDATE_DOCTORS", "http://localhost:23788")
@@ -75,6 +76,10 @@ Partial Public Class DorreVexServicoTests
                 File.WriteAllText(Lista, "LEIAME.TXT,DOCS\NOTAS\LEIAME.TXT,01/01/2020,15,doctors,http://localhost:23788/arquivos,AUTO CRITICO,,Notas,,DOCS\NOTAS" & vbCrLf)
                 Assert.Contains("Seu Doctors já está atualizado", VerificarUpdate())
                 Assert.Equal("local", File.ReadAllText(Leiame))
+
+                ' Version 10 is newer than the installed 6 (compared as numbers, not as text)
+                File.WriteAllText(Path.Combine(Site, "updatev2", "ultimaversao.inf"), "10,Versão 10")
+                Assert.Contains("-   Sucesso:", VerificarUpdate())
             Finally
                 Recepcao(-1)
                 Http.Kill()
