@@ -52,11 +52,12 @@ Public Class frmSQL
          Me.DataGridView1.DataSource = Nothing
 
          ' This is a substring test on the lower-cased text. A name such as "updated" is rejected,
-         ' and so is any text lacking "select".
+         ' and so is any text not starting with "select": the engine runs the statement its first
+         ' word names, and the form runs only a SELECT.
          If (SQL.ToLower.Contains("update") Or _
           SQL.ToLower.Contains("delete") Or _
           SQL.ToLower.Contains("insert")) OrElse _
-          (Not SQL.ToLower.Contains("select")) Then
+          (Not SQL.ToLower.StartsWith("select")) Then
             Throw New Exception("Comando não permitido!")
          End If
 

@@ -287,6 +287,23 @@ Partial Public Class DorreVexServicoTests
         Assert.Contains("Seu DorreVex está atualizado", Diario())
         Clica("btSQL")
         Dim Sql As Form = Tela.Na(Function() Application.OpenForms.Cast(Of Form).Single(Function(f) f.Name = "frmSQL"))
+        ' It runs a SELECT and refuses any other statement (its message box closed here), however
+        ' the statement's first word is written
+        Dim Campo = Function(Nome As String) Sql.Controls.Find(Nome, True)(0)
+        Dim RodaSql = Sub(Texto As String)
+                          Tela.Executar(Sub()
+                                            Campo("txtSQL").Text = Texto
+                                            Using Relogio As New Timer With {.Interval = 100}
+                                                AddHandler Relogio.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso f IsNot Sql).ToList.ForEach(Sub(f) f.Close())
+                                                Relogio.Start()
+                                                CType(Campo("btExecutarSQL"), Button).PerformClick()
+                                            End Using
+                                        End Sub)
+                      End Sub
+        RodaSql("select Nome from PACIENTE where CodPaciente=1")
+        Assert.StartsWith("1 linha(s)", Tela.Na(Function() Campo("lbStatus").Text))
+        RodaSql("upd""ate"" PACIENTE set Profissao='select' where CodPaciente=2")
+        Assert.Empty(Clinica.Linhas("select CodPaciente from PACIENTE where Profissao='select'").Rows)
         Tela.Executar(AddressOf Sql.Close)
         ClicaEFecha("btDebug", "frmDebugger")
     End Sub
