@@ -404,12 +404,13 @@ Public Class ClasseAnalisaExpressao
             'String
             P = P + 1
             Atual = Mid(VStr, P, 1)
-            Do While P <= Len(VStr) And Atual <> "'"
+            Do While P <= Len(VStr) And (Atual <> "'" Or Mid(VStr, P + 1, 1) = "'")
                 Resultado = Resultado & Atual
+                If Atual = "'" Then P = P + 1
                 P = P + 1
                 Atual = Mid(VStr, P, 1)
             Loop
-            ' This skips the closing quote. There is no escape for a quote inside a string.
+            ' This skips the closing quote. A doubled quote inside a string stands for one quote.
             P = P + 1
             TipoToken = enumTipoToken.eTipoTokenConstanteString
         ElseIf Atual = "(" Then

@@ -421,6 +421,7 @@ Public Class utilTags
                 If BuscaFonetica Then
                     TagsTemp(I) = Global.ZenleTro.UString.StringFonetica(TagsTemp(I))
                 End If
+                TagsTemp(I) = Replace(TagsTemp(I), "'", "''")
 
                 If TipoTag <> "" Then
                     If DonoTag = 0 Then
@@ -481,6 +482,7 @@ Public Class utilTags
                 If BuscaFonetica Then
                     TagsTemp(I) = Global.ZenleTro.UString.StringFonetica(TagsTemp(I))
                 End If
+                TagsTemp(I) = Replace(TagsTemp(I), "'", "''")
                 If TipoTag <> "" Then
                     If CodPaciente = 0 Then
                         If daTags.GetByFilter(Resultado, True, 0, "*", "TipoTag='" & TipoTag & "' AND " & Campo & "='" & TagsTemp(I) & "'", FilterMedico, -1) Then

@@ -167,5 +167,10 @@ Public Class DorreVexAgendaTests
         Assert.Equal("ERRO: Falta de parametros", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", "DRASOUZA"))
         ' User 1's person record has a photo (a PNG in DADOS\IMAGENS)
         Assert.Contains("""Foto"":""iVBORw0KGgo", Clinica.ExecutarTexto("INFOAGENDAONLINE", "GET_INFORMACOES_AGENDA", "1"))
+        ' A new photo for user 1, sent twice under a name with a quote: the second replaces the first
+        Dim Foto As String = "1;{""NomeAgenda"":""Dra Souza Online"",""FotoAlterada"":true,""NomeFoto"":""foto d'avila.jpg"",""Foto"":""iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mNk+M9QDwADhgGAWjR9awAAAABJRU5ErkJggg==""}"
+        Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", Foto))
+        Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", Foto))
+        Assert.Single(Clinica.Linhas("select NomeArquivo from IMAGENS").Rows.Cast(Of DataRow).Where(Function(r) r(0).ToString.Trim = "foto d'avila.jpg"))
     End Sub
 End Class
