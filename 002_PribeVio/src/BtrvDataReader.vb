@@ -159,8 +159,8 @@ Public Class BtrvDataReader
     End Function
 
     Public Function GetOrdinal(ByVal name As String) As Integer Implements System.Data.IDataRecord.GetOrdinal
-        ' The name is passed as given, while Item(name) upper-cases it before the same lookup.
-        Return m_Command.SQL.ListFields.Find(name)
+        ' Upper-cased, as Item(name) does, since the field list holds upper-case names.
+        Return m_Command.SQL.ListFields.Find(name.ToUpper)
     End Function
 
     Public Function GetString(ByVal i As Integer) As String Implements System.Data.IDataRecord.GetString

@@ -148,8 +148,8 @@ Public Class BtrvDataReader
     End Function
 
     Public Function GetOrdinal(ByVal name As String) As Integer Implements System.Data.IDataReader.GetOrdinal
-        ' The name is passed as given, while the string Item indexer upper-cases it first.
-        Return m_Command.SQL.ListFields.Find(name)
+        ' Upper-cased first, as the string Item indexer does: the field list holds upper-case names.
+        Return m_Command.SQL.ListFields.Find(name.ToUpper)
     End Function
 
     Public Function GetString(ByVal i As Integer) As String Implements System.Data.IDataReader.GetString

@@ -175,6 +175,8 @@ Public Class PribeVioTests
       Assert.Equal("2,BRUNO,11/20/1975 00:00:00,20.25,1", Sel(Cn, "SELECT * FROM PACIENTE JOIN MEDICO ON PACIENTE.MEDICO = MEDICO.CODMEDICO WHERE PACIENTE.CODIGO = 2"))
       Dim Nomes As New List(Of String)
       Using Leitor As IDataReader = New BtrvCommand("SELECT NOME FROM PACIENTE WHERE VALOR >= 20", Cn).ExecuteReader()
+        ' A name in another case than the upper-case one held, as the string indexer takes it.
+        Assert.Equal(0, Leitor.GetOrdinal("Nome"))
         While Leitor.Read()
           Nomes.Add(Leitor.GetString(0))
         End While
