@@ -19,9 +19,9 @@ Partial Public Class TabelasDoctors
       .AddField("CodItemEstoque", TBtrieveFieldType.Int, 17, 4)
       .AddField("UsadoOnde", TBtrieveFieldType.Str, 21, 1)
 
-      .AddField("FillerInt1", TBtrieveFieldType.Int, 21, 4)
-      .AddField("FillerInt2", TBtrieveFieldType.Int, 25, 4)
-      .AddField("FillerStr", TBtrieveFieldType.Str, 29, 50)
+      .AddField("FillerInt1", TBtrieveFieldType.Int, 22, 4)
+      .AddField("FillerInt2", TBtrieveFieldType.Int, 26, 4)
+      .AddField("FillerStr", TBtrieveFieldType.Str, 30, 50)
 
       .AddIndex("CodKit", 0, "CodKit")
       ' Keys 1 and 2 hold the same three fields in a different order. A search by procedure plus

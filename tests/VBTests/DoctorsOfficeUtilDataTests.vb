@@ -59,6 +59,25 @@ Public Class DoctorsOfficeUtilDataTests
         IO.Directory.Delete(Pasta, True)
     End Sub
 
+    ' A surgical kit written through its layout keeps where it is used (UsadoOnde)
+    <Fact>
+    Public Sub KitCirurgicoGuardaUsadoOnde()
+        Dim Arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "kitcir_" & Guid.NewGuid.ToString("N") & ".dat")
+        Assert.Equal(0, BtrvTableFile.BtrvFiles.CreateTable(Arquivo, TabelasDoctors.KitCirurgico))
+        Dim Kit As New PribeVio.BtrvTable(Arquivo, TabelasDoctors.KitCirurgico)
+        Assert.Equal(0, Kit.Open())
+        Kit.AddNew()
+        Kit.FieldValue("CodKit") = 1
+        Kit.FieldValue("CodItemEstoque") = 77
+        Kit.FieldValue("UsadoOnde") = "C"
+        Assert.Equal(0, Kit.Insert())
+        Assert.Equal(0, Kit.MoveFirst())
+        Assert.Equal("C", Kit.FieldValue("UsadoOnde"))
+        Assert.Equal(77, Kit.FieldValue("CodItemEstoque"))
+        Kit.Close()
+        IO.File.Delete(Arquivo)
+    End Sub
+
     Private Shared Function Horas(ByVal Colecao As Collection) As List(Of String)
         Return Colecao.Cast(Of ClasseHorarioAgenda).Select(Function(h) h.Hora).ToList
     End Function
