@@ -344,16 +344,15 @@ Public Class mdlZapAtendimentoAnterior
             Fone = IIf(JsonMensagemAtual.Item("phone") IsNot Nothing, JsonMensagemAtual.Item("phone").ToString.Trim, "")
             MessageID = IIf(JsonMensagemAtual.Item("messageId") IsNot Nothing, JsonMensagemAtual.Item("messageId").ToString.Trim, "")
 
-            ' Each chained Item call needs its parent object to exist. With no listResponseMessage
-            ' the call throws, the method returns False, and Fone and MessageID keep the values
-            ' already read.
-            If JsonMensagemAtual.Item("listResponseMessage").Item("selectedRowId") IsNot Nothing Then SelectedRowId = JsonMensagemAtual.Item("listResponseMessage").Item("selectedRowId").ToString.Trim
+            ' A message without listResponseMessage or buttonReply leaves the values read from that
+            ' object as they were passed in.
+            If JsonMensagemAtual.Item("listResponseMessage")?.Item("selectedRowId") IsNot Nothing Then SelectedRowId = JsonMensagemAtual.Item("listResponseMessage").Item("selectedRowId").ToString.Trim
             ' The button id is read only when the list reply gave no row id, so a list selection
             ' takes priority over a button.
-            If SelectedRowId = "" Then If JsonMensagemAtual.Item("buttonReply").Item("buttonId") IsNot Nothing Then SelectedRowId = JsonMensagemAtual.Item("buttonReply").Item("buttonId").ToString.Trim
+            If SelectedRowId = "" Then If JsonMensagemAtual.Item("buttonReply")?.Item("buttonId") IsNot Nothing Then SelectedRowId = JsonMensagemAtual.Item("buttonReply").Item("buttonId").ToString.Trim
 
-            If JsonMensagemAtual.Item("listResponseMessage").Item("title") IsNot Nothing Then SelectedRowId = JsonMensagemAtual.Item("listResponseMessage").Item("title").ToString.Trim
-            If Title = "" Then If JsonMensagemAtual.Item("buttonReply").Item("buttonId") IsNot Nothing Then SelectedRowId = JsonMensagemAtual.Item("buttonReply").Item("buttonId").ToString.Trim
+            If JsonMensagemAtual.Item("listResponseMessage")?.Item("title") IsNot Nothing Then Title = JsonMensagemAtual.Item("listResponseMessage").Item("title").ToString.Trim
+            If Title = "" Then If JsonMensagemAtual.Item("buttonReply")?.Item("message") IsNot Nothing Then Title = JsonMensagemAtual.Item("buttonReply").Item("message").ToString.Trim
         Catch ex As Exception
             Debug.Print(ex.Message)
             erro = ex.Message
