@@ -483,7 +483,7 @@ Public Class utilBots
                         .EstacaoOrigem = RegAgenda.NomeAgenda
                         .HoraEnvio = Now.ToString("HH:mm")
                         .HoraMensagem = Now.ToString("HH:mm")
-                        .Mensagem = "Tipo=Cancelamento;" &
+                        .Mensagem = "Tipo=Confirmacao;" &
                             "NomeAgenda=" & RegAgenda.NomeAgenda & ";" &
                             "Agendamento=" & RegAgenda.CodAgendamento.ToString & ";" &
                             "NomePaciente=" & RegAgenda.NomePaciente & ";" &
@@ -512,7 +512,7 @@ Public Class utilBots
                         .Lida = "N"
                         .HoraEnvio = Now.ToString("HH:mm")
                         .HoraMensagem = Now.ToString("HH:mm")
-                        .Mensagem = "Tipo=Confirmacao;" &
+                        .Mensagem = "Tipo=Cancelamento;" &
                             "NomeAgenda=" & RegAgenda.NomeAgenda & ";" &
                             "Agendamento=" & RegAgenda.CodAgendamento.ToString & ";" &
                             "NomePaciente=" & RegAgenda.NomePaciente & ";" &
