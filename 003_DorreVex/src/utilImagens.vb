@@ -137,11 +137,10 @@ Public Class utilImagens
 
     Public Shared Function GetImageFromByteArray(byteArrayIn As Byte()) As Image
 
-        Using ms As New MemoryStream(byteArrayIn)
+        ' The stream stays open: the image reads from it for as long as it lives.
+        Dim ms As New MemoryStream(byteArrayIn)
 
-            Return Image.FromStream(ms)
-
-        End Using
+        Return Image.FromStream(ms)
 
     End Function
 
