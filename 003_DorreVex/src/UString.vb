@@ -47,14 +47,9 @@ Public Class UString
                         End While
                         Exit For
                     End If
-                    ' Outside quotes, an ordinary character is taken only as the first
-                    ' character of the token. The next such character ends the token, so these
-                    ' tokens are one character long.
-                    If Token.Length = 0 Then
-                        Token.Append(Frase(I))
-                    Else
-                        Exit For
-                    End If
+                    ' Outside quotes, ordinary characters are added to the token until a
+                    ' delimiter ends it.
+                    Token.Append(Frase(I))
             End Select
         Next
         Return Token.ToString.ToUpper
@@ -107,11 +102,7 @@ Public Class UString
                         End While
                         Exit For
                     End If
-                    If Token.Length = 0 Then
-                        Token.Append(Frase(I))
-                    Else
-                        Exit For
-                    End If
+                    Token.Append(Frase(I))
             End Select
         Next
         Frase = Frase.Substring(I)
@@ -146,11 +137,7 @@ Public Class UString
                         End While
                         Exit For
                     End If
-                    If Token.Length = 0 Then
-                        Token.Append(Frase(I))
-                    Else
-                        Exit For
-                    End If
+                    Token.Append(Frase(I))
             End Select
         Next
         Return Token.ToString.ToUpper
