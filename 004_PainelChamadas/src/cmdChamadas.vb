@@ -226,9 +226,9 @@ Public Class cmdChamadas
                     Dim parSalvar As String() = campos(1).Split("=")
                     SalvarChamadaConfig = IIf(parSalvar(1).Trim.ToLower.Contains("true"), True, False)
 
-                    Dim parAnimar As String() = campos(1).Split("=")
+                    Dim parAnimar As String() = campos(2).Split("=")
                     AnimarPainelUltimaChamada = IIf(parAnimar(1).Trim.ToLower.Contains("true"), True, False)
-                    Dim parSom As String() = campos(2).Split("=")
+                    Dim parSom As String() = campos(3).Split("=")
                     EmitirSomUltimaChamada = IIf(parSom(1).Trim.ToLower.Contains("true"), True, False)
 
                     ' campos(4) holds the comma-separated visual settings. The result of

@@ -154,7 +154,7 @@ Public Class PainelChamadasTests
     Public Sub MensagensDeConfiguracaoMudamAsNoticiasEOVisual()
         Dim clinica As String = ClinicaComMensagens(
             "TIPO=PAINEL_CONFIG_NEWSCLINICA;ANIMAR=false;SOM=false",
-            "TIPO=PAINEL_CONFIG_VISUAL;ANIMAR=false;SOM=false;SALVAR=false;FontColorTituloNews=#FF0000,FundoColorChamadaAtual=#008000")
+            "TIPO=PAINEL_CONFIG_VISUAL;SALVAR=true;ANIMAR=false;SOM=true;FontColorTituloNews=#FF0000,FundoColorChamadaAtual=#008000")
 
         ' Started with the news block on; after the start the clinic publishes a news item, then the messages come.
         Dim paginas As String() = PaginasDoPainel(clinica, "noticias", "chamadas", "chamadas")
@@ -164,6 +164,9 @@ Public Class PainelChamadasTests
         Assert.DoesNotContain("color:#FF0000", paginas(2))
         Assert.Contains(".NewsTitulo{color:#FF0000;}", paginas(3))
         Assert.Contains(".quadroLimitadorPacAtual{background-color:#008000;}", paginas(3))
+        ' The page animates and sounds as the message's ANIMAR and SOM say.
+        Assert.Contains("var pAnimarPainel = false;", paginas(3))
+        Assert.Contains("var pEmitirSom = true;", paginas(3))
         Assert.DoesNotContain("[@", paginas(3))
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(paginas(3), "url\('assets/bgs/'\)").Count)
         Assert.Equal({"S", "S"}, LidasDaEstacao(clinica))
@@ -174,7 +177,7 @@ Public Class PainelChamadasTests
     Public Sub OpcoesRefreshMostraDeNovoAPaginaComAsChamadas()
         Dim clinica As String = ClinicaComMensagens(
             "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=ANA PEREIRA;CONSULTORIO=Consultorio 2",
-            "TIPO=PAINEL_CONFIG_VISUAL;ANIMAR=false;SOM=false;SALVAR=false;FontColorTituloNews=#FF0000,CaminhoLogo=outro.png")
+            "TIPO=PAINEL_CONFIG_VISUAL;SALVAR=false;ANIMAR=false;SOM=false;FontColorTituloNews=#FF0000,CaminhoLogo=outro.png")
 
         Dim paginas As String() = PaginasDoPainel(clinica, "chamadas", "chamadas", "Refresh")
 
