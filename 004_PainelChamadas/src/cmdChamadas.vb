@@ -202,9 +202,9 @@ Public Class cmdChamadas
                     ' " TRUE " gives True.
                     SalvarChamadaConfig = IIf(parSalvar(1).Trim.ToLower.Contains("true"), True, False)
 
-                    Dim parAnimar As String() = campos(1).Split("=")
+                    Dim parAnimar As String() = campos(2).Split("=")
                     AnimarPainelUltimaChamada = IIf(parAnimar(1).Trim.ToLower.Contains("true"), True, False)
-                    Dim parSom As String() = campos(2).Split("=")
+                    Dim parSom As String() = campos(3).Split("=")
                     EmitirSomUltimaChamada = IIf(parSom(1).Trim.ToLower.Contains("true"), True, False)
 
                     Return True

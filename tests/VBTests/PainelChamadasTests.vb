@@ -153,7 +153,7 @@ Public Class PainelChamadasTests
     <Fact>
     Public Sub MensagensDeConfiguracaoMudamAsNoticiasEOVisual()
         Dim clinica As String = ClinicaComMensagens(
-            "TIPO=PAINEL_CONFIG_NEWSCLINICA;ANIMAR=false;SOM=false",
+            "TIPO=PAINEL_CONFIG_NEWSCLINICA;SALVAR=true;ANIMAR=false;SOM=false",
             "TIPO=PAINEL_CONFIG_VISUAL;SALVAR=true;ANIMAR=false;SOM=true;FontColorTituloNews=#FF0000,FundoColorChamadaAtual=#008000")
 
         ' Started with the news block on; after the start the clinic publishes a news item, then the messages come.
