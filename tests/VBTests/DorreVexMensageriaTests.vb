@@ -171,7 +171,11 @@ Public Class DorreVexMensageriaTests
         Clinica.ExecutarTexto("WHATSAPP", "SET_WPP_PENDENTE", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11977770001"",""Mensagem"":""Resultado disponivel""}")
         Clinica.ExecutarTexto("WHATSAPP", "SET_WPP_PENDENTE", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11977770002|FABIO LIMA"",""TipoCodDono"":""A"",""CodigoDono"":7002,""Mensagem"":""@NomePacienteSimples, confirme as @HoraAg @BotaoConfirmaCancela""}")
         Clinica.ExecutarTexto("WHATSAPP", "SET_WPP_PENDENTE", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11977770003"",""Mensagem"":""Sem WhatsApp""}")
+        Agendamento(7005, Today.AddDays(2), "IGOR REIS", "11977770004")
+        Clinica.ExecutarTexto("WHATSAPP", "SET_WPP_PENDENTE", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11977770004"",""TipoCodDono"":""A"",""CodigoDono"":7005,""Mensagem"":""Sem WhatsApp @BotaoConfirmaCancela""}")
         Tique("ContadorWPPEnviarDaLista")
+        Assert.Equal("Erro; Pelo menos um destinatario está vazio ou não possui whatsapp", Clinica.ExecutarTexto("WHATSAPP", "SEND_TEXT_MESSAGE", "11977770003;Sem WhatsApp"))
+        Assert.Equal("Erro; Numero de telefone vazio ou incorreto", Clinica.ExecutarTexto("WHATSAPP", "SEND_IMAGE_MESSAGE", "11977770003;iVBORw0KGgo=;image/png;Sem WhatsApp"))
         Dim Enviadas = Gateway.Mensagens("whatsapp")
         Assert.Equal("Resultado disponivel", CStr(Enviadas.Single(Function(m) CStr(m("Para")) = "5511977770001" AndAlso CStr(m("Tipo")) = "texto")("Texto")))
         Dim Botoes As JObject = Enviadas.Single(Function(m) CStr(m("Para")) = "5511977770002" AndAlso CStr(m("Tipo")) = "botoes")
@@ -181,6 +185,7 @@ Public Class DorreVexMensageriaTests
         Dim Falha As DataRow = Clinica.Linhas("select * from LISTAENVIOMENSAGENS where Destinatarios='11977770003'").Rows(0)
         Assert.Equal("F", Falha("Status").ToString)
         Assert.Equal("Erro; Pelo menos um destinatario está vazio ou não possui whatsapp", Falha("ObsStatus").ToString.Trim)
+        Assert.Equal("ERRO; Pelo menos um destinatario está vazio ou não possui whatsapp", Clinica.Linhas("select * from LISTAENVIOMENSAGENS where Destinatarios='11977770004'").Rows(0)("ObsStatus").ToString.Trim)
         Assert.DoesNotContain(Enviadas, Function(m) CStr(m("Texto")) = "Sem WhatsApp")
     End Sub
 

@@ -182,7 +182,7 @@ Public Class cmdEnvioWpps
         fone = TratarTelefone(phone)
 
         'se o telefone for invalido(vazio ou com WhatsApp) não pode enviar a mensagem
-        If fone = "" OrElse fone.Contains("Erro") Then
+        If fone = "" OrElse fone.ToUpper.Contains("ERRO") Then
             Return "Erro; Pelo menos um destinatario está vazio ou não possui whatsapp"
         End If
 
@@ -435,8 +435,9 @@ Public Class cmdEnvioWpps
                         fone = TratarTelefone(lstFones(i))
 
                         'se o telefone for invalido(vazio ou com WhatsApp) não pode enviar a mensagem
-                        If fone = "" OrElse fone.Contains("Erro") Then
+                        If fone = "" OrElse fone.ToUpper.Contains("ERRO") Then
                             MsgRetornoAPI = "Erro; Pelo menos um destinatario está vazio ou não possui whatsapp"
+                            Return False
                         End If
 
                         If msg = "" Then
@@ -582,9 +583,10 @@ Public Class cmdEnvioWpps
                         fone = TratarTelefone(lstFones(i))
 
                         'se o telefone for invalido(vazio ou com WhatsApp) não pode enviar a mensagem
-                        If fone = "" OrElse fone.Contains("Erro") Then
+                        If fone = "" OrElse fone.ToUpper.Contains("ERRO") Then
                             ' Upper-case ERRO is what the check after the loop looks for.
                             ErroStr &= "ERRO; Pelo menos um destinatario está vazio ou não possui whatsapp"
+                            Continue For
                         End If
 
                         'para funcionar a mensagem via API, é necessário montar o JSON da requisição
@@ -776,8 +778,9 @@ Public Class cmdEnvioWpps
                         fone = TratarTelefone(lstFones(i))
 
                         'se o telefone for invalido(vazio ou com WhatsApp) não pode enviar a mensagem
-                        If fone = "" OrElse fone.Contains("Erro") Then
+                        If fone = "" OrElse fone.ToUpper.Contains("ERRO") Then
                             ErroStr &= "ERRO; Pelo menos um destinatario está vazio ou não possui whatsapp"
+                            Continue For
                         End If
 
                         'para funcionar a mensagem via API, é necessário montar o JSON da requisição
@@ -955,8 +958,9 @@ Public Class cmdEnvioWpps
                         fone = TratarTelefone(lstFones(i))
 
                         'se o telefone for invalido(vazio ou com WhatsApp) não pode enviar a mensagem
-                        If fone = "" OrElse fone.Contains("Erro") Then
+                        If fone = "" OrElse fone.ToUpper.Contains("ERRO") Then
                             ErroStr &= "ERRO; Pelo menos um destinatario está vazio ou não possui whatsapp"
+                            Continue For
                         End If
 
                         'para funcionar a mensagem via API, é necessário montar o JSON da requisição
@@ -1108,8 +1112,9 @@ Public Class cmdEnvioWpps
                         fone = TratarTelefone(lstFones(i))
 
                         'se o telefone for invalido(vazio ou com WhatsApp) não pode enviar a mensagem
-                        If fone = "" OrElse fone.Contains("Erro") Then
-                            ErroStr &= "Erro; Pelo menos um destinatario está vazio ou não possui whatsapp"
+                        If fone = "" OrElse fone.ToUpper.Contains("ERRO") Then
+                            ErroStr &= "ERRO; Pelo menos um destinatario está vazio ou não possui whatsapp"
+                            Continue For
                         End If
 
                         If msg = "" Then
@@ -1216,7 +1221,7 @@ Public Class cmdEnvioWpps
         fone = TratarTelefone(phone)
 
         'se o telefone for invalido(vazio ou com WhatsApp) não pode enviar a mensagem
-        If fone = "" OrElse fone.Contains("Erro") Then
+        If fone = "" OrElse fone.ToUpper.Contains("ERRO") Then
             Return "Erro; Numero de telefone vazio ou incorreto"
         End If
 
