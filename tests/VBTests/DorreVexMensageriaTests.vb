@@ -304,4 +304,22 @@ Public Class DorreVexMensageriaTests
         Assert.True(Gateway.Saldo() <= Saldo - 2)
         Assert.DoesNotContain(Gateway.Mensagens("sms"), Function(m) CStr(m("Para")) = "11977771001")
     End Sub
+
+    ' The Meta bot's task with a patient text holding a ';' reads the webhook JSON whole.
+    <Fact>
+    Public Sub FluxoMeta_TextoComPontoEVirgula()
+        Dim Chaves()() As String = {({"Instalacao", "UltimaVersaoExecutada", "12.0"}), ({"METAOFICIAL", "USA_META", "1"}), ({"Whatsapp", "BOTUsaBotAgendamento", "-1"})}
+        For Each Par As String() In Chaves
+            UIni.INIWrite(Ini, Par(0), Par(1), Par(2))
+        Next
+        Try
+            Clinica.NaVezDaTarefa(Function() DorreVex.cmdHandlers.cmdFluxoMetaAgendamento.ExecutaTarefaDorreVex(New DorreVex.ServicosDoctors.ClasseTarefa With {.Comando = "MENSAGEM_RECEBIDA",
+                .Parametros = "1;{""entry"":[{""changes"":[{""value"":{""messages"":[{""from"":""5511977770001"",""id"":""wamid.1"",""text"":{""body"":""Bom dia; quero marcar""}}]}}]}]};"}))
+            Assert.Equal("", DorreVex.cmdHandlers.cmdFluxoMetaAgendamento.LastEventDescription)
+        Finally
+            For Each Par As String() In Chaves
+                UIni.INIWrite(Ini, Par(0), Par(1), "")
+            Next
+        End Try
+    End Sub
 End Class

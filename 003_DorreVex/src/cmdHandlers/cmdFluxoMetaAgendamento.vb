@@ -81,6 +81,9 @@ Public Class cmdFluxoMetaAgendamento
         If Tarefa Is Nothing Then Return Nothing
 
         Dim vetParam As String() = Tarefa.Parametros.Split(";")
+        ' A ';' inside the webhook JSON (e.g. in the patient's text) splits it too: the parts between
+        ' the first and the last ';' are joined back into position 1.
+        If vetParam.Length > 3 Then vetParam = {vetParam(0), String.Join(";", vetParam, 1, vetParam.Length - 2), vetParam(vetParam.Length - 1)}
 
         Try
 

@@ -94,9 +94,9 @@ Public Class cmdFluxoZapAgendamento
         End If
 
         Dim vetParametro As String()
-        ' vetParametro(2) holds the message JSON. A ';' inside the payload splits it, so only the
-        ' text up to the first ';' reaches JObject.Parse.
-        vetParametro = Tarefa.Parametros.Split(";")
+        ' vetParametro(2) holds the message JSON: all the text after the second ';', so a ';' inside
+        ' the payload stays in it.
+        vetParametro = Tarefa.Parametros.Split(New Char() {";"c}, 3)
 
         Try
             Select Case Tarefa.Comando
