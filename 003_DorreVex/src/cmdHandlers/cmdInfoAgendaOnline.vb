@@ -337,7 +337,6 @@ Namespace cmdHandlers
                                             Return True
                                         End If
                                     End If
-                                    fechaConexoes()
                                 End If
                             End If
                         End If
@@ -345,6 +344,8 @@ Namespace cmdHandlers
                 End If
             Catch ex As Exception
                 Debug.Print(ex.Message)
+            Finally
+                If dbPessoas IsNot Nothing Then fechaConexoes()
             End Try
         End Function
         Private Shared Function GerarNovoCodigoDetalhePessoa(ByVal CodigoFoto As Integer, ByVal CodigoUsuario As String) As String
