@@ -84,7 +84,7 @@ Public Class UString
                         I += 1
                     End If
                     Exit For
-                Case ","
+                Case ")", ","
                     If Token.Length = 0 Then
                         Token.Append(Frase(I))
                         I += 1
