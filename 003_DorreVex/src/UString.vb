@@ -78,13 +78,7 @@ Public Class UString
             Select Case Frase(I)
                 Case " "
                     Exit For
-                Case "("
-                    If Token.Length = 0 Then
-                        Token.Append(Frase(I))
-                        I += 1
-                    End If
-                    Exit For
-                Case ")", ","
+                Case "(", ")", ","
                     If Token.Length = 0 Then
                         Token.Append(Frase(I))
                         I += 1
