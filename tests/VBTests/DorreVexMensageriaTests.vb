@@ -322,4 +322,15 @@ Public Class DorreVexMensageriaTests
             Next
         End Try
     End Sub
+
+    ' The Meta account lookup needs the virtual table, which the sample lacks (its layout is not
+    ' here): every call says it could not open its tables, not only the first.
+    <Fact>
+    Public Sub MetaOficial_DadosDaApiSemTabelaVirtual()
+        Dim Tarefa As New DorreVex.ServicosDoctors.ClasseTarefa With {.Comando = "GET_DADOS_API_META", .Parametros = "DRSILVA;1"}
+        For Vez As Integer = 1 To 2
+            Assert.Null(Clinica.NaVezDaTarefa(Function() DorreVex.cmdHandlers.cmdMetaOficial.ExecutaTarefaDorreVex(Tarefa)))
+            Assert.StartsWith("Erro ao inicializar banco de dados", DorreVex.cmdHandlers.cmdMetaOficial.LastEventDescription)
+        Next
+    End Sub
 End Class

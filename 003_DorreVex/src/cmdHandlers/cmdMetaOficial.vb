@@ -151,6 +151,7 @@ Public Class cmdMetaOficial
 
         Catch ex As Exception
             ErrorMsg = "Exception: " & ex.Message
+            Return False
         End Try
 
         Return True
