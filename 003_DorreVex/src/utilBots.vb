@@ -269,17 +269,17 @@ Public Class utilBots
     End Function
     ''' <summary>
     ''' Entries come from GetListaEspecialidadesAgOnline as "position;description;CBO". This
-    ''' compares the description and returns the first field, the 1-based menu position in that
-    ''' sorted list. The comparison is case-sensitive after Trim; no match gives 0.
+    ''' compares the description and returns the third field, the specialty's CBO code. The
+    ''' comparison is case-sensitive after Trim; no match gives 0.
     ''' </summary>
     Public Shared Function getCodCBOByName(nomeEspec As String) As Integer
         Dim lstEspec As List(Of String) = GetListaEspecialidadesAgOnline("Consulta")
         Dim retorno As Integer = 0
         For Each item In lstEspec
             Dim temp As String() = item.Split(";")
-            If temp.Length >= 2 Then
+            If temp.Length >= 3 Then
                 If temp(1).Trim = nomeEspec.Trim Then
-                    retorno = Convert.ToInt32(temp(0))
+                    retorno = Convert.ToInt32(temp(2))
                     Exit For
                 End If
             End If
