@@ -45,7 +45,9 @@ Public Class cmdChat
                     Return System.Text.Encoding.UTF8.GetBytes((Carregar_Mensagens_Conversa(IDConversa)))
                 Case "Enviar_Mensagem"
                     Dim codusuario As Long = CLng(Parametros(0))
+                    Dim IDConversa As Long = CLng(Parametros(1))
                     chat = New utilChatMensagem(codusuario)
+                    ConversaAtual = chat.ObterConversa(IDConversa)
                     Enviar_Mensagem(Parametros(2), Parametros(3), Parametros(4), Parametros(5), Parametros(6))
             End Select
         Catch ex As Exception
