@@ -69,6 +69,9 @@ Public Class DorreVexTextosTests
         Assert.StartsWith("sucesso;", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_HISTORICO", "1;2;" & DataInv & ";padrao;false;" & Linhas & ";"))
         Assert.Contains("|QUEIXA||Cefaleia|", Clinica.ExecutarTexto("HISTORICO", "OBTER_HISTORICOFORMATADO_COMPOSICOES_EX", "DRSILVA;2;" & Data & ";;"))
         Assert.StartsWith("sucesso;", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_PRECONSULTA", "1;2;" & DataInv & ";padrao;;1;" & Linhas))
+        ' A pre-consultation's lines are numbered in order
+        Assert.StartsWith("sucesso;", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_PRECONSULTA", "1;9;" & DataInv & ";padrao;;1;[{""Atributo"":""@PESO"",""Obs"":"""",""Historico"":""70 kg""},{""Atributo"":""@ALTURA"",""Obs"":"""",""Historico"":""1,75 m""}]"))
+        Assert.Equal("1|2", String.Join("|", Clinica.Linhas("select CodLinhaPreCons from PRECONSULTA where CodPaciente=9").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString)))
         Dim Png = "iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mNk+M9QDwADhgGAWjR9awAAAABJRU5ErkJggg=="
         Assert.Equal("sucesso;Imagem salva com sucesso", Clinica.ExecutarTexto("HISTORICO", "ANEXAR_IMAGEM_HISTORICO", "3;" & DataInv & ";2;QUEIXA;1;1;png;" & Png))
         Assert.Contains(".jpg|Febre|", Clinica.ExecutarTexto("HISTORICO", "OBTER_HISTORICOFORMATADO_COMPOSICOES_EX", "DRASOUZA;3;" & Data & ";;"))

@@ -1306,6 +1306,7 @@ Namespace cmdHandlers
                     mdlPreConsulta = New ClasseORMPreConsulta
                     mdlPreConsulta.Atributo = itemHistorico.Atributo
                     mdlPreConsulta.CodLinhaPreCons = Convert.ToByte(Chr(counter + 1))
+                    counter += 1
                     mdlPreConsulta.CodMedico = CodMedico01
                     mdlPreConsulta.CodPaciente = CodPaciente
                     mdlPreConsulta.CodPreConsDia = Convert.ToByte(OldDivisaoLinha.ToString)
