@@ -90,6 +90,10 @@ Public Class DorreVexTextosTests
         Clinica.Comando("insert into HISTORICO (CodPaciente,DataConsulta,Atributo,Observacao,CodMedico,PosicaoAtributoHistorico,PosicaoHistoricoDia,Historico) values (9,'" & Ontem & "','EXAMES','A',1,2,2,'Fora%%\..\fora.txt%%')")
         Assert.Equal("dentro", UTF8.GetString(System.Convert.FromBase64String(Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("HISTORICO", "OBTER_ANEXO_HISTORICO", "9;" & Ontem & ";1;EXAMES"))("TextoAnexo").ToString())))
         Assert.Equal("", Clinica.ExecutarTexto("HISTORICO", "OBTER_ANEXO_HISTORICO", "9;" & Ontem & ";2;EXAMES"))
+        ' One named by its plain file name is read from DADOS\ANEXOS
+        IO.File.WriteAllText(IO.Path.Combine(Clinica.Pasta, "DADOS", "ANEXOS", "plano.txt"), "plano")
+        Clinica.Comando("insert into HISTORICO (CodPaciente,DataConsulta,Atributo,Observacao,CodMedico,PosicaoAtributoHistorico,PosicaoHistoricoDia,Historico) values (9,'" & Ontem & "','EXAMES','A',1,3,3,'Plano%%plano.txt%%')")
+        Assert.Equal("plano", UTF8.GetString(System.Convert.FromBase64String(Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("HISTORICO", "OBTER_ANEXO_HISTORICO", "9;" & Ontem & ";3;EXAMES"))("TextoAnexo").ToString())))
     End Sub
 
     ' RECEITA: the drugs as JSON (description from RTF) and as a table, one drug, the header file,

@@ -205,6 +205,8 @@ Namespace cmdHandlers
                         End While
                         Try
                             arquivoNome = historicoCampo.Split("%")(2)
+                            ' A plain file name gets the separator that the folder below ends without
+                            If arquivoNome <> "" AndAlso Not arquivoNome.StartsWith("\") Then arquivoNome = "\" & arquivoNome
                         Catch ex As Exception
                             Debug.Print(ex.Message)
                         End Try
