@@ -164,6 +164,12 @@ Public Class DorreVexAgendaTests
         Dim Info As String = Clinica.ExecutarTexto("INFOAGENDAONLINE", "GET_INFORMACOES_AGENDA", "DRASOUZA")
         Assert.Contains("""NomeAgenda"":""Dra Souza Online"",""Logradouro_END"":""Rua A"",""Numero_END"":""10""", Info)
         Assert.Contains("""Fone"":""1133334444"",""Celular"":""11999998888"",""PermissoesTpAtend"":""S,N,S""", Info)
+        ' Texts that hold a ';' are saved whole
+        Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA",
+            "DRASOUZA;{""NomeAgenda"":""Dra Souza Online"",""Logradouro_END"":""Rua A"",""Numero_END"":""10"",""Complemento_END"":""Sala 2; bloco B"",""Fone"":""1133334444"",""Celular"":""11999998888"",""PermissoesTpAtend"":""S,N,S"",""TextoAdicional"":""Traga exames; chegue cedo""}"))
+        Info = Clinica.ExecutarTexto("INFOAGENDAONLINE", "GET_INFORMACOES_AGENDA", "DRASOUZA")
+        Assert.Contains("""Complemento_END"":""Sala 2; bloco B""", Info)
+        Assert.Contains("""TextoAdicional"":""Traga exames; chegue cedo""", Info)
         Assert.Equal("ERRO: Falta de parametros", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", "DRASOUZA"))
         ' User 1's person record has a photo (a PNG in DADOS\IMAGENS)
         Assert.Contains("""Foto"":""iVBORw0KGgo", Clinica.ExecutarTexto("INFOAGENDAONLINE", "GET_INFORMACOES_AGENDA", "1"))

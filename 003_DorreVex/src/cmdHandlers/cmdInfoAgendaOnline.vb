@@ -46,7 +46,8 @@ Namespace cmdHandlers
             LastEventHadError = False
             LastErrorCode = 0
             Dim Comando As String = "'"
-            Dim Params() As String = Tarefa.Parametros.Split(";"c)
+            ' User;JSON: the JSON, whose texts may hold a ';', is all that follows the first ';'
+            Dim Params() As String = Tarefa.Parametros.Split({";"c}, 2)
             Try
                 Comando = Tarefa.Comando
                 Select Case Tarefa.Comando
