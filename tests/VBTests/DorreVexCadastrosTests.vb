@@ -54,6 +54,9 @@ Public Class DorreVexCadastrosTests
         Dim Codigo = NovoPaciente(1, "{""Nome"":""DANIEL ROCHA"",""DtNascimento"":""05/03/1990"",""CPF"":""52998224725"",""CodConvenio"":""1"",""Observacoes"":""alergico""}")
         Assert.Equal("DANIEL ROCHA|0305", String.Join("|", Clinica.Linhas("select Nome, MesDiaNascimento from PACIENTE where CodPaciente=" & Codigo).Rows(0).ItemArray))
         Assert.Equal("alergico", Clinica.Linhas("select Observacao from OBSPACIENTE where CodPaciente=" & Codigo).Rows(0)(0))
+        ' An observation that holds a ';' is saved whole
+        Dim Outro = NovoPaciente(1, "{""Nome"":""ELIAS PRADO"",""DtNascimento"":""07/08/1985"",""CodConvenio"":""1"",""Observacoes"":""alergico a dipirona; asma""}")
+        Assert.Equal("alergico a dipirona; asma", Clinica.Linhas("select Observacao from OBSPACIENTE where CodPaciente=" & Outro).Rows(0)(0))
         NovoPaciente(1, "{""CodPaciente"":" & Codigo & ",""Nome"":""DANIEL ROCHA"",""DtNascimento"":""05/03/1990"",""Email"":""daniel@exemplo.com"",""CodConvenio"":""1""}")
         Dim Resumo = Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("PACIENTE", "AgOnlineGet_ByCPF", "52998224725"))
         Assert.Equal(Codigo, CInt(Resumo("Codigo")))

@@ -50,7 +50,7 @@ Namespace cmdHandlers
             LastEventHadError = False
 
             ' Parameters are separated by ';'. For the insert command the whole string goes to
-            ' InsertUpdatePaciente, which splits it again, so the JSON must contain no ';'.
+            ' InsertUpdatePaciente, which splits it again into three, so the JSON may contain a ';'.
             Dim vetParamEntrada() As String = Tarefa.Parametros.Split(";"c)
             Try
                 Select Case Tarefa.Comando
@@ -130,7 +130,7 @@ Namespace cmdHandlers
         ''' on failure it holds the message.
         ''' </summary>
         Private Shared Function InsertUpdatePaciente(Params As String, ByRef MsgRetorno As String) As Boolean
-            Dim vetParamEntrada() As String = Params.Split(";"c)
+            Dim vetParamEntrada() As String = Params.Split({";"c}, 3)
             Dim CodUsuario As String = ""
             Dim CodMedico As String = ""
             Dim iCodMedico As Short
