@@ -212,6 +212,10 @@ Public Class DorreVexMensageriaTests
                                      ({"PESQUISAEnviarAtendimentosPermitidos", "1"}), ({"PESQUISAEnviarTextoMensagem", "@NomePacienteSimples, avalie a consulta: @LinkPesquisa"})}
             UIni.INIWrite(Agendas, "DRSILVA", Par(0), Par(1))
         Next
+        ' The agenda's choice to avoid weekends is read
+        UIni.INIWrite(Agendas, "DRSILVA", "PESQUISAEnviarEvitarFinalDeSemana", "1")
+        Assert.True(DorreVex.cmdHandlers.cmdAgendaMedica.getModelPesquisaAgenda("DRSILVA", New List(Of DoctorsOffice.Util.Orms.ClasseORMPesquisaTipoAtend)).PesquisaAgendaEnviarDiaUtil)
+        UIni.INIWrite(Agendas, "DRSILVA", "PESQUISAEnviarEvitarFinalDeSemana", "0")
         Clinica.Comando("insert into PESQUISATIPOATEND (CodTipoAtendimento,TipoAtendimento,DiasApos,ModeloEnviar,EnviarPesquisaSMS,EnviarPesquisaZAP,EnviarPesquisaEMAIL) values (1,'CONSULTA',1,1,'S','S','N')")
         Agendamento(7004, Today.AddDays(-1), "HELENA MOURA", "11977770002", "S")
         Try

@@ -512,7 +512,7 @@ Partial Public Class cmdAgendaMedica
         Dim retiaaconf As mdlAgendaPESQUISAConfig = New mdlAgendaPESQUISAConfig(NomeAgenda)
 
         Dim strEnviarPesquisaAgendamento As String = Global.ZenleTro.UIni.INIRead(AgendasINI, NomeAgenda, "PESQUISAEnviarPesquisaAgendamento", "0").Trim
-        Dim strPESQUISAEnviarEvitarFinalDeSemana As String = Global.ZenleTro.UIni.INIRead(AgendasINI, NomeAgenda, "PESQUISAEnviarEvitarFinalDeSemana=-", "0").Trim
+        Dim strPESQUISAEnviarEvitarFinalDeSemana As String = Global.ZenleTro.UIni.INIRead(AgendasINI, NomeAgenda, "PESQUISAEnviarEvitarFinalDeSemana", "0").Trim
         Dim strPESQUISAEnviarTextoMensagem As String = Global.ZenleTro.UIni.INIRead(AgendasINI, NomeAgenda, "PESQUISAEnviarTextoMensagem", "").Trim
         Dim strPesquisaTipoAtendimentosPermitidos As String = Global.ZenleTro.UIni.INIRead(AgendasINI, NomeAgenda, "PESQUISAEnviarAtendimentosPermitidos", "").Trim
 
