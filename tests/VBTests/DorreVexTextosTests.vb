@@ -68,10 +68,18 @@ Public Class DorreVexTextosTests
         Dim Linhas = "[{""Atributo"":""QUEIXA"",""Obs"":"""",""Historico"":""Cefaleia""}]"
         Assert.StartsWith("sucesso;", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_HISTORICO", "1;2;" & DataInv & ";padrao;false;" & Linhas & ";"))
         Assert.Contains("|QUEIXA||Cefaleia|", Clinica.ExecutarTexto("HISTORICO", "OBTER_HISTORICOFORMATADO_COMPOSICOES_EX", "DRSILVA;2;" & Data & ";;"))
+        ' History texts that hold a ';' are kept whole
+        Assert.Equal("sucesso;Historico alterado com sucesso", Clinica.ExecutarTexto("HISTORICO", "UPDATE", Data & ";1;1;1;Tosse; sem catarro"))
+        Assert.StartsWith("sucesso;", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_HISTORICO", "1;2;" & DataInv & ";padrao;false;[{""Atributo"":""QUEIXA"",""Obs"":"""",""Historico"":""Nausea; vomito""}];"))
+        Dim Formatados = Clinica.ExecutarTexto("HISTORICO", "OBTER_HISTORICOFORMATADO_COMPOSICOES_EX", "DRSILVA;1;" & Data & ";1;1") & Clinica.ExecutarTexto("HISTORICO", "OBTER_HISTORICOFORMATADO_COMPOSICOES_EX", "DRSILVA;2;" & Data & ";;")
+        Assert.Contains("Tosse; sem catarro", Formatados)
+        Assert.Contains("|QUEIXA||Nausea; vomito|", Formatados)
         Assert.StartsWith("sucesso;", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_PRECONSULTA", "1;2;" & DataInv & ";padrao;;1;" & Linhas))
         ' A pre-consultation's lines are numbered in order
         Assert.StartsWith("sucesso;", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_PRECONSULTA", "1;9;" & DataInv & ";padrao;;1;[{""Atributo"":""@PESO"",""Obs"":"""",""Historico"":""70 kg""},{""Atributo"":""@ALTURA"",""Obs"":"""",""Historico"":""1,75 m""}]"))
         Assert.Equal("1|2", String.Join("|", Clinica.Linhas("select CodLinhaPreCons from PRECONSULTA where CodPaciente=9").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString)))
+        Assert.StartsWith("sucesso;", Clinica.ExecutarTexto("HISTORICO", "INSERT_NEW_PRECONSULTA", "1;8;" & DataInv & ";padrao;;1;[{""Atributo"":""@PA"",""Obs"":"""",""Historico"":""12x8; sentado""}]"))
+        Assert.Equal("12x8; sentado", Clinica.Linhas("select PreCons from PRECONSULTA where CodPaciente=8").Rows(0)(0).ToString.Trim)
         Dim Png = "iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mNk+M9QDwADhgGAWjR9awAAAABJRU5ErkJggg=="
         Assert.Equal("sucesso;Imagem salva com sucesso", Clinica.ExecutarTexto("HISTORICO", "ANEXAR_IMAGEM_HISTORICO", "3;" & DataInv & ";2;QUEIXA;1;1;png;" & Png))
         Assert.Contains(".jpg|Febre|", Clinica.ExecutarTexto("HISTORICO", "OBTER_HISTORICOFORMATADO_COMPOSICOES_EX", "DRASOUZA;3;" & Data & ";;"))

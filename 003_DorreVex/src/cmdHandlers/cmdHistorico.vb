@@ -35,7 +35,7 @@ Namespace cmdHandlers
             Try
                 Select Case Tarefa.Comando
                     Case "UPDATE"
-                        vetParams = Tarefa.Parametros.Split(";")
+                        vetParams = Tarefa.Parametros.Split({";"c}, 5)
                         Dim DataVerify As String
                         DataVerify = vetParams(0).Trim
 
@@ -84,7 +84,7 @@ Namespace cmdHandlers
                     Case "INSERT_NEW_PRECONSULTA"
                         Dim separador As String = ";"
                         msgRetorno = ""
-                        vetParams = Tarefa.Parametros.Split(separador)
+                        vetParams = Tarefa.Parametros.Split(separador.ToCharArray, 7)
                         If InsertNewPreConsulta(vetParams, msgRetorno) Then
                             Return System.Text.Encoding.UTF8.GetBytes("sucesso;" & msgRetorno)
                         Else
@@ -1397,7 +1397,8 @@ Namespace cmdHandlers
                 Dim ExpandStr = vetParametros(4).ToString.ToLower.Trim
                 Expandida = IIf(ExpandStr = "true", True, False)
                 'SE FOR NECESSARIO CONVERTER O FORMATO DE ENTRADA, AQUI SERA O LUGAR
-                ListaObtida = JsonConvert.DeserializeObject(Of List(Of mdlHistoricoItem))(vetParametros(5))
+                ' The lines' JSON may hold a ';': it is all between the fifth ';' and the last
+                ListaObtida = JsonConvert.DeserializeObject(Of List(Of mdlHistoricoItem))(String.Join(";", vetParametros, 5, vetParametros.Length - 6))
                 If ListaObtida Is Nothing OrElse Not ListaObtida.Count > 0 Then
                     msgRetorno = "Quantidade de linhas de histórico insuficiente"
                     Return False
