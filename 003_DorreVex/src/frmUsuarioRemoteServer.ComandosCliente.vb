@@ -93,7 +93,7 @@ Partial Public Class frmUsuarioRemoteServer
             Next i
             Dim Separador As Byte() = System.Text.Encoding.UTF8.GetBytes("<DATASET>")
             Dim Posicao As Int32 = 0
-            Retorno = New Byte(TamTotal + (Separador.Length * (QtdResultados - 1))) {}
+            Retorno = New Byte(TamTotal + (Separador.Length * (Comandos.Length - 1)) - 1) {}
             For i = 0 To Comandos.Length - 1
                 If Partes(i) IsNot Nothing Then
                     TamParte = CType(Partes(i), Byte()).Length

@@ -91,6 +91,8 @@ Public Class DorreVexComandosTests
         Dim Dois As String = Texto("SQL", "select CodPaciente from PACIENTE where CodPaciente=2;select NomeConvenio from CONVENIO where CodConvenio=2", , "RECEPCAO")
         Assert.StartsWith("CODPACIENTE,Integer,0" & vbLf & "2" & vbLf & "<DATASET>NOMECONVENIO,String,29" & vbLf & "UNIMED", Dois)
         Assert.EndsWith(",Integer,0" & vbLf & "2" & vbLf, Texto("SQL", "select count(*) from PACIENTE where CodPaciente<=2", , "RECEPCAO"))
+        ' A trailing ';' leaves an empty last command, whose dataset is empty
+        Assert.Equal("CODPACIENTE,Integer,0" & vbLf & "2" & vbLf & "<DATASET>", Texto("SQL", "select CodPaciente from PACIENTE where CodPaciente=2;", , "RECEPCAO"))
     End Sub
 
     <Fact>
