@@ -124,6 +124,16 @@ Public Class DorreVexMensageriaTests
                          Not {"EnviandoSMS", "EnviandoWPP", "EnviandoPesquisa"}.Any(Function(f) CBool(Campo(f).GetValue(Clinica.Form))), 60000)
     End Sub
 
+    ''' <summary>One tick as Tique's, with the link shortener out of reach.</summary>
+    Private Sub TiqueSemEncurtador(ByVal Contador As String)
+        Environment.SetEnvironmentVariable("DORREVEX_URL_ENCURTADOR", "http://localhost:1/")
+        Try
+            Tique(Contador)
+        Finally
+            Environment.SetEnvironmentVariable("DORREVEX_URL_ENCURTADOR", "http://localhost:23786/encurtador/")
+        End Try
+    End Sub
+
     ''' <summary>
     ''' A booking of DRSILVA's agenda (code 7000 and up, this class's own) on Dia at 07:00. The engine's
     ''' INSERT keeps the fields it is not given from the record read before, so the flags are given.
@@ -220,6 +230,9 @@ Public Class DorreVexMensageriaTests
         Agendamento(7004, Today.AddDays(-1), "HELENA MOURA", "11977770002", "S")
         Try
             Tique("ContadorPesquisaAgendamento")
+            ' Without a short link the survey waits in its queue
+            TiqueSemEncurtador("ContadorPesquisaEnviarDaLista")
+            Assert.Equal("P", Clinica.Linhas("select * from PESQUISA where Codigoagendamento=7004").Rows(0)("Status").ToString)
             Tique("ContadorPesquisaEnviarDaLista")
             Dim Zap As String = CStr(Gateway.Mensagens("whatsapp").Single(Function(m) CStr(m("Para")) = "5511977770002" AndAlso CStr(m("Texto")).StartsWith("HELENA"))("Texto"))
             Assert.StartsWith("HELENA, avalie a consulta: http://short.example/u/", Zap)
@@ -307,6 +320,14 @@ Public Class DorreVexMensageriaTests
         Assert.Equal(NSDigitos & "_DRSILVA_0", CStr(Enviada("Remetente")))
         Assert.True(Gateway.Saldo() <= Saldo - 2)
         Assert.DoesNotContain(Gateway.Mensagens("sms"), Function(m) CStr(m("Para")) = "11977771001")
+
+        ' A booking's row whose link the shortener does not make waits in the queue, then goes with the link
+        Agendamento(7006, Today.AddDays(2), "JULIA ROCHA", "11977771004")
+        Clinica.ExecutarTexto("SMS", "ColocaSMSFilaPendentes", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11977771004"",""TipoCodDono"":""A"",""CodigoDono"":7006,""Mensagem"":""@NomePacienteSimples, confirme: @LinkAgendamento""}")
+        TiqueSemEncurtador("ContadorSMSEnviarDaLista")
+        Assert.Equal("P", Clinica.Linhas("select * from LISTAENVIOMENSAGENS where Destinatarios='11977771004'").Rows(0)("Status").ToString)
+        Tique("ContadorSMSEnviarDaLista")
+        Assert.StartsWith("JULIA, confirme: http://short.example/u/", CStr(Gateway.Mensagens("sms").Single(Function(m) CStr(m("Para")) = "11977771004")("Texto")))
     End Sub
 
     ' The Meta bot's task with a patient text holding a ';' reads the webhook JSON whole.

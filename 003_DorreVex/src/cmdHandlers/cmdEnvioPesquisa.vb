@@ -628,6 +628,9 @@ Public Class cmdEnvioPesquisa
                                         UrlCurta = UrlCurtaModelo.Replace("@keyUrlShort", Protocolo)
                                     End If
                                 End If
+                                ' Without a key, a text that carries the link stays pending, to be
+                                ' tried again on a later run.
+                                If Protocolo.Length = 0 AndAlso objSMS.Mensagem.Contains("@LinkPesquisa") Then Continue For
                                 strSTEP = "0560"
                                 parametros = "@NomePacienteSimples=" & NomePacienteSimples & "|@PrimeiroNomeMedico=" & _
                              getPrimeiroNomeMedico(NomeMedico) & "|@NomeCompletoPaciente=" & NamePaciente & "|@NomeMedico=" &
