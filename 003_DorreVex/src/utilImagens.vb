@@ -13,10 +13,7 @@ Public Class utilImagens
 
         ' The file is decoded whatever its format and re-encoded as TipoImg, so a PNG file read
         ' with eJPG comes back as JPEG bytes.
-        Dim imgtolADD As Image = Image.FromFile(FullPath)
-
-
-        Using stream As New MemoryStream()
+        Using imgtolADD As Image = Image.FromFile(FullPath), stream As New MemoryStream()
 
             ' A TipoImg outside these cases writes nothing, and an empty array is returned.
             Select Case TipoImg

@@ -196,6 +196,8 @@ Namespace cmdHandlers
                                         End Using
                                     Catch ex As Exception
                                         Debug.Print(ex.Message)
+                                    Finally
+                                        foto.Dispose()
                                     End Try
                                 End If
                             End If

@@ -222,6 +222,8 @@ Namespace cmdHandlers
                                         End Using
                                     Catch ex As Exception
                                         Debug.Print(ex.Message)
+                                    Finally
+                                        imgFoto.Dispose()
                                     End Try
                                 End If
                             End If
