@@ -135,6 +135,18 @@ Public Class DorreVexMensageriaTests
     End Sub
 
     ''' <summary>
+    ''' A booking's message with its link, queued by the task Tipo/Comando: with the shortener out of reach
+    ''' it waits in the queue (status P); the next tick sends it.
+    ''' </summary>
+    Private Sub LinkEsperaPeloEncurtador(ByVal Cod As Integer, ByVal Nome As String, ByVal Fone As String, ByVal Tipo As String, ByVal Comando As String, ByVal Contador As String)
+        Agendamento(Cod, Today.AddDays(2), Nome, Fone)
+        Clinica.ExecutarTexto(Tipo, Comando, "{""Remetente"":""DRSILVA"",""Destinatarios"":""" & Fone & """,""TipoCodDono"":""A"",""CodigoDono"":" & Cod & ",""Mensagem"":""@NomePacienteSimples, confirme: @LinkAgendamento""}")
+        TiqueSemEncurtador(Contador)
+        Assert.Equal("P", Clinica.Linhas("select * from LISTAENVIOMENSAGENS where CodigoDono=" & Cod).Rows(0)("Status").ToString)
+        Tique(Contador)
+    End Sub
+
+    ''' <summary>
     ''' A booking of DRSILVA's agenda (code 7000 and up, this class's own) on Dia at 07:00. The engine's
     ''' INSERT keeps the fields it is not given from the record read before, so the flags are given.
     ''' </summary>
@@ -173,7 +185,8 @@ Public Class DorreVexMensageriaTests
     End Sub
 
     ' The WhatsApp queue: a text, and a booking's message with the confirm/cancel buttons, each to a
-    ' number the API says has WhatsApp; a number without it fails with the code's own message.
+    ' number the API says has WhatsApp; a number without it fails with the code's own message; a
+    ' booking's message waits for its short link.
     <Fact>
     Public Sub FilaWhatsApp_TextoBotoesESemWhatsApp()
         Contratos("", Whatsapp:=True)
@@ -197,6 +210,9 @@ Public Class DorreVexMensageriaTests
         Assert.Equal("Erro; Pelo menos um destinatario está vazio ou não possui whatsapp", Falha("ObsStatus").ToString.Trim)
         Assert.Equal("ERRO; Pelo menos um destinatario está vazio ou não possui whatsapp", Clinica.Linhas("select * from LISTAENVIOMENSAGENS where Destinatarios='11977770004'").Rows(0)("ObsStatus").ToString.Trim)
         Assert.DoesNotContain(Enviadas, Function(m) CStr(m("Texto")) = "Sem WhatsApp")
+
+        LinkEsperaPeloEncurtador(7007, "KATIA LOPES", "11977770001", "WHATSAPP", "SET_WPP_PENDENTE", "ContadorWPPEnviarDaLista")
+        Assert.Single(Gateway.Mensagens("whatsapp"), Function(m) CStr(m("Texto")).StartsWith("KATIA, confirme: http://short.example/u/"))
     End Sub
 
     ' Tomorrow's bookings get a WhatsApp message with their confirmation's short link.
@@ -298,7 +314,7 @@ Public Class DorreVexMensageriaTests
 
     ' The SMS queue: with a key the gateway does not know each due row fails with its refusal; with
     ' the clinic's key they are sent (rows E), the gateway keeps them and lowers the key's credits;
-    ' the balance read after a login is the gateway's.
+    ' the balance read after a login is the gateway's; a booking's message waits for its short link.
     <Fact>
     Public Sub FilaSms_EnviaComAChaveEFalhaComChaveRecusada()
         Contratos("CHAVE-QUE-O-GATEWAY-NAO-CONHECE-000")
@@ -321,12 +337,7 @@ Public Class DorreVexMensageriaTests
         Assert.True(Gateway.Saldo() <= Saldo - 2)
         Assert.DoesNotContain(Gateway.Mensagens("sms"), Function(m) CStr(m("Para")) = "11977771001")
 
-        ' A booking's row whose link the shortener does not make waits in the queue, then goes with the link
-        Agendamento(7006, Today.AddDays(2), "JULIA ROCHA", "11977771004")
-        Clinica.ExecutarTexto("SMS", "ColocaSMSFilaPendentes", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11977771004"",""TipoCodDono"":""A"",""CodigoDono"":7006,""Mensagem"":""@NomePacienteSimples, confirme: @LinkAgendamento""}")
-        TiqueSemEncurtador("ContadorSMSEnviarDaLista")
-        Assert.Equal("P", Clinica.Linhas("select * from LISTAENVIOMENSAGENS where Destinatarios='11977771004'").Rows(0)("Status").ToString)
-        Tique("ContadorSMSEnviarDaLista")
+        LinkEsperaPeloEncurtador(7006, "JULIA ROCHA", "11977771004", "SMS", "ColocaSMSFilaPendentes", "ContadorSMSEnviarDaLista")
         Assert.StartsWith("JULIA, confirme: http://short.example/u/", CStr(Gateway.Mensagens("sms").Single(Function(m) CStr(m("Para")) = "11977771004")("Texto")))
     End Sub
 

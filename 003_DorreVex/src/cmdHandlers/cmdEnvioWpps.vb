@@ -1786,6 +1786,9 @@ Public Class cmdEnvioWpps
                                             UrlConfirmAgCurta = UrlConfirmAg.Replace("@keyUrlShort", Protocolo)
                                         End If
                                     End If
+                                    ' Without a key, a text that carries the link stays pending, to
+                                    ' be tried again on a later run.
+                                    If Protocolo.Length = 0 AndAlso objWPP.Mensagem.Contains("@LinkAgendamento") Then Continue For
 
                                     CodigoTrecho = "0560"
                                     ' Each macro is "@Name=value", and pairs are joined by "|". In
