@@ -53,7 +53,7 @@ Public Class cmdChamadas
             dt = DAL.dalGenerics.getDataTableFromSQL(sql.Replace("@ESTACAO", Replace(NomeEstacao, "'", "''")))
 
             ' Zero rows returns False. One row returns whatever ProcessaTipoChamada returns. Two
-            ' or more rows always return True.
+            ' or more rows return True when one of them was handled.
             If dt.Rows.Count > 0 Then
                 If dt.Rows.Count = 1 Then    'só existe uma - pode exibir normalmente
                     contador += 1
@@ -80,18 +80,24 @@ Public Class cmdChamadas
 
                     Next
 
-                    ' With no urgent row handled, the first row in query order is processed. Its
-                    ' result is not checked.
+                    ' With no urgent row handled, the other rows are tried in query order, and the
+                    ' first one handled ends the loop. A row of a type not handled here stays unread,
+                    ' and the rows after it are still tried.
                     If Not chamadaFoiExibida Then
-                        contador += 1
                         'Se NÃO foi exibida uma chamada URGENTE, então teremos que pegar a PRIMEIRA chamada da LISTA principal (lista do Painel) 
                         'pra dar vazão ao estacionamento da próxima, que no Ciclo do Timer acabará ENTRANDO aqui nesta função
                         'Se existem apenas mensagens NÃO URGENTES, então PEGO A PRIMEIRA (q é a mais antiga)
                         'DAR UMA NOVA CHANCE QUANDO EXISTIR TB UMA CHAMADA URGENTE
-                        ProcessaTipoChamada(contador, list, dt.Rows(0))
+                        For Each r As DataRow In dt.Rows
+                            If Not r("URGENTE").ToString.Trim.ToLower.Contains("s") Then
+                                contador += 1
+                                chamadaFoiExibida = ProcessaTipoChamada(contador, list, r)
+                                If chamadaFoiExibida Then Exit For
+                            End If
+                        Next
                     End If
 
-                    Return True
+                    Return chamadaFoiExibida
                 End If
             Else
                 Return False

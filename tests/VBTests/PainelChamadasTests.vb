@@ -119,7 +119,9 @@ Public Class PainelChamadasTests
 
     <Fact>
     Public Sub PainelMostraEMarcaComoLidasAsChamadasDaEstacao()
+        ' The first is a user's message, of no type the panel handles: it stays unread and the calls after it are shown.
         Dim clinica As String = ClinicaComMensagens(
+            "Favor ligar para o laboratorio",
             "TIPO=PAINEL_PACIENTE;NOMEPACIENTE=ANA PEREIRA;CONSULTORIO=Consultorio 2;CODPACIENTE=1;CODESPERA=1",
             "TIPO=PAINEL_SENHA;NOMEPACIENTE=A015;CONSULTORIO=Guiche 3")
         Dim programa As String = PastaDoPainel(clinica)
@@ -139,7 +141,7 @@ Public Class PainelChamadasTests
         Dim ultimas As String = File.ReadAllText(log)
         Assert.Contains("NOMEPACIENTE=A015;", ultimas)
         Assert.Contains("NOMEPACIENTE=ANA PEREIRA;", ultimas)
-        Assert.Equal({"S", "S"}, LidasDaEstacao(clinica))
+        Assert.Equal({"N", "S", "S"}, LidasDaEstacao(clinica))
         DoctorsOffice.Util.ClasseDataAccess.DataBasePath = clinica & "\dados"
         Dim espera As New DoctorsOffice.Util.ClasseDataAccess
         Dim fila As New DoctorsOffice.Util.Orms.ClasseORMEspera
