@@ -78,6 +78,23 @@ Public Class DoctorsOfficeUtilDataTests
         IO.File.Delete(Arquivo)
     End Sub
 
+    ' A patient built from a row of a SELECT on PACIENTE, and its copy, keep the doctor's user name (NomeUsrMedico)
+    <Fact>
+    Public Sub PacienteDeUmaLinhaDoSelect()
+        Dim Dia As Date
+        Dim Pasta = NovaClinica(Dia)
+        Dim Linhas As New DataTable
+        Using Cn As New PribeVio.BtrvConnection()
+            Cn.AddTable("PACIENTE", Pasta & "\DADOS\PACIENTE.DAT", TabelasDoctors.Pacientes)
+            Cn.Open()
+            Call New PribeVio.BtrvDataAdapter("SELECT * FROM PACIENTE WHERE CODPACIENTE = 3", Cn).Fill(Linhas)
+        End Using
+        Dim Paciente = New ClasseORMPacientes().ConverteDataTableToList(Linhas).Single
+        Assert.Equal("CARLA DIAS", Paciente.Nome.Trim)
+        Assert.Equal("DRASOUZA", New ClasseORMPacientes(Paciente).NomeUsrMedico.Trim)
+        IO.Directory.Delete(Pasta, True)
+    End Sub
+
     Private Shared Function Horas(ByVal Colecao As Collection) As List(Of String)
         Return Colecao.Cast(Of ClasseHorarioAgenda).Select(Function(h) h.Hora).ToList
     End Function

@@ -178,6 +178,7 @@ Public Class ClasseORMPacientes
         Me.TemLembrete = r("TemLembrete").ToString
         Me.TemObs = r("TemObs").ToString
         Me.Medico = r("Medico").ToString
+        Me.Doutor = r("NomeUsrMedico").ToString
         Me.FoneIndicacao = r("FoneIndicacao").ToString
         Me.CodConvenio = Convert.ToInt32(r("CodConvenio"))
         ' Single holds about 7 significant digits, so large monetary amounts lose their lower
@@ -192,7 +193,7 @@ Public Class ClasseORMPacientes
         Me.RecadoCom = r("RecadoCom").ToString
         Me.PacienteInternado = r("PacienteInternado").ToString
         Me.TemFoto = r("TemFoto").ToString
-        Me.TemInformacoesClinicas = r("TemInformacoesClinicas").ToString
+        Me.TemInformacoesClinicas = r("TemInfoClinicas").ToString
         Me.CodigoPrimeiroMedico = Convert.ToInt32(r("CodigoPrimeiroMedico"))
         Me.EspecialidadeFicha = Convert.ToInt32(r("EspecialidadeFicha"))
         Me.EnviarMalaDireta = r("EnviarMalaDireta").ToString
