@@ -33,7 +33,7 @@ Partial Public Class dbCollection
         Return List.Contains(value)
     End Function
 
-    Public Function IndexOf(ByVal value As Short) As Integer
+    Public Function IndexOf(ByVal value As Object) As Integer
         Return List.IndexOf(value)
     End Function
 

@@ -254,6 +254,9 @@ Public Class PribeVioTests
       Assert.Equal("FABIO LIMA", Lido.Nome)
       Assert.Equal(30.5, Lido.Valor)
       Assert.Equal(New Date(1980, 5, 10), Lido.Nascimento)
+      ' A stored entity's place in the collection the query gives.
+      Dim Todos As dbCollection = DataLayer.ExecuteQuery("", "PACIENTE", GetType(PacienteEntidade))
+      Assert.Equal(2, Todos.IndexOf(Todos(2)))
       Assert.True(Lido.GetChieldObject("DadosMedico"))
       Assert.Equal("DR DOIS", Lido.DadosMedico.NomeMedico)
     End Using
