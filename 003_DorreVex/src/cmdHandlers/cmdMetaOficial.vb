@@ -2195,7 +2195,7 @@ Public Class cmdMetaOficial
         End If
 
         Dim objCampo As New ClasseORMVirtualTableField
-        If dbVTablefd.GetByFilter(objCampo, True, 0, "*", "IDTABELAVIRTUAL=" & cCODIGO_TABELA_META.ToString & " AND IDREGISTRO=" & idRegistro.ToString & " AND CAMPO='COMPONENTS", "", -1) Then
+        If dbVTablefd.GetByFilter(objCampo, True, 0, "*", "IDTABELAVIRTUAL=" & cCODIGO_TABELA_META.ToString & " AND IDREGISTRO=" & idRegistro.ToString & " AND CAMPO='COMPONENTS'", "", -1) Then
             If objCampo IsNot Nothing Then
                 Return objCampo.Valor
             End If
@@ -2221,7 +2221,7 @@ Public Class cmdMetaOficial
         End If
 
         Dim objCampo As New ClasseORMVirtualTableField
-        If dbVTablefd.GetByFilter(objCampo, True, 0, "*", "IDTABELAVIRTUAL=" & cCODIGO_TABELA_META.ToString & " AND IDREGISTRO=" & idRegistro.ToString & " AND CAMPO='MODELO", "", -1) Then
+        If dbVTablefd.GetByFilter(objCampo, True, 0, "*", "IDTABELAVIRTUAL=" & cCODIGO_TABELA_META.ToString & " AND IDREGISTRO=" & idRegistro.ToString & " AND CAMPO='MODELO'", "", -1) Then
             If objCampo IsNot Nothing Then
                 Return objCampo.Valor
             End If
