@@ -267,8 +267,6 @@ Public Class cmdEnvioSMS
 
                                         ' The shortener reply comes wrapped in double quotes,
                                         ' which are removed before the "sucesso:KEY" split.
-                                        ' Without a key, a text that carries the link stays
-                                        ' pending, to be tried again on a later run.
                                         mProtocolo = mProtocolo.Replace("""", "")
 
                                         If mProtocolo.Contains("sucesso") Then
@@ -279,6 +277,8 @@ Public Class cmdEnvioSMS
                                                 mProtocolo = urlSemCalroliaApi.Replace("@keyUrlShort", mkeyurlShort)
                                             End If
                                         End If
+                                        ' Without a key, a text that carries the link stays
+                                        ' pending, to be tried again on a later run.
                                         If mkeyurlShort.Length = 0 AndAlso Orm.Mensagem.Contains("@LinkAgendamento") Then Continue For
 
                                         PontoDeControleComWhere = "0560"
