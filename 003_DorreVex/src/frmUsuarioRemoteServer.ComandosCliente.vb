@@ -80,14 +80,12 @@ Partial Public Class frmUsuarioRemoteServer
             Dim Partes(Comandos.Length - 1) As Object
             Dim TamTotal As Int32 = 0
             Dim TamParte As Int32
-            Dim QtdResultados As Int32 = 0
             Dim i As Int32
             For i = 0 To Comandos.Length - 1
                 If Comandos(i).Trim <> "" Then
                     Partes(i) = ExecutaSQL(Comandos(i), Linhas, Tamanho)
                     If Partes(i) IsNot Nothing Then
                         TamTotal += CType(Partes(i), Byte()).Length
-                        QtdResultados += 1
                     End If
                 End If
             Next i
