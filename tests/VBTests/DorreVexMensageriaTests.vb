@@ -126,11 +126,12 @@ Public Class DorreVexMensageriaTests
 
     ''' <summary>One tick as Tique's, with the link shortener out of reach.</summary>
     Private Sub TiqueSemEncurtador(ByVal Contador As String)
+        Dim Encurtador As String = Environment.GetEnvironmentVariable("DORREVEX_URL_ENCURTADOR")
         Environment.SetEnvironmentVariable("DORREVEX_URL_ENCURTADOR", "http://localhost:1/")
         Try
             Tique(Contador)
         Finally
-            Environment.SetEnvironmentVariable("DORREVEX_URL_ENCURTADOR", "http://localhost:23786/encurtador/")
+            Environment.SetEnvironmentVariable("DORREVEX_URL_ENCURTADOR", Encurtador)
         End Try
     End Sub
 
