@@ -51,9 +51,9 @@ Module Principal
         Catch
         End Try
 
-        ' A path containing a dot is taken as one file, any other path as a folder whose *.xml
-        ' files are each checked.
-        If CaminhoXML.IndexOf(".") <> -1 then
+        ' A path containing a dot that is not a folder is taken as one file, any other path as a
+        ' folder whose *.xml files are each checked.
+        If CaminhoXML.IndexOf(".") <> -1 AndAlso Not Directory.Exists(CaminhoXML) then
             ListaErros = New ArrayList()
             ' File.Delete does nothing when the file is not there.
             File.Delete(CaminhoXML.Substring(0, CaminhoXML.LastIndexOf(".")) & ".ERR")

@@ -34,6 +34,12 @@ Public Class ValidadoresXmlTests
         Dim erros = File.ReadAllText(Path.Combine(d(2), "ruim.ERR"))
         Assert.Contains("numero", erros)
         Assert.Contains("paciente", erros)
+        ' A folder whose name has a dot is still a folder
+        Dim lote = Path.Combine(d(0), "lote.2024")
+        Directory.CreateDirectory(lote)
+        File.Copy(Path.Combine(d(2), "ruim.xml"), Path.Combine(lote, "ruim.xml"))
+        Rodar(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ValidarXML.exe"), d(0), d(1), lote, "3_02_00")
+        Assert.True(File.Exists(Path.Combine(lote, "ruim.ERR")))
     End Sub
 
     <Fact>
