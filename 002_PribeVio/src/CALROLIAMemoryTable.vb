@@ -446,8 +446,12 @@ Public Class CALROLIAMemoryTable
             If ind.Fields(I).FieldType Is Type.GetType("System.String") Then
                 ' A quote is doubled, as DataColumn expressions require inside string literals.
                 valor = "'" & Convert.ToString(Values(I)).Replace("'", "''") & "'"
+            ElseIf ind.Fields(I).FieldType Is Type.GetType("System.DateTime") AndAlso IsDate(Values(I)) Then
+                ' A date literal goes between # as month/day/year, whatever the current culture.
+                valor = "#" & CDate(Values(I)).ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#"
             Else
-                valor = Values(I).ToString
+                ' Numbers take the invariant decimal point that the filter reads.
+                valor = Convert.ToString(Values(I), Globalization.CultureInfo.InvariantCulture)
             End If
             sql += "[" & ind.Fields(I).FieldName & "]" & op & valor & IIf(I < Values.Length - 1, " and ", "")
         Next

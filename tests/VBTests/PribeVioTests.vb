@@ -296,6 +296,20 @@ Public Class PribeVioTests
       Assert.Equal("3,UBERLANDIA;2,SALVADOR", Sel(Cn, "SELECT CODIGO, NOME FROM CIDADE WHERE CODIGO >= '2'"))
       Assert.Equal("SP", Sel(Cn, "SELECT UF FROM CIDADE WHERE NOME = 'CAMPINAS'"))
     End Using
+    ' Seeks on a number key and a date key, in the pt-BR culture
+    Dim Precos As New CALROLIAMemoryTable
+    Precos.Columns.Add("VALOR", GetType(Double))
+    Precos.Columns.Add("DATA", GetType(Date))
+    Precos.Rows.Add(20.25, New Date(2023, 1, 2))
+    Precos.Rows.Add(10.5, New Date(2024, 12, 25))
+    Precos.AddIndex("Valor", 0, "VALOR")
+    Precos.AddIndex("Data", 1, "DATA")
+    Precos.Open()
+    Assert.Equal(0, Precos.Seek("=", 10.5))
+    Assert.Equal(New Date(2024, 12, 25), Precos.FieldValue("DATA"))
+    Precos.IndexNumber = 1
+    Assert.Equal(0, Precos.Seek("=", New Date(2023, 1, 2)))
+    Assert.Equal(20.25, Precos.FieldValue("VALOR"))
   End Sub
 
   <Fact>
