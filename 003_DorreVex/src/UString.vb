@@ -25,7 +25,7 @@ Public Class UString
                 Case " "
                     Exit For
                 Case "("
-                    Token.Append(Frase(I))
+                    If Token.Length = 0 Then Token.Append(Frase(I))
                     Exit For
                 Case ")"
                     If Token.Length = 0 Then Token.Append(Frase(I))
