@@ -200,7 +200,14 @@ Public Class DorreVexMensageriaTests
         Tique("ContadorWPPEnviarDaLista")
         Assert.Equal("Erro; Pelo menos um destinatario está vazio ou não possui whatsapp", Clinica.ExecutarTexto("WHATSAPP", "SEND_TEXT_MESSAGE", "11977770003;Sem WhatsApp"))
         Assert.Equal("Erro; Numero de telefone vazio ou incorreto", Clinica.ExecutarTexto("WHATSAPP", "SEND_IMAGE_MESSAGE", "11977770003;iVBORw0KGgo=;image/png;Sem WhatsApp"))
+        ' A text or caption that holds a ';' goes whole
+        Clinica.ExecutarTexto("WHATSAPP", "SEND_TEXT_MESSAGE", "11977770002;Ola; tudo bem")
+        Clinica.ExecutarTexto("WHATSAPP", "SEND_IMAGE_MESSAGE", "11977770002;iVBORw0KGgo=;image/png;Exame; frente")
+        Clinica.ExecutarTexto("WHATSAPP", "SEND_VIDEO_MESSAGE", "5511977770002;AAAA;Exercicio; lado")
         Dim Enviadas = Gateway.Mensagens("whatsapp")
+        For Each Texto In {"Ola; tudo bem", "Exame; frente", "Exercicio; lado"}
+            Assert.Single(Enviadas, Function(m) CStr(m("Texto")) = Texto)
+        Next
         Assert.Equal("Resultado disponivel", CStr(Enviadas.Single(Function(m) CStr(m("Para")) = "5511977770001" AndAlso CStr(m("Tipo")) = "texto")("Texto")))
         Dim Botoes As JObject = Enviadas.Single(Function(m) CStr(m("Para")) = "5511977770002" AndAlso CStr(m("Tipo")) = "botoes")
         Assert.Equal("FABIO, confirme as 07:00 ", CStr(Botoes("Texto")))

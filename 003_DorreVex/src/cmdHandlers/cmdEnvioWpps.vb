@@ -89,9 +89,10 @@ Public Class cmdEnvioWpps
 
 #Region "METODO PÚBLICO CHAMADO PELO DORREVEX"
     ''' <summary>
-    ''' Entry point for server tasks. Parametros is split on ";" and read by position. A missing
-    ''' position throws and returns the error text with code 8000. An unknown command returns
-    ''' Nothing.
+    ''' Entry point for server tasks. Parametros is split on ";" and read by position; a message
+    ''' text or caption, the last position, is all that follows the one before it, ";"s included.
+    ''' A missing position throws and returns the error text with code 8000. An unknown command
+    ''' returns Nothing.
     ''' </summary>
     Public Shared Function ExecutaTarefaDorreVex(ByVal Tarefa As DorreVex.ServicosDoctors.ClasseTarefa) As Byte()
         Dim retVal As Byte()
@@ -105,13 +106,13 @@ Public Class cmdEnvioWpps
             Select Case Tarefa.Comando
 
                 Case "SEND_TEXT_MESSAGE"
-                    retVal = Encoding.UTF8.GetBytes(EnviarMensagemDeTexto(Parametros(0), Parametros(1)))
+                    retVal = Encoding.UTF8.GetBytes(EnviarMensagemDeTexto(Parametros(0), Tarefa.Parametros.Split({";"c}, 2)(1)))
                 Case "SEND_IMAGE_MESSAGE"
-                    retVal = Encoding.UTF8.GetBytes(EnviarMensagemDeImagem(Parametros(0), Parametros(1), Parametros(2), Parametros(3)))
+                    retVal = Encoding.UTF8.GetBytes(EnviarMensagemDeImagem(Parametros(0), Parametros(1), Parametros(2), Tarefa.Parametros.Split({";"c}, 4)(3)))
                 Case "SEND_AUDIO_MESSAGE"
                     retVal = Encoding.UTF8.GetBytes(EnviarMensagemAudio(Parametros(0), Parametros(1)))
                 Case "SEND_VIDEO_MESSAGE"
-                    retVal = Encoding.UTF8.GetBytes(EnviarMensagemVideo(Parametros(0), Parametros(1), Parametros(2)))
+                    retVal = Encoding.UTF8.GetBytes(EnviarMensagemVideo(Parametros(0), Parametros(1), Tarefa.Parametros.Split({";"c}, 3)(2)))
                 Case "SEND_ANEXO_MESSAGE"
                     retVal = Encoding.UTF8.GetBytes(EnviarMensagemAnexo(Parametros(0), Parametros(1), Parametros(2)))
                 Case "SET_WPP_PENDENTE"
