@@ -120,6 +120,9 @@ Public Class DorreVexCadastrosTests
     Public Sub WhatsApp_ColocaNaFilaEApiCadastrada()
         Assert.Equal("Sucess", Clinica.ExecutarTexto("WHATSAPP", "SET_WPP_PENDENTE", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11988880003"",""Mensagem"":""Ola""}"))
         Assert.Equal("W|P", String.Join("|", Clinica.Linhas("select Tipo, Status from LISTAENVIOMENSAGENS where Destinatarios='11988880003'").Rows(0).ItemArray))
+        Assert.Equal("Sucess", Clinica.ExecutarTexto("WHATSAPP", "SET_WPP_PENDENTE", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11988880006"",""Mensagem"":""Ola; tudo bem""}"))
+        Assert.Equal("Ola; tudo bem", Clinica.Linhas("select Mensagem from LISTAENVIOMENSAGENS where Destinatarios='11988880006'").Rows(0)(0).ToString.Trim)
+        Assert.Equal("Error", Clinica.ExecutarTexto("WHATSAPP", "SET_WPP_PENDENTE", "nao e json"))
         Assert.Equal("False", Clinica.ExecutarTexto("WHATSAPP", "POSSUI_API_CADASTRADA"))
         Dim Ini = IO.Path.Combine(Clinica.Pasta, "DOCTORS.INI")
         Try

@@ -117,7 +117,7 @@ Public Class cmdEnvioWpps
                     retVal = Encoding.UTF8.GetBytes(EnviarMensagemAnexo(Parametros(0), Parametros(1), Parametros(2)))
                 Case "SET_WPP_PENDENTE"
                     ' This command receives the whole parameter text, and ColocaWPPFilaPendentes
-                    ' uses only the part before the first ";".
+                    ' reads the JSON that opens it and ignores what follows.
                     retVal = Encoding.UTF8.GetBytes(ColocaWPPFilaPendentes(Tarefa.Parametros))
                 Case "POSSUI_API_CADASTRADA"
                     retVal = Encoding.UTF8.GetBytes(CStr(ClientePossuiAPIWPPS()))
@@ -2486,11 +2486,11 @@ Public Class cmdEnvioWpps
 
 #Region "COLOCA WPPS NA FILA COM COMANDO DO DORREVEX"
     ''' <summary>
-    ''' The part of Params before the first ";" must be a ClasseORMListaEnvioMensagens in JSON.
-    ''' Anything after it is ignored, so a ";" inside the JSON cuts it. Tipo, Status and the
-    ''' creation date and time are always overwritten. It returns "Sucess" even after an exception
-    ''' or on empty input; the real outcome is in LastEventHadError, LastEventDescription and
-    ''' LastErrorCode.
+    ''' Params must open with a ClasseORMListaEnvioMensagens in JSON, read whole (a ";" in its
+    ''' texts included); anything after it is ignored. Tipo, Status and the creation date and time
+    ''' are always overwritten. It returns "Sucess" also on empty input (or one that opens with
+    ''' ";") and "Error" on a failure, whose details are in LastEventHadError,
+    ''' LastEventDescription and LastErrorCode.
     ''' </summary>
     Public Shared Function ColocaWPPFilaPendentes(Params As String) As String
         Dim ArgArray As String() = Split(Params, ";")
@@ -2500,7 +2500,7 @@ Public Class cmdEnvioWpps
         Try
             If ArgArray IsNot Nothing Then
                 If ArgArray(0) <> "" Then
-                    LEMTmp = JsonConvert.DeserializeObject(Of ClasseORMListaEnvioMensagens)(ArgArray(0))
+                    LEMTmp = JsonConvert.DeserializeObject(Of ClasseORMListaEnvioMensagens)(Params, New JsonSerializerSettings With {.CheckAdditionalContent = False})
                     LEMTmp.Tipo = "W"
                     LEMTmp.Status = "P"
                     LEMTmp.DataCriou = Date.Now.ToString("yyyyMMdd")
@@ -2527,6 +2527,7 @@ Public Class cmdEnvioWpps
             LastEventDescription = ex.Message
             LastEventHadError = True
             LastErrorCode = 8000
+            Return "Error"
         End Try
 
         Return "Sucess"
