@@ -437,10 +437,10 @@ Public Class cmdEnvioSMS
     End Function
 
     ''' <summary>
-    ''' Params is split on ";" and the first part must be the JSON of one queue row. A ";" inside
-    ''' that JSON cuts it short. Type, status and creation date/time are always overwritten. The
-    ''' reply is "Sucess" also when s(0) is empty or an exception was caught, so callers must check
-    ''' LastEventHadError.
+    ''' Params must open with the JSON of one queue row, read whole (a ";" in its texts included);
+    ''' anything after it is ignored. Type, status and creation date/time are always overwritten.
+    ''' The reply is "Sucess" also when s(0) is empty, and "Error" when the row is not queued, with
+    ''' the details in LastEventHadError, LastEventDescription and LastErrorCode.
     ''' </summary>
     Public Shared Function ColocaSMSFilaPendentes(Params As String) As String
 
@@ -451,7 +451,7 @@ Public Class cmdEnvioSMS
         Try
             If Not IsNothing(s) Then
                 If s(0) <> "" Then
-                    Orm = Newtonsoft.Json.JsonConvert.DeserializeObject(Of ClasseORMListaEnvioMensagens)(s(0))
+                    Orm = Newtonsoft.Json.JsonConvert.DeserializeObject(Of ClasseORMListaEnvioMensagens)(Params, New Newtonsoft.Json.JsonSerializerSettings With {.CheckAdditionalContent = False})
                     Orm.Tipo = "S"
                     Orm.Status = "P"
                     Orm.DataCriou = Now.ToString("yyyyMMdd")
@@ -480,6 +480,7 @@ Public Class cmdEnvioSMS
             LastEventDescription = ex.Message
             LastEventHadError = True
             LastErrorCode = 8000
+            Return "Error"
         End Try
 
         Return "Sucess"

@@ -109,8 +109,10 @@ Public Class DorreVexCadastrosTests
         Assert.Equal("S|P|" & Now.ToString("yyyyMMdd"), String.Join("|", Fila.Rows(0).ItemArray.Skip(1)))
         Assert.NotEqual(0, CInt(Fila.Rows(0)(0)))
         Assert.NotEqual(Fila.Rows(0)(0), Fila.Rows(1)(0))
-        ' A message that is not JSON is reported and not queued
-        Clinica.Executar("SMS", "ColocaSMSFilaPendentes", "nao e json")
+        ' A message that holds a ';' is queued whole; one that is not JSON is reported and not queued
+        Assert.Equal("Sucess", Clinica.ExecutarTexto("SMS", "ColocaSMSFilaPendentes", "{""Remetente"":""DRSILVA"",""Destinatarios"":""11988880004"",""Mensagem"":""Exame pronto; retire na recepcao""}"))
+        Assert.Equal("Exame pronto; retire na recepcao", Clinica.Linhas("select Mensagem from LISTAENVIOMENSAGENS where Destinatarios='11988880004'").Rows(0)(0).ToString.Trim)
+        Assert.Equal("Error", Clinica.ExecutarTexto("SMS", "ColocaSMSFilaPendentes", "nao e json"))
         Assert.True(DorreVex.cmdEnvioSMS.LastEventHadError)
         Assert.Equal(8000, DorreVex.cmdEnvioSMS.LastErrorCode)
         Assert.Null(Clinica.Executar("SMS", "DESCONHECIDO"))
