@@ -558,7 +558,7 @@ Public Class cmdUpdateDoctors
 
         Dim DiretorioSalvar As String = ""
 
-        If Destino.ToUpper.Contains("DOCTORS") Then
+        If Destino.ToUpper = "DOCTORS" Then
             If PastaSalvar.Trim.Length = 0 Then
                 Return DiretorioSistema
             Else
@@ -568,7 +568,7 @@ Public Class cmdUpdateDoctors
 
                 Return DiretorioSalvar
             End If
-        ElseIf Destino.ToUpper.Contains("WINDOWS") Then
+        ElseIf Destino.ToUpper = "WINDOWS" Then
 
             If PastaSalvar.Trim.Length = 0 Then
                 Return "C:\windows"
@@ -576,20 +576,25 @@ Public Class cmdUpdateDoctors
                 DiretorioSalvar = Path.Combine("c:\windows", PastaSalvar)
                 Return DiretorioSalvar
             End If
-        ElseIf Destino.ToUpper.Contains("SYSTEM") AndAlso Not Destino.ToUpper.Contains("SYSTEM32") Then
+        ElseIf Destino.ToUpper = "SYSTEM" Then
             If PastaSalvar.Trim.Length = 0 Then
                 Return "C:\Windows\System"
             Else
                 DiretorioSalvar = Path.Combine("c:\windows\System", PastaSalvar)
                 Return DiretorioSalvar
             End If
-        ElseIf Destino.ToUpper.Contains("SYSTEM32") Then
+        ElseIf Destino.ToUpper = "SYSTEM32" Then
             If PastaSalvar.Trim.Length = 0 Then
                 Return "C:\Windows\System32"
             Else
                 DiretorioSalvar = Path.Combine("c:\windows\System32", PastaSalvar)
                 Return DiretorioSalvar
             End If
+        ElseIf Destino.Length > 0 Then
+            ' uma pasta: o arquivo fica nela, onde é comparado
+            If PastaSalvar.Trim.Length = 0 Then Return Destino
+            If PastaSalvar.Substring(0, 1) = "\" Or PastaSalvar.Substring(0, 1) = "/" Then PastaSalvar = PastaSalvar.Substring(1)
+            Return Path.Combine(Destino, PastaSalvar)
         Else
             Return DiretorioSistema
         End If

@@ -39,8 +39,8 @@ Partial Public Class DorreVexServicoTests
     ' VERIFICAR_UPDATE_DOCTORS reads the version (6) and its list: with no user logged in the critical
     ' automatic file lands where the list says and the administrator is told of the manual one in
     ' AVISOS; with RECEPCAO logged in the file marked CHECKUSERS is refused; a folder outside the
-    ' system folder gets nothing; a list with nothing newer than the clinic's files does nothing; a
-    ' version 10 on the site is a new version.
+    ' system folder gets nothing; a folder named as destination gets its file; a list with nothing
+    ' newer than the clinic's files does nothing; a version 10 on the site is a new version.
     <Fact>
     Public Sub UpdateDoctors_BaixaRecusaComUsuariosENadaFazSemNovidade()
         Environment.SetEnvironmentVariable("DORREVEX_URL_UPDATE_DOCTORS", "http://localhost:23788")
@@ -71,6 +71,11 @@ Partial Public Class DorreVexServicoTests
                 File.WriteAllText(Lista, "LEIAME.TXT,DOCS\NOTAS\LEIAME.TXT,01/01/2099,15,doctors,http://localhost:23788/arquivos,AUTO CRITICO,,Notas,,..\" & Path.GetFileName(Fora) & vbCrLf)
                 VerificarUpdate()
                 Assert.False(File.Exists(Path.Combine(Fora, "LEIAME.TXT")))
+                ' A folder of its own as destination: the file lands there, where it is compared
+                Dim Extra As String = Path.Combine(Clinica.Pasta, "doctors", "modelos")
+                File.WriteAllText(Lista, "LEIAME.TXT,LEIAME.TXT,01/01/2099,15," & Extra & ",http://localhost:23788/arquivos,AUTO CRITICO,,Notas,," & vbCrLf)
+                VerificarUpdate()
+                Assert.Equal("notas da versão", File.ReadAllText(Path.Combine(Extra, "LEIAME.TXT")))
 
                 File.WriteAllText(Leiame, "local")
                 File.WriteAllText(Lista, "LEIAME.TXT,DOCS\NOTAS\LEIAME.TXT,01/01/2020,15,doctors,http://localhost:23788/arquivos,AUTO CRITICO,,Notas,,DOCS\NOTAS" & vbCrLf)
