@@ -628,7 +628,7 @@ Public Class cmdUpdateDoctors
 
         End Select
 
-        sCaminhoArquivoSistema = sCaminhoArquivoSistema.Replace("\\", "\")
+        sCaminhoArquivoSistema = If(sCaminhoArquivoSistema.StartsWith("\\"), "\", "") & sCaminhoArquivoSistema.Replace("\\", "\")
 
         Return sCaminhoArquivoSistema
 

@@ -101,7 +101,7 @@ Public Class utilArquivos
             UrlOrigem = cabecPath & UrlOrigem
 
             Dim ArquivoFinal = (DiretorioDestino & "\" & NomeArquivoSalvar)
-            ArquivoFinal = ArquivoFinal.Replace("\\", "\")
+            ArquivoFinal = If(ArquivoFinal.StartsWith("\\"), "\", "") & ArquivoFinal.Replace("\\", "\")
             ' Set before the existence check, so the caller gets the target path even when this
             ' returns False.
             PathFinalNovoArquivo = ArquivoFinal
