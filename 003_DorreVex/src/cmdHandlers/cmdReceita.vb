@@ -182,7 +182,7 @@ Public Class cmdReceita
             CaminhoArquivo = CaminhoArquivo.Replace("@DIRSISTEMA", DiretorioSistema & "\")
         End If
 
-        CaminhoArquivo = CaminhoArquivo.Replace("\\", "\")
+        CaminhoArquivo = If(CaminhoArquivo.StartsWith("\\"), "\", "") & CaminhoArquivo.Replace("\\", "\")
 
         ExtArquivo = Global.ZenleTro.UString.Right(CaminhoArquivo, CaminhoArquivo.Length - (InStrRev(CaminhoArquivo, ".")))
 
