@@ -93,7 +93,7 @@ Public Class DorreVexAgendaTests
     End Sub
 
     ' The day grid lists bookings and free hours; free hours leave the booked ones out; the online
-    ' agendas skip the holiday.
+    ' agendas skip the holiday; a special day's repeated hour holds a booking in each of its rows.
     <Fact>
     Public Sub Grade_HorasLivres_AgendasOnline()
         Dim D1 As String = Dia1.ToString("dd/MM/yyyy")
@@ -116,6 +116,20 @@ Public Class DorreVexAgendaTests
         Grade = Agenda("GET_AGENDA_DIA", "X;DRSILVA;" & Dia3 & ";1")
         Assert.Contains("|14:30|EVA ROCHA|", Grade)
         Assert.DoesNotContain("|14:30||", Grade)
+
+        ' On a special day of two patients an hour, the second booking at 17:30 takes the hour's
+        ' second row and leaves the first booking in its own
+        Clinica.Comando("insert into CONFIGURAHORARIOAG (CodConfigHorario,Agenda,TipoPeriodo,Periodo,FaixaHorarioAtend,NumRepeticaoHorarios,BloquearAtendimento) values (1,'DRSILVA','D','" &
+                        Date.ParseExact(Dia3, "dd/MM/yyyy", Nothing).ToString("yyyyMMdd") & "','08:00|12:00|00:30,14:00|18:00|00:30,19:00|23:00|00:30',2,'N')")
+        Try
+            Agenda("AGENDAR_HORARIO_MEUDOC", "APP;x;DRSILVA;" & Dia3 & ";17:30;;Davi Lima;11999990005;;;;1;0;0;CONSULTA;;")
+            Agenda("AGENDAR_HORARIO_MEUDOC", "APP;x;DRSILVA;" & Dia3 & ";17:30;;Eva Rocha;11999990006;;;;1;0;0;CONSULTA;;")
+            Grade = Agenda("GET_AGENDA_DIA", "X;DRSILVA;" & Dia3 & ";1")
+            Assert.Contains("|17:30|DAVI LIMA|", Grade)
+            Assert.Contains("|17:30|EVA ROCHA|", Grade)
+        Finally
+            Clinica.Comando("delete from CONFIGURAHORARIOAG where CodConfigHorario=1")
+        End Try
     End Sub
 
     ' SMS lists of a day (one date or a range), an appointment's data and its confirmation by the

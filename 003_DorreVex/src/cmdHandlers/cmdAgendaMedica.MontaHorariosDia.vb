@@ -609,13 +609,15 @@ Partial Public Class cmdAgendaMedica
                     If ValorOrigem = ValorDestino Then
 
                         ' Lista counts how many bookings have already landed on each hour. Up to
-                        ' maxRepeticoes bookings fill an existing slot, and any more at the same
-                        ' hour are appended as extra rows.
-                        If QtOcorrencias(Lista, ValorDestino.ToString) < maxRepeticoes Then
-                            CopiaDados(DtDestino, LinhaDestino, DtOrigem, LinhaOrigem)
+                        ' maxRepeticoes bookings fill the hour's slots in turn (a repeated hour's
+                        ' rows lie together), and any more at the same hour are appended as extra
+                        ' rows.
+                        Dim LinhaLivre As Integer = LinhaDestino + QtOcorrencias(Lista, ValorDestino.ToString)
+                        If QtOcorrencias(Lista, ValorDestino.ToString) < maxRepeticoes AndAlso LinhaLivre < DtDestino.Rows.Count AndAlso DtDestino.Rows(LinhaLivre)!Hora = ValorDestino Then
+                            CopiaDados(DtDestino, LinhaLivre, DtOrigem, LinhaOrigem)
                             Lista.Add(ValorDestino.ToString)
                             If bCopiaCompleta OrElse (Campos.ToUpper.IndexOf("OCUPADO") <> -1) Then
-                                DtDestino.Rows(LinhaDestino)!Ocupado = True
+                                DtDestino.Rows(LinhaLivre)!Ocupado = True
                             End If
 
                         Else
