@@ -2249,7 +2249,7 @@ Proximo:
 
             .IndexNumber = 1
 
-            Retorno = .SeekRecord("=", Trim(UCase(AgendaAtual)) & Space(8 - Len(Trim(AgendaAtual))), "D", DataInicial) '1- Verificamos se existe alguma configuraçao especial para o dia.
+            Retorno = .SeekRecord(">=", Trim(UCase(AgendaAtual)) & Space(8 - Len(Trim(AgendaAtual))), "D", DataInicial) '1- Posicionamos na primeira configuraçao especial do período, a partir do dia inicial.
 
             ' Records are read in index 1 order from DataInicial while they belong to this
             ' agenda, are of type "D" and do not pass DataFinal.

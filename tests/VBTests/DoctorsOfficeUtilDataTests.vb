@@ -103,6 +103,17 @@ Public Class DoctorsOfficeUtilDataTests
     Public Sub AgendaHorariosLivresReservaEBloqueio()
         Dim Dia As Date
         Dim Pasta = NovaClinica(Dia)
+        ' The working day after the holiday has a special record that blocks it
+        Dim Dia3 = SampleClinic.ClinicaExemplo.ProximoDiaUtil(SampleClinic.ClinicaExemplo.ProximoDiaUtil(Dia))
+        Dim Cfg As New PribeVio.BtrvTable(Pasta & "\DADOS\CFGHORAR.DAT", TabelasDoctors.ConfiguraHorarioAg)
+        Assert.Equal(0, Cfg.Open())
+        Cfg.AddNew()
+        Cfg.FieldValue("Agenda") = SampleClinic.ClinicaExemplo.AgendaMedico
+        Cfg.FieldValue("TipoPeriodo") = "D"
+        Cfg.FieldValue("Periodo") = Dia3.ToString("yyyyMMdd")
+        Cfg.FieldValue("BloquearAtendimento") = "S"
+        Assert.Equal(0, Cfg.Insert())
+        Cfg.Close()
         Dim Agenda As New ClasseAgendaMedica With {.DiretorioSistema = Pasta, .DiretorioDados = Pasta & "\DADOS"}
         Agenda.Init(SampleClinic.ClinicaExemplo.AgendaMedico, "RECEPCAO")
         Dim Data = Dia.ToString("dd/MM/yyyy")
@@ -114,6 +125,9 @@ Public Class DoctorsOfficeUtilDataTests
         Assert.DoesNotContain("09:00", Livres)
         Dim Feriado = SampleClinic.ClinicaExemplo.ProximoDiaUtil(Dia).ToString("dd/MM/yyyy")
         Assert.Empty(Agenda.ObterHorariosLivres(ClasseAgendaMedica.enumPreferenciaData.eDataNoDia, Feriado, ClasseAgendaMedica.enumPreferenciaHorario.eHorarioQualquerHorario, "", 1, 50, 30, 0))
+        ' The days of a period: the blocked day, though the period's first day has no special record
+        Dim Dias = Agenda.ObterColecaoDiaAgenda(Data, Dia3.ToString("dd/MM/yyyy"))
+        Assert.True(Dias(Dia3.ToString("dd/MM/yyyy")).DiaBloqueado)
 
         Assert.True(Agenda.ReservarHorario(Data, "10:00"))
         Assert.False(Agenda.ReservarHorario(Data, "10:00"))
