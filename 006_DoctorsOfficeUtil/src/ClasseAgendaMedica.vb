@@ -410,7 +410,7 @@ Public Class ClasseAgendaMedica
 
         'Verificar se o dia da agenda é feriado
         If AgendaAnalisaFeriados And Not DiaTemConfiguracaoEspecial Then 'caso a agenda tenha uma configuração especial para o dia, não deve analisar feriados
-            TemFeriado = ChecarFeriado(Data, DescricaoFeriado)
+            TemFeriado = ChecarFeriado(AjustaData(Data), DescricaoFeriado)
             If TemFeriado Then
                 DiaAgenda.Feriado = True
                 DiaAgenda.DescricaoFeriado = DescricaoFeriado

@@ -125,8 +125,9 @@ Public Class DoctorsOfficeUtilDataTests
         Assert.DoesNotContain("09:00", Livres)
         Dim Feriado = SampleClinic.ClinicaExemplo.ProximoDiaUtil(Dia).ToString("dd/MM/yyyy")
         Assert.Empty(Agenda.ObterHorariosLivres(ClasseAgendaMedica.enumPreferenciaData.eDataNoDia, Feriado, ClasseAgendaMedica.enumPreferenciaHorario.eHorarioQualquerHorario, "", 1, 50, 30, 0))
-        ' The days of a period: the blocked day, though the period's first day has no special record
+        ' The days of a period: the holiday, and the blocked day though the period's first day has no special record
         Dim Dias = Agenda.ObterColecaoDiaAgenda(Data, Dia3.ToString("dd/MM/yyyy"))
+        Assert.True(Dias(Feriado).Feriado)
         Assert.True(Dias(Dia3.ToString("dd/MM/yyyy")).DiaBloqueado)
 
         Assert.True(Agenda.ReservarHorario(Data, "10:00"))
