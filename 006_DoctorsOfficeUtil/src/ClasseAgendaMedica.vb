@@ -2445,9 +2445,8 @@ Proximo:
             ' The collection only grows, so this is the number of slots this date added.
             If IIf(quantidade > ColecaoLivre.Count, quantidade - ColecaoLivre.Count, ColecaoLivre.Count - quantidade) > 0 Then
                 QtDiasProcurados += 1
-                ' With QtdDiasRetornar 0 this exits after the first date that yields a slot.
-                ' ObterHorariosLivres treats 0 as no limit.
-                If QtDiasProcurados >= QtdDiasRetornar Then Exit While
+                ' QtdDiasRetornar 0 means no day limit, as in ObterHorariosLivres.
+                If QtdDiasRetornar <> 0 And QtDiasProcurados >= QtdDiasRetornar Then Exit While
                 j = j + IIf(quantidade > ColecaoLivre.Count, quantidade - ColecaoLivre.Count, ColecaoLivre.Count - quantidade)
                 If j >= QtdHorariosQueDevoRetornar Then Exit While
             End If

@@ -143,6 +143,11 @@ Public Class DoctorsOfficeUtilDataTests
         Assert.Equal({"08:00", "09:30", "12:00", "14:00"}, Online.Where(Function(h) h.Data = Data).Select(Function(h) h.Hora))
         Assert.DoesNotContain(Online, Function(h) h.Data = Feriado)
         Assert.Equal(8, Online.Count)
+        ' Online at fixed times with no day limit: two a day until the agenda's 20
+        Dim Ini = IO.Path.Combine(Pasta, SampleClinic.ClinicaExemplo.AgendaMedico & ".ini")
+        IO.File.WriteAllText(Ini, IO.File.ReadAllText(Ini).Replace("PermiteAgendamentoOnLine=1", "PermiteAgendamentoOnLine=2" & vbCrLf & "AgendaOnLineHorariosGeral=08:00,14:00"))
+        Agenda.CarregaConfiguracoesAgenda()
+        Assert.Equal(20, Agenda.ObterHorariosLivresAgendaOnLine(ClasseAgendaMedica.enumPreferenciaData.eDataIniciandoNoDia, Data).Count)
         Agenda.Finalizar()
         IO.Directory.Delete(Pasta, True)
     End Sub
