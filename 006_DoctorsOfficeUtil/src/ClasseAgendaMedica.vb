@@ -934,6 +934,7 @@ ProximoDia:
 
         'Carregar as variáveis preliminares
         Call ObtemInfoUsuario(Usuario, GrupoUsuario, UsuarioMedico, SuperUsuario)
+        ObterNomeArquivoMedicosINI()
 
         Dim Arquivos = Dir(DiretorioDados & "\*.MED")
 

@@ -125,7 +125,7 @@ Public Class DoctorsOfficeUtilDataTests
         Assert.DoesNotContain("09:00", Livres)
         Dim Feriado = SampleClinic.ClinicaExemplo.ProximoDiaUtil(Dia).ToString("dd/MM/yyyy")
         Assert.Empty(Agenda.ObterHorariosLivres(ClasseAgendaMedica.enumPreferenciaData.eDataNoDia, Feriado, ClasseAgendaMedica.enumPreferenciaHorario.eHorarioQualquerHorario, "", 1, 50, 30, 0))
-        ' The days of a period: the holiday, and the blocked day though the period's first day has no special record
+        ' The days of a period: the holiday, and the blocked day though the period's first day has no record
         Dim Dias = Agenda.ObterColecaoDiaAgenda(Data, Dia3.ToString("dd/MM/yyyy"))
         Assert.True(Dias(Feriado).Feriado)
         Assert.True(Dias(Dia3.ToString("dd/MM/yyyy")).DiaBloqueado)
@@ -166,6 +166,11 @@ Public Class DoctorsOfficeUtilDataTests
             Assert.Equal(Caso.Item2, Agenda.ObterColecaoAgendas().Cast(Of String).Contains("DRSILVA", StringComparer.OrdinalIgnoreCase))
             Agenda.Finalizar()
         Next
+        ' Opened without an agenda, the list still tells doctor agendas from general ones
+        Dim SemAgenda As New ClasseAgendaMedica With {.DiretorioSistema = Pasta, .DiretorioDados = Pasta & "\DADOS"}
+        SemAgenda.Init("", "RECEPCAO")
+        Assert.Contains("DRSILVA", SemAgenda.ObterColecaoAgendas(ClasseAgendaMedica.enumFlagsObterAgendas.eFlagsObterAgendasMedicos).Cast(Of String), StringComparer.OrdinalIgnoreCase)
+        SemAgenda.Finalizar()
         IO.Directory.Delete(Pasta, True)
     End Sub
 
