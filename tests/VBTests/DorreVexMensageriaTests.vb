@@ -252,6 +252,9 @@ Public Class DorreVexMensageriaTests
         UIni.INIWrite(Agendas, "DRSILVA", "PESQUISAEnviarEvitarFinalDeSemana", "0")
         Clinica.Comando("insert into PESQUISATIPOATEND (CodTipoAtendimento,TipoAtendimento,DiasApos,ModeloEnviar,EnviarPesquisaSMS,EnviarPesquisaZAP,EnviarPesquisaEMAIL) values (1,'CONSULTA',1,1,'S','S','N')")
         Agendamento(7004, Today.AddDays(-1), "HELENA MOURA", "11977770002", "S")
+        ' Another doctor listed first among the users (the file in the sample's form)
+        Dim Usuarios As String = Path.Combine(Clinica.Pasta, "USUARIOS.INF"), UsuariosAntes() As Byte = File.ReadAllBytes(Usuarios)
+        File.WriteAllLines(Usuarios, {"[USUARIOS]", "DRASOUZA,1234,1,0", "DRSILVA,1234,1,0", "RECEPCAO,1234,0,1"}.Select(Function(l) UString.Crypt(l, "PASSWORD")), Text.Encoding.GetEncoding(28591))
         Try
             Tique("ContadorPesquisaAgendamento")
             ' Without a short link the survey waits in its queue
@@ -263,10 +266,13 @@ Public Class DorreVexMensageriaTests
             Assert.Equal(Zap, CStr(Gateway.Mensagens("sms").Single(Function(m) CStr(m("Para")) = "11977770002")("Texto")))
             Dim Pesquisa As DataRow = Clinica.Linhas("select * from PESQUISA where Codigoagendamento=7004").Rows(0)
             Assert.Equal("E", Pesquisa("Status").ToString)
+            ' The survey names its booking's doctor (DRSILVA, the sample's doctor 1), found by name, not the first one listed
+            Assert.Equal("1", Pesquisa("CodMedico").ToString)
             ' The shortener keeps the whole address, which names the survey by its code
             Assert.Equal("https://survey.example/Pesquisa.aspx?NS=" & NSDigitos & "&CDP=" & Pesquisa("CodPesquisa").ToString.Trim,
                          Gateway.Longo(Zap.Substring(Zap.LastIndexOf("/"c) + 1)))
         Finally
+            File.WriteAllBytes(Usuarios, UsuariosAntes)
             Clinica.Comando("delete from PESQUISATIPOATEND where CodTipoAtendimento=1")
         End Try
     End Sub

@@ -969,7 +969,7 @@ Public Class cmdEnvioPesquisa
             Dim tb As DataTable = dalMemoryTables.getTodosMedicos
             For Each row As DataRow In tb.Rows
                 CodEmpresa = CInt(row("CodMedico").ToString.Trim.ToUpper)
-                If CodEmpresa <> 0 Then
+                If CodEmpresa <> 0 AndAlso utilGenerics.getStringNormalizada(row("Nome").ToString.Trim).ToUpper = utilGenerics.getStringNormalizada(NomeMedico.Trim).ToUpper Then
                     Return CodEmpresa
                 End If
             Next
