@@ -252,6 +252,10 @@ Public Class DorreVexMensageriaTests
         UIni.INIWrite(Agendas, "DRSILVA", "PESQUISAEnviarEvitarFinalDeSemana", "0")
         Clinica.Comando("insert into PESQUISATIPOATEND (CodTipoAtendimento,TipoAtendimento,DiasApos,ModeloEnviar,EnviarPesquisaSMS,EnviarPesquisaZAP,EnviarPesquisaEMAIL) values (1,'CONSULTA',1,1,'S','S','N')")
         Agendamento(7004, Today.AddDays(-1), "HELENA MOURA", "11977770002", "S")
+        ' A survey queued ahead of 7004's with the confirm/cancel buttons: only it gets them
+        Agendamento(7008, Today.AddDays(-1), "IARA PINTO", "11977770001")
+        Clinica.Comando("insert into PESQUISA (CodPesquisa,CodPaciente,CodModeloPesquisa,CodMedico,Status,NomeAgenda,Codigoagendamento,DataEnviar,TiposEnvios,FonesEnvio,Mensagem) values " &
+                        "(0,0,1,0,'P','DRSILVA',7008,'',';W','11977770001','@NomePacienteSimples, avalie: @LinkPesquisa @BotaoConfirmaCancela')")
         ' Another doctor listed first among the users (the file in the sample's form)
         Dim Usuarios As String = Path.Combine(Clinica.Pasta, "USUARIOS.INF"), UsuariosAntes() As Byte = File.ReadAllBytes(Usuarios)
         File.WriteAllLines(Usuarios, {"[USUARIOS]", "DRASOUZA,1234,1,0", "DRSILVA,1234,1,0", "RECEPCAO,1234,0,1"}.Select(Function(l) UString.Crypt(l, "PASSWORD")), Text.Encoding.GetEncoding(28591))
@@ -261,7 +265,8 @@ Public Class DorreVexMensageriaTests
             TiqueSemEncurtador("ContadorPesquisaEnviarDaLista")
             Assert.Equal("P", Clinica.Linhas("select * from PESQUISA where Codigoagendamento=7004").Rows(0)("Status").ToString)
             Tique("ContadorPesquisaEnviarDaLista")
-            Dim Zap As String = CStr(Gateway.Mensagens("whatsapp").Single(Function(m) CStr(m("Para")) = "5511977770002" AndAlso CStr(m("Texto")).StartsWith("HELENA"))("Texto"))
+            Dim Zap As String = CStr(Gateway.Mensagens("whatsapp").Single(Function(m) CStr(m("Para")) = "5511977770002" AndAlso CStr(m("Tipo")) = "texto" AndAlso CStr(m("Texto")).StartsWith("HELENA"))("Texto"))
+            Assert.Single(Gateway.Mensagens("whatsapp"), Function(m) CStr(m("Tipo")) = "botoes" AndAlso CStr(m("Texto")).StartsWith("IARA, avalie: http://short.example/u/"))
             Assert.StartsWith("HELENA, avalie a consulta: http://short.example/u/", Zap)
             Assert.Equal(Zap, CStr(Gateway.Mensagens("sms").Single(Function(m) CStr(m("Para")) = "11977770002")("Texto")))
             Dim Pesquisa As DataRow = Clinica.Linhas("select * from PESQUISA where Codigoagendamento=7004").Rows(0)

@@ -557,6 +557,7 @@ Public Class cmdEnvioPesquisa
                     End If
 
                     bEnviarAgora = False
+                    bPesquisaComBotoesDeCancela = False
                     If objSMS.DataEnviar.Length = 0 Then
                         bEnviarAgora = True
                     ElseIf HojeDate >= objSMS.DataEnviar Then
