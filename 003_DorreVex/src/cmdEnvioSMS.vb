@@ -1463,7 +1463,8 @@ Public Class cmdEnvioSMS
 
     ''' <summary>
     ''' Sender is "&lt;serial digits&gt;_&lt;AGENDA&gt;_&lt;code&gt;". Receivers is the number after
-    ''' AjustaTelefoneCelular. The JSON body is built by text replacement.
+    ''' AjustaTelefoneCelular. The JSON body is built by text replacement; the message goes in as a
+    ''' JSON string, its quotes, backslashes and line breaks escaped.
     ''' </summary>
     Public Function EnviaSMSComteleV2(key As String,
                                       foneDestino As String,
@@ -1485,8 +1486,8 @@ Public Class cmdEnvioSMS
         SenderSlot = SenderSlot.Replace("@NS@", getNumerosFromString(NumeroSerieSistema)).Replace("@AGENDA@", NomeAgenda.Trim.ToUpper).Replace("@CODAGENDAMENTO@", CodAgendamento.ToString)
         Dim RecepientsSlot As String = """Receivers"":""@DESTINATARIOS@"""
         RecepientsSlot = RecepientsSlot.Replace("@DESTINATARIOS@", fone)
-        Dim ContentSlot As String = """Content"":""@MENSAGEM@"""
-        ContentSlot = ContentSlot.Replace("@MENSAGEM@", mensagem.Trim)
+        Dim ContentSlot As String = """Content"":@MENSAGEM@"
+        ContentSlot = ContentSlot.Replace("@MENSAGEM@", Newtonsoft.Json.JsonConvert.ToString(mensagem.Trim))
 
         Dim QueryString As String = "{@SENDER_SLOT@,@RECEIVERS_SLOT@,@CONTENT_SLOT@}"
         QueryString = QueryString.Replace("@SENDER_SLOT@", SenderSlot) _
