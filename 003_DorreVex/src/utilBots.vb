@@ -119,9 +119,10 @@ Public Class utilBots
             ' vejo se o atendente enviou um número extenso
             If lstParentescos IsNot Nothing AndAlso lstParentescos.Length > 0 Then
                 Dim qtdeParentescos As Integer = lstParentescos.Length
-                ' msgUser must hold an integer. Integer.Parse throws on text like "dois" or on
-                ' values beyond Int32, and nothing here catches it.
-                Dim valorInt As Integer = Integer.Parse(msgUser)
+                ' A reply that is no integer (text like "dois", "1,5" or a value beyond Int32) is
+                ' not in the list.
+                Dim valorInt As Integer
+                If Not Integer.TryParse(msgUser, valorInt) Then Return False
                 ' 0 through the item count are accepted: with three items, 0, 1, 2 and 3 all pass.
                 If valorInt >= 0 AndAlso valorInt <= qtdeParentescos Then
                     Return True

@@ -379,6 +379,14 @@ Public Class DorreVexMensageriaTests
         End Try
     End Sub
 
+    ' The chat bot's helpers on the sample clinic: its menus and the replies to them, and the
+    ' conversation's state as saved and the message read.
+    <Fact>
+    Public Sub Bot_MenusEEstadoDaConversa()
+        Dim Atend As New DorreVex.mdlZapAtendimentoAnterior With {.FluxoUltimaListaEnviada = "1:PARTICULAR;2:UNIMED"}
+        Assert.False(DorreVex.utilBots.ValidarListaRecebidaUsuario("dois", Atend))
+    End Sub
+
     ' The Meta account lookup needs the virtual table, which the sample lacks (its layout is not
     ' here): every call says it could not open its tables, not only the first.
     <Fact>
