@@ -836,7 +836,7 @@ Public Class utilBots
             ListaDeAgOline.Add(New KeyValuePair(Of Integer, String)(0, "PARTICULAR"))
             For Each oAgenda In listaAgendas
                 If oAgenda.MedicoEspecCodCBO = codCbo Then
-                    For i = 1 To ListaNomeConv.Count - 1
+                    For i = 0 To ListaNomeConv.Count - 1
 
                         Dim arrConv As String() = Split(ListaNomeConv(i), ";")
                         If arrConv IsNot Nothing Then

@@ -383,6 +383,15 @@ Public Class DorreVexMensageriaTests
     ' conversation's state as saved and the message read.
     <Fact>
     Public Sub Bot_MenusEEstadoDaConversa()
+        ' DRSILVA's only insurer besides PARTICULAR is UNIMED (ANS 123456), named by the operators list.
+        Dim Arq As String = Path.Combine(Clinica.Pasta, "cadop.csv"), Antes As String = DoctorsOffice.Data.dbConvenioANS.ArquivoOperadoras
+        File.WriteAllLines(Arq, {"Registro_ANS;CNPJ;Razao_Social;Nome_Fantasia", "123456;1;UNIMED EXEMPLO LTDA;UNIMED EXEMPLO"})
+        DoctorsOffice.Data.dbConvenioANS.ArquivoOperadoras = Arq
+        Try
+            Assert.Equal({"1:PARTICULAR", "2:Unimed Exemplo"}, Clinica.NaVezDaTarefa(Function() DorreVex.utilBots.GetListaConveniosByEspecialidade(225120)))
+        Finally
+            DoctorsOffice.Data.dbConvenioANS.ArquivoOperadoras = Antes
+        End Try
         Dim Atend As New DorreVex.mdlZapAtendimentoAnterior With {.FluxoUltimaListaEnviada = "1:PARTICULAR;2:UNIMED"}
         Assert.False(DorreVex.utilBots.ValidarListaRecebidaUsuario("dois", Atend))
     End Sub
