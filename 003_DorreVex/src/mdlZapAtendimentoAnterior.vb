@@ -102,10 +102,14 @@ Public Class mdlZapAtendimentoAnterior
                 Case "UltimaMensagemCodigo" : UltimaMensagemCodigo = row("VALOR").ToString.Trim
                 Case "DataHoraUltimaChegadaWebHook" : DataHoraUltimaChegadaWebHook = row("VALOR").ToString.Trim
                 Case "DataHoraUltimaEntregaDorreVex" : DataHoraUltimaEntregaDorreVex = row("VALOR").ToString.Trim
+                ' The OutrosItens row holds the other rows of the load it was saved from, which come
+                ' again from their own rows.
+                Case "OutrosItens"
                 Case Else
-                    outros = outros & row("ATRIBUTO").ToString.Trim & "=" & row("VALOR").ToString.Trim
+                    outros = outros & row("ATRIBUTO").ToString.Trim & "=" & row("VALOR").ToString.Trim & ";"
             End Select
         Next
+        OutrosItens = outros
     End Sub
 
     ''' <summary>
@@ -294,16 +298,15 @@ Public Class mdlZapAtendimentoAnterior
                         Return n(0)
                     End If
                 ' OutrosItens is read as "name=value" entries separated by ";", and the first
-                ' match wins. Each entry name is uppercased and has "@" removed, but it is
-                ' compared with the argument as passed. Only an uppercase argument without "@" can
-                ' match.
+                ' match wins. Each entry name is uppercased and has "@" removed, and is compared
+                ' with the name normalised as above.
                 Case Else
                     ' vai procurar nos OutrosItens
                     If OutrosItens IsNot Nothing Then
                         Dim it() As String = OutrosItens.Split(";"c)
                         For i As Integer = 0 To it.Length - 1
                             Dim itn() As String = it(i).Split("="c)
-                            If itn(0).Trim.ToUpper.Replace("@", "") = atributo Then
+                            If itn(0).Trim.ToUpper.Replace("@", "") = atr Then
                                 Return itn(1).Trim
                             End If
                         Next

@@ -394,6 +394,12 @@ Public Class DorreVexMensageriaTests
         End Try
         Dim Atend As New DorreVex.mdlZapAtendimentoAnterior With {.FluxoUltimaListaEnviada = "1:PARTICULAR;2:UNIMED"}
         Assert.False(DorreVex.utilBots.ValidarListaRecebidaUsuario("dois", Atend))
+        Dim Dt As New DataTable
+        Dt.Columns.Add("ATRIBUTO") : Dt.Columns.Add("VALOR")
+        Dt.Rows.Add("PacienteEmail", "ana@exemplo.com") : Dt.Rows.Add("PacienteCidade", "SAO PAULO")
+        Atend = New DorreVex.mdlZapAtendimentoAnterior(Dt, "5511977770001")
+        Assert.Equal("ana@exemplo.com", Atend.getValueByAtributo("@PACIENTEEMAIL"))
+        Assert.Equal("SAO PAULO", Atend.getValueByAtributo("@PACIENTECIDADE"))
     End Sub
 
     ' The Meta account lookup needs the virtual table, which the sample lacks (its layout is not
