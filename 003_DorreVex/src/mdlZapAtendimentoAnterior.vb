@@ -86,6 +86,7 @@ Public Class mdlZapAtendimentoAnterior
                 Case "PacienteCodConvenio" : PacienteCodConvenio = row("VALOR").ToString.Trim
                 Case "PacienteCodFicha" : PacienteCodFicha = row("VALOR").ToString.Trim
                 Case "PacienteMatricula" : PacienteMatricula = row("VALOR").ToString.Trim
+                Case "PacienteDtNascimento" : PacienteDtNascimento = row("VALOR").ToString.Trim
                 Case "PacienteUltimaMensagem" : PacienteUltimaMensagemDele = row("VALOR").ToString.Trim
                 Case "PacienteUltimaAgendaEscolhida" : PacienteUltimaAgendaEscolhida = row("VALOR").ToString.Trim
                 Case "PacienteUltimaDataEscolhida" : PacienteUltimaDataEscolhida = row("VALOR").ToString.Trim
@@ -93,6 +94,7 @@ Public Class mdlZapAtendimentoAnterior
                 Case "PacienteUltimoMedicoEscolhido" : PacienteUltimoMedicoEscolhido = row("VALOR").ToString.Trim
                 Case "PacienteEspecialidadeEscolhida" : PacienteEspecialidadeEscolhida = row("VALOR").ToString.Trim
                 Case "PacienteUltimoCodAgendamento" : PacienteUltimoCodAgendamento = row("VALOR").ToString.Trim
+                Case "PacienteTipoAtendimentoEscolhido" : PacienteTipoAtendimentoEscolhido = row("VALOR").ToString.Trim
                 Case "FluxoUltimoCodigo" : FluxoUltimoCodigo = row("VALOR").ToString.Trim
                 Case "FluxoUltimoKeyWord" : FluxoUltimoKeyWord = row("VALOR").ToString.Trim
                 Case "FluxoUltimaMensagem" : FluxoUltimaMensagem = row("VALOR").ToString.Trim

@@ -400,6 +400,9 @@ Public Class DorreVexMensageriaTests
         Atend = New DorreVex.mdlZapAtendimentoAnterior(Dt, "5511977770001")
         Assert.Equal("ana@exemplo.com", Atend.getValueByAtributo("@PACIENTEEMAIL"))
         Assert.Equal("SAO PAULO", Atend.getValueByAtributo("@PACIENTECIDADE"))
+        Dt.Rows.Add("PacienteDtNascimento", "01/02/1980") : Dt.Rows.Add("PacienteTipoAtendimentoEscolhido", "Retorno")
+        Atend = New DorreVex.mdlZapAtendimentoAnterior(Dt, "5511977770001")
+        Assert.Equal("01/02/1980|Retorno", Atend.PacienteDtNascimento & "|" & Atend.PacienteTipoAtendimentoEscolhido)
     End Sub
 
     ' The Meta account lookup needs the virtual table, which the sample lacks (its layout is not
