@@ -349,8 +349,9 @@ Public Class mdlZapAtendimentoAnterior
             Fone = IIf(JsonMensagemAtual.Item("phone") IsNot Nothing, JsonMensagemAtual.Item("phone").ToString.Trim, "")
             MessageID = IIf(JsonMensagemAtual.Item("messageId") IsNot Nothing, JsonMensagemAtual.Item("messageId").ToString.Trim, "")
 
-            ' A message without listResponseMessage or buttonReply leaves the values read from that
-            ' object as they were passed in.
+            ' A message without text, listResponseMessage or buttonReply leaves the values read from
+            ' that object as they were passed in.
+            If JsonMensagemAtual.Item("text")?.Item("message") IsNot Nothing Then MessageText = JsonMensagemAtual.Item("text").Item("message").ToString.Trim
             If JsonMensagemAtual.Item("listResponseMessage")?.Item("selectedRowId") IsNot Nothing Then SelectedRowId = JsonMensagemAtual.Item("listResponseMessage").Item("selectedRowId").ToString.Trim
             ' The button id is read only when the list reply gave no row id, so a list selection
             ' takes priority over a button.

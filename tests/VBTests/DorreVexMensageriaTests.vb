@@ -403,6 +403,10 @@ Public Class DorreVexMensageriaTests
         Dt.Rows.Add("PacienteDtNascimento", "01/02/1980") : Dt.Rows.Add("PacienteTipoAtendimentoEscolhido", "Retorno")
         Atend = New DorreVex.mdlZapAtendimentoAnterior(Dt, "5511977770001")
         Assert.Equal("01/02/1980|Retorno", Atend.PacienteDtNascimento & "|" & Atend.PacienteTipoAtendimentoEscolhido)
+        Atend.JsonMensagemAtual = JObject.Parse("{""phone"":""5511977770001"",""messageId"":""M1"",""text"":{""message"":""Bom dia""}}")
+        Dim Texto As String = ""
+        Assert.True(Atend.getDetalhesMensagem("", "", Texto, "", "", ""))
+        Assert.Equal("Bom dia", Texto)
     End Sub
 
     ' The Meta account lookup needs the virtual table, which the sample lacks (its layout is not
