@@ -136,7 +136,8 @@ Public Class utilImagensDoctors
             'Como  campo autoinc ainda não funciona muito bem
             'Vamos buscar o ultimo Imagem
             daImagens.GetFirst(oImage)
-            daImagens.SetCurrentKey(0)
+            ' Reads under key 0 with no range, as an earlier lookup by name leaves its index and range
+            daImagens.GetByFilter(oImage, True, 1, "*", "", "", 0)
             ' The new record is taken to be the last one under key 0; its CodImagem comes from
             ' this read.
             If daImagens.GetLast(oImage) Then

@@ -192,5 +192,11 @@ Public Class DorreVexAgendaTests
         Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", Foto))
         Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", Foto))
         Assert.Single(Clinica.Linhas("select NomeArquivo from IMAGENS").Rows.Cast(Of DataRow).Where(Function(r) r(0).ToString.Trim = "foto d'avila.jpg"))
+        Dim FotoDe = Function(Usuario As String) CStr(Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("INFOAGENDAONLINE", "GET_INFORMACOES_AGENDA", Usuario))("Foto"))
+        Dim Foto1 As String = FotoDe("1")
+        Dim Outra As String = Foto.Replace("YAAAAfFcSJAAAADUlEQVR42mNk+M9QDwADhgGAWjR9aw", "AAAAA6fptVAAAACklEQVR4nGP4DwABAQEAsTj2FA")
+        ' A photo named without an extension is stored (under a generated name)
+        Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", Outra.Replace("foto d'avila.jpg", "retrato")))
+        Assert.NotEqual(Foto1, FotoDe("1"))
     End Sub
 End Class
