@@ -195,6 +195,12 @@ Public Class DorreVexAgendaTests
         Dim FotoDe = Function(Usuario As String) CStr(Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("INFOAGENDAONLINE", "GET_INFORMACOES_AGENDA", Usuario))("Foto"))
         Dim Foto1 As String = FotoDe("1")
         Dim Outra As String = Foto.Replace("YAAAAfFcSJAAAADUlEQVR42mNk+M9QDwADhgGAWjR9aw", "AAAAA6fptVAAAACklEQVR4nGP4DwABAQEAsTj2FA")
+        ' User 2 sends another picture under the same name: it is kept apart, user 1's photo stays as it was
+        Clinica.Comando("insert into DETALHEPESSOAS (CodDetalhePessoa,Foto) values (2,0)")
+        Clinica.Comando("insert into USUARIODOCTORS (CodUsuario,Codigo,Nome,Ativo,CodDetalhePessoa) values (2,'2','MARIA SOUZA',1,2)")
+        Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", Outra.Replace("1;", "2;")))
+        Assert.Equal(Foto1, FotoDe("1"))
+        Assert.NotEqual(Foto1, FotoDe("2"))
         ' A photo named without an extension is stored (under a generated name)
         Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", Outra.Replace("foto d'avila.jpg", "retrato")))
         Assert.NotEqual(Foto1, FotoDe("1"))

@@ -386,12 +386,15 @@ Namespace cmdHandlers
                 NomeImagem = Path.GetFileName(NomeImagem)
                 retImagens = utilImagensDoctors.GetImageByFileName(NomeImagem, utilImagensDoctors.enumTipoImagem.eTipoImagemFotoUsuario)
                 If retImagens IsNot Nothing Then
-                    If retImagens.Count > 0 Then
+                    If retImagens.Count > 0 AndAlso CType(retImagens(1), ClasseORMImagens).CodDonoImagem = CodigoUsuario Then
                         ormImagens = retImagens(1)
                         CaminhoImagem = GetImageFullPath(ormImagens.CaminhoArquivo, ormImagens.NomeArquivo)
                         File.WriteAllBytes(CaminhoImagem, Imagem)
                         retCodigo = ormImagens.CodImagem
                         bNovaImagem = False
+                    ElseIf retImagens.Count > 0 Then
+                        ' The name is another user's photo: this one gets a generated name, so that file is kept
+                        NomeImagem = ""
                     End If
                 End If
                 If bNovaImagem Then
