@@ -461,9 +461,10 @@ Namespace cmdHandlers
                 ormPaciente.ProfConjuge = modelPaciente.ConjugeProfiss.ToUpper   'Profissao do Conjuge new
                 ormPaciente.Procedencia = modelPaciente.Procedencia.ToUpper  'Como nos conheceu... 
                 ormPaciente.Medico = modelPaciente.Indicacao.ToUpper
-                ' Both doctor fields take the caller's doctor on updates as well as on inserts.
+                ' The caller's doctor becomes the patient's doctor; the first doctor is set on insert
+                ' only, so an update keeps the stored one.
                 ormPaciente.CodMedico = iCodMedico
-                ormPaciente.CodigoPrimeiroMedico = iCodMedico
+                If isInsert Then ormPaciente.CodigoPrimeiroMedico = iCodMedico
                 ormPaciente.NomeUsrMedico = Usuario.ToUpper
                 ' CShort throws for values outside -32768 to 32767, which fails the mapping.
                 ormPaciente.CodConvenio = CShort(modelPaciente.CodConvenio)
