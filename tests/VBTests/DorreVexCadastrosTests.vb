@@ -57,9 +57,11 @@ Public Class DorreVexCadastrosTests
         ' An observation that holds a ';' is saved whole
         Dim Outro = NovoPaciente(1, "{""Nome"":""ELIAS PRADO"",""DtNascimento"":""07/08/1985"",""CodConvenio"":""1"",""Observacoes"":""alergico a dipirona; asma""}")
         Assert.Equal("alergico a dipirona; asma", Clinica.Linhas("select Observacao from OBSPACIENTE where CodPaciente=" & Outro).Rows(0)(0))
-        ' An update from another doctor keeps the first doctor
+        Clinica.Comando("update PACIENTE set DtEntrada='01/12/2020' where CodPaciente=" & Codigo)
+        ' An update from another doctor keeps the first doctor and the date of registration
         NovoPaciente(2, "{""CodPaciente"":" & Codigo & ",""Nome"":""DANIEL ROCHA"",""DtNascimento"":""05/03/1990"",""Email"":""daniel@exemplo.com"",""CodConvenio"":""1""}")
-        Assert.Equal("2|1", String.Join("|", Clinica.Linhas("select CodMedico, CodigoPrimeiroMedico from PACIENTE where CodPaciente=" & Codigo).Rows(0).ItemArray))
+        Dim Linha = Clinica.Linhas("select CodMedico, CodigoPrimeiroMedico, DtEntrada from PACIENTE where CodPaciente=" & Codigo).Rows(0)
+        Assert.Equal("2|1|01/12/2020", Linha(0) & "|" & Linha(1) & "|" & CDate(Linha(2)).ToString("dd/MM/yyyy"))
         Dim Resumo = Newtonsoft.Json.Linq.JObject.Parse(Clinica.ExecutarTexto("PACIENTE", "AgOnlineGet_ByCPF", "52998224725"))
         Assert.Equal(Codigo, CInt(Resumo("Codigo")))
         Assert.Equal("daniel@exemplo.com", CStr(Resumo("Email")))   ' the update keeps the CPF, a blank field clears nothing

@@ -470,8 +470,8 @@ Namespace cmdHandlers
                 ormPaciente.CodConvenio = CShort(modelPaciente.CodConvenio)
                 ormPaciente.NomeFonetico = getNomeFonetico(modelPaciente.Nome.ToUpper)
                 ormPaciente.Naturalidade = modelPaciente.Naturalidade.ToUpper
-                ' DtEntrada is set to today on every save, updates included.
-                ormPaciente.DtEntrada = Now.ToString("dd/MM/yyyy")
+                ' DtEntrada, the date of registration, is set to today on insert; an update keeps the stored one.
+                If isInsert Then ormPaciente.DtEntrada = Now.ToString("dd/MM/yyyy")
                 ormPaciente.TemObs = IIf(modelPaciente.Observacoes.Trim.Length > 0, "S", "N")
 
                 If isInsert Then
