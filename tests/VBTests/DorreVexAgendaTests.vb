@@ -201,6 +201,8 @@ Public Class DorreVexAgendaTests
         Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", Outra.Replace("1;", "2;")))
         Assert.Equal(Foto1, FotoDe("1"))
         Assert.NotEqual(Foto1, FotoDe("2"))
+        ' A photo that cannot be stored (an agenda that is no user) is reported, not taken as saved
+        Assert.Equal("ERRO", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", "DRASOUZA" & Foto.Substring(1)))
         ' A photo named without an extension is stored (under a generated name)
         Assert.Equal("Sucesso", Clinica.ExecutarTexto("INFOAGENDAONLINE", "SET_INFORMACOES_AGENDA", Outra.Replace("foto d'avila.jpg", "retrato")))
         Assert.NotEqual(Foto1, FotoDe("1"))

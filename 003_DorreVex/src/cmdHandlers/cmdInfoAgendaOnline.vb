@@ -302,7 +302,7 @@ Namespace cmdHandlers
                     UIni.INIWrite(ArquivoAgendas, Usuario, "PermiteTPAtend", PermissoesTpAtend)
                     UIni.INIWrite(ArquivoAgendas, Usuario, "CodigoConveniosAgendaOnline", ConveniosAtend)
 
-                    If mdlInfoAgenda.FotoAlterada Then SalvaFoto(Usuario, mdlInfoAgenda)
+                    If mdlInfoAgenda.FotoAlterada AndAlso Not SalvaFoto(Usuario, mdlInfoAgenda) Then Return False
                     Return True
                 End If
             Catch ex As Exception
