@@ -479,7 +479,7 @@ Public Class utilImagensDoctors
 
                     ' Testa se imagem ja esta no auditor:
 
-                    If daImagens.GetByFilter(oImagem, True, 1, "*", "TipoImagem='" & ConverteTipoImagem(TipoImagem) & "' AND NomeArquivo='" & Replace(ArquivoCompleto, "'", "''") & "'", "", -1) Then
+                    If daImagens.GetByFilter(oImagem, True, 1, "*", "TipoImagem='" & ConverteTipoImagem(TipoImagem) & "' AND NomeArquivo='" & Replace(NomeArquivo, "'", "''") & "'", "", -1) Then
                     Else
                         Select Case TipoImagem
                             Case enumTipoImagem.eTipoImagemFotoPaciente, enumTipoImagem.eTipoImagemHistorico, enumTipoImagem.eTipoImagemLaudo
