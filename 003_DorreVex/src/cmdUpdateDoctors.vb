@@ -628,7 +628,7 @@ Public Class cmdUpdateDoctors
 
         End Select
 
-        sCaminhoArquivoSistema = If(sCaminhoArquivoSistema.StartsWith("\\"), "\", "") & sCaminhoArquivoSistema.Replace("\\", "\")
+        sCaminhoArquivoSistema = utilArquivos.CorrigeBarrasDuplas(sCaminhoArquivoSistema)
 
         Return sCaminhoArquivoSistema
 

@@ -135,7 +135,7 @@ Partial Public Class frmUsuarioRemoteServer
                         'pode ser que venha com o caminho inteiro, mas isso não tem problema...pois concatenar o caminho novamente para esta raiz
                         'não afeta nada
                         Dim path As String = Globals.DiretorioSistema & "\" & pars(1).Trim
-                        path = If(path.StartsWith("\\"), "\", "") & path.Replace("\\", "\")
+                        path = utilArquivos.CorrigeBarrasDuplas(path)
                         r = utilArquivos.GetFileInfo(path)
                     Else
                         r = utilArquivos.GetFileInfo(pars(1).Trim)

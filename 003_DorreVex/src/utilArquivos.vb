@@ -101,7 +101,7 @@ Public Class utilArquivos
             UrlOrigem = cabecPath & UrlOrigem
 
             Dim ArquivoFinal = (DiretorioDestino & "\" & NomeArquivoSalvar)
-            ArquivoFinal = If(ArquivoFinal.StartsWith("\\"), "\", "") & ArquivoFinal.Replace("\\", "\")
+            ArquivoFinal = CorrigeBarrasDuplas(ArquivoFinal)
             ' Set before the existence check, so the caller gets the target path even when this
             ' returns False.
             PathFinalNovoArquivo = ArquivoFinal
@@ -182,6 +182,14 @@ Public Class utilArquivos
             End Using
 
         End Using
+    End Function
+
+    ''' <summary>
+    ''' Collapses the doubled "\" that joining folder and name leaves in a path; a network path
+    ''' (\\server\share) keeps its leading "\\".
+    ''' </summary>
+    Public Shared Function CorrigeBarrasDuplas(ByVal Caminho As String) As String
+        Return If(Caminho.StartsWith("\\"), "\", "") & Caminho.Replace("\\", "\")
     End Function
 
     ''' <summary>

@@ -211,7 +211,7 @@ Public Class cmdImpressosGerais
         ElseIf Cabecalho_Rodape_Arquivo.Contains("@DIRSISTEMA") Then
             Cabecalho_Rodape_Arquivo = Cabecalho_Rodape_Arquivo.Replace("@DIRSISTEMA", DiretorioSistema & "\")
         End If
-        Cabecalho_Rodape_Arquivo = If(Cabecalho_Rodape_Arquivo.StartsWith("\\"), "\", "") & Cabecalho_Rodape_Arquivo.Replace("\\", "\")
+        Cabecalho_Rodape_Arquivo = utilArquivos.CorrigeBarrasDuplas(Cabecalho_Rodape_Arquivo)
 
         Dim extensaoCabecalhoRodape As String = UString.Right(Cabecalho_Rodape_Arquivo, Cabecalho_Rodape_Arquivo.Length - InStr(Cabecalho_Rodape_Arquivo, "."))
 
@@ -317,7 +317,7 @@ Public Class cmdImpressosGerais
         ElseIf Cabecalho_Rodape_Arquivo.Contains("@DIRSISTEMA") Then
             Cabecalho_Rodape_Arquivo = Cabecalho_Rodape_Arquivo.Replace("@DIRSISTEMA", DiretorioSistema & "\")
         End If
-        Cabecalho_Rodape_Arquivo = If(Cabecalho_Rodape_Arquivo.StartsWith("\\"), "\", "") & Cabecalho_Rodape_Arquivo.Replace("\\", "\")
+        Cabecalho_Rodape_Arquivo = utilArquivos.CorrigeBarrasDuplas(Cabecalho_Rodape_Arquivo)
 
         Dim extensaoCabecalhoRodape As String = UString.Right(Cabecalho_Rodape_Arquivo, Cabecalho_Rodape_Arquivo.Length - InStr(Cabecalho_Rodape_Arquivo, "."))
 

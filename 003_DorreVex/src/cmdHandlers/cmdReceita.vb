@@ -182,7 +182,7 @@ Public Class cmdReceita
             CaminhoArquivo = CaminhoArquivo.Replace("@DIRSISTEMA", DiretorioSistema & "\")
         End If
 
-        CaminhoArquivo = If(CaminhoArquivo.StartsWith("\\"), "\", "") & CaminhoArquivo.Replace("\\", "\")
+        CaminhoArquivo = utilArquivos.CorrigeBarrasDuplas(CaminhoArquivo)
 
         ExtArquivo = Global.ZenleTro.UString.Right(CaminhoArquivo, CaminhoArquivo.Length - (InStrRev(CaminhoArquivo, ".")))
 
