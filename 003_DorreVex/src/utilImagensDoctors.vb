@@ -474,8 +474,6 @@ Public Class utilImagensDoctors
             Else
                 ConvertImageFolder = True
                 While Not NomeArquivo = "" And Err.Number = 0
-                    Dim ArquivoCompleto As String
-                    ArquivoCompleto = Pasta & "\" & NomeArquivo
 
                     ' Testa se imagem ja esta no auditor:
 
